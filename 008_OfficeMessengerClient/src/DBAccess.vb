@@ -1,0 +1,287 @@
+Imports System.Data.OleDb
+Imports System.IO
+Imports System.Runtime.Serialization.Formatters.Binary
+Imports System.Threading
+Imports EVRELIO.Strucks
+
+Public Class DBAccess
+
+    Private DbConn As OleDbConnection
+    Private exceptionmessage, exceptionwarning As String
+    Private MutxLock As Mutex
+    Public DBfrontstr As String = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source="
+    Public DBpath As String = ""
+    Public DBconnectionstr As String = ""
+    Private g_MyName As String = ""
+
+    Sub DBrelease()
+        MutxLock.ReleaseMutex()
+        DbConn.Close()
+        DbConn.Dispose()
+    End Sub
+
+    Public Function GetLastExceptionMsg(ByRef msg As String, ByRef wrn As String) As Integer
+        If Len(exceptionmessage) > 0 Or Len(exceptionwarning) > 0 Then
+            msg = exceptionmessage
+            exceptionmessage = ""
+            wrn = exceptionwarning
+            exceptionwarning = ""
+            Return 0
+        End If
+        Return -1
+    End Function
+
+    Public Function SetDataBaseName(ByVal name As String, ByVal dbstr As String) As Integer
+        Dim ml As String
+        Dim ckey2 As Boolean = False
+        g_MyName = name
+        Try
+            MutxLock = New Mutex(True, "POPLogMtx", ckey2)
+        Catch exp As Exception
+        End Try
+        exceptionmessage = ""
+        exceptionwarning = ""
+        SetDataBaseName = 0
+        ml = Space(128)
+        Try
+            Dim ierr1 As Integer = 0
+            Dim dest As Integer = 0
+            Dim filename As String
+            DbConn = New OleDbConnection
+            DBpath = Trim(dbstr)
+            DBconnectionstr = DBfrontstr & DBpath
+            DbConn.ConnectionString = DBconnectionstr
+            exceptionwarning = DBconnectionstr
+            ierr1 = 0
+            dbstr = Space(128)
+        Catch exp2 As Exception
+            exceptionmessage = "SetDataBaseName Exception: " & exp2.Message.ToString()
+            SetDataBaseName = -1
+        End Try
+    End Function
+
+    Public Sub UpdateMsgStatus(ByRef msg As ALERT_MSG_DB, ByRef value As String)
+        Dim sqlstr As String = "Update AlertMsgTbl Set AlertStatus = ?" & _
+                                "WHERE AlertIndex = ?"
+        Dim cmd As OleDbCommand
+        Dim exp As OleDbException
+        Dim irc As Integer
+
+        msg.Status = value
+        SyncLock (MutxLock)
+            exceptionwarning = sqlstr
+            Try
+                DbConn.Open()
+                cmd = New OleDbCommand(sqlstr, DbConn)
+                cmd.Parameters.Add("@AlertStatus", OleDbType.VarChar, 128).Value = value
+                cmd.Parameters.Add("@AlertIndex", OleDbType.Integer).Value = msg.MIndex
+                cmd.Connection = DbConn
+                irc = cmd.ExecuteNonQuery()
+                DbConn.Close()
+            Catch exp
+                exceptionmessage = "RuleModById: " & exp.Message.ToString()
+                If DbConn.State <> ConnectionState.Closed Then
+                    DbConn.Close()
+                End If
+                irc = -1
+            End Try
+        End SyncLock
+
+    End Sub
+
+    Public Function AddMsg(ByRef msg As ALERT_MSG_DB) As Integer
+        Dim sqlstr As String = "INSERT into AlertMsgTbl (AlertStatus,AlertIndex,AlertFromName,AlertMsg,AlertDate,AlertFromID,AlertToName) VALUES (@P1,@P2,@P3,@P4,@P5,@P6,@P7) "
+        Dim irc As Integer
+        Dim cmd As OleDbCommand
+        Dim exp As Exception
+        Dim ser As MemoryStream
+        Dim formatter As BinaryFormatter
+        Dim bret As Integer
+        Dim buf(5000) As Byte
+
+        ser = New MemoryStream(buf)
+        Try
+            formatter = New BinaryFormatter()
+            formatter.Serialize(ser, msg.Obj)
+            bret = ser.Position() ' current position of the stream is the serialized length
+        Catch exp
+
+        End Try
+        SyncLock (MutxLock)
+            exceptionwarning = sqlstr
+
+            Try
+                DbConn.Open()
+                cmd = New OleDbCommand(sqlstr, DbConn)
+                cmd.Parameters.Add("@P1", OleDbType.VarChar).Value = msg.Status
+                cmd.Parameters.Add("@P2", OleDbType.Integer).Value = msg.MIndex
+                cmd.Parameters.Add("@P3", OleDbType.VarChar, 50).Value = msg.FromName
+                cmd.Parameters.Add("@P4", OleDbType.Binary, bret).Value = buf
+                cmd.Parameters.Add("@P5", OleDbType.Date).Value = msg.MDate
+                cmd.Parameters.Add("@P6", OleDbType.Integer).Value = msg.FromID
+                cmd.Parameters.Add("@P7", OleDbType.VarChar, 50).Value = g_MyName
+                cmd.Connection = DbConn
+                cmd.CommandTimeout = 30
+                irc = cmd.ExecuteNonQuery()
+                DbConn.Close()
+
+            Catch exp
+                exceptionmessage = "AddMsg: " & exp.Message.ToString()
+                If DbConn.State <> ConnectionState.Closed Then
+                    DbConn.Close()
+                End If
+                irc = -1
+                MsgBox(exp.Message, MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "Trapped Exception")
+            End Try
+        End SyncLock
+        Return irc
+    End Function
+
+    Public Function GetAllMessages() As ALERT_MSG_DB()
+        Dim sqlstr As String = "SELECT * from AlertMsgTbl Where AlertToName = @MYNAME"
+        Dim rows As DataTable = Nothing
+        Dim row As DataRow
+        Dim adapter As OleDbDataAdapter
+        Dim dset As DataSet
+        Dim cmd As OleDbCommand
+        Dim ser As EVRELIO.Strucks.Strucks.ALERT_MSG
+        Dim idx, irc As Integer
+        Dim exp As OleDbException
+        Dim formatter As BinaryFormatter
+        Dim buf() As Byte
+        Dim packbuf As MemoryStream
+        Dim value As ALERT_MSG_DB()
+
+        idx = 0
+        value = Nothing
+        SyncLock (MutxLock)
+            exceptionwarning = sqlstr
+            Try
+                dset = New DataSet()
+                cmd = New OleDbCommand(sqlstr, DbConn)
+                cmd.Parameters.Add("@MYNAME", OleDbType.VarChar, 50).Value = g_MyName
+                cmd.CommandTimeout = 30
+                adapter = New OleDbDataAdapter
+                adapter.SelectCommand = cmd
+                adapter.Fill(dset, "AlertMsgTbl")
+                rows = dset.Tables(0)
+                If rows.Rows.Count > 0 Then
+                    For Each row In rows.Rows
+                        idx = 0
+                        If value Is Nothing Then
+                            ReDim Preserve value(0)
+                        Else
+                            idx = value.Length
+                            ReDim Preserve value(idx)
+                        End If
+                        value(idx) = New ALERT_MSG_DB
+                        value(idx).Status = row.Item("AlertStatus")
+                        value(idx).MIndex = row.Item("AlertIndex")
+                        value(idx).MDate = row.Item("AlertDate")
+                        value(idx).FromName = row.Item("AlertFromName")
+                        If (row.Item("AlertFromID") Is System.DBNull.Value) <> True Then
+                            value(idx).FromID = row.Item("AlertFromID")
+                        End If
+                        buf = row.Item("AlertMsg")
+                        packbuf = New MemoryStream(buf, 0, buf.Length)
+                        formatter = New BinaryFormatter
+                        formatter.AssemblyFormat = Runtime.Serialization.Formatters.FormatterAssemblyStyle.Simple
+                        ser = formatter.Deserialize(packbuf)
+                        value(idx).Obj = ser
+                    Next row
+                End If
+            Catch exp
+                exceptionmessage = "GetAllMessages: " & exp.Message.ToString()
+            End Try
+        End SyncLock
+        Return value
+    End Function
+
+    Public Function GetUserMessages(ByVal name As String) As ALERT_MSG_DB()
+        Dim sqlstr As String = "SELECT * from AlertMsgTbl Where AlertFromName = @NAME and AlertToName = @MYNAME"
+        Dim rows As DataTable = Nothing
+        Dim row As DataRow
+        Dim adapter As OleDbDataAdapter
+        Dim dset As DataSet
+        Dim cmd As OleDbCommand
+        Dim ser As EVRELIO.Strucks.Strucks.ALERT_MSG
+        Dim idx, irc As Integer
+        Dim exp As OleDbException
+        Dim formatter As BinaryFormatter
+        Dim buf() As Byte
+        Dim packbuf As MemoryStream
+        Dim value As ALERT_MSG_DB()
+
+        idx = 0
+        value = Nothing
+        SyncLock (MutxLock)
+            exceptionwarning = sqlstr
+            Try
+                dset = New DataSet()
+                cmd = New OleDbCommand(sqlstr, DbConn)
+                cmd.Parameters.Add("@NAME", OleDbType.VarChar, 50).Value = name
+                cmd.Parameters.Add("@MYNAME", OleDbType.VarChar, 50).Value = g_MyName
+                cmd.CommandTimeout = 30
+                adapter = New OleDbDataAdapter
+                adapter.SelectCommand = cmd
+                adapter.Fill(dset, "AlertMsgTbl")
+                rows = dset.Tables(0)
+                If rows.Rows.Count > 0 Then
+                    For Each row In rows.Rows
+                        idx = 0
+                        If value Is Nothing Then
+                            ReDim Preserve value(0)
+                        Else
+                            idx = value.Length
+                            ReDim Preserve value(idx)
+                        End If
+                        value(idx) = New ALERT_MSG_DB
+                        value(idx).Status = row.Item("AlertStatus")
+                        value(idx).MIndex = row.Item("AlertIndex")
+                        value(idx).MDate = row.Item("AlertDate")
+                        value(idx).FromName = row.Item("AlertFromName")
+                        If (row.Item("AlertFromID") Is System.DBNull.Value) <> True Then
+                            value(idx).FromID = row.Item("AlertFromID")
+                        End If
+                        buf = row.Item("AlertMsg")
+                        packbuf = New MemoryStream(buf, 0, buf.Length)
+                        formatter = New BinaryFormatter
+                        formatter.AssemblyFormat = Runtime.Serialization.Formatters.FormatterAssemblyStyle.Simple
+                        ser = formatter.Deserialize(packbuf)
+                        value(idx).Obj = ser
+                    Next row
+                End If
+            Catch exp
+                exceptionmessage = "GetAllMessages: " & exp.Message.ToString()
+            End Try
+        End SyncLock
+        Return value
+    End Function
+
+    Public Function DelMsg(ByRef msg As ALERT_MSG_DB) As Integer
+        Dim sqlstr As String = "DELETE * from AlertMsgTbl WHERE AlertIndex = @P1 "
+        Dim irc As Integer
+        Dim cmd As OleDbCommand
+
+        SyncLock (MutxLock)
+            exceptionwarning = sqlstr
+            Try
+                DbConn.Open()
+                cmd = New OleDbCommand(sqlstr, DbConn)
+                cmd.Parameters.Add("@P1", OleDbType.Integer).Value = msg.MIndex
+                cmd.Connection = DbConn
+                cmd.CommandTimeout = 30
+                irc = cmd.ExecuteNonQuery()
+                DbConn.Close()
+            Catch exp As Exception
+                exceptionmessage = "RuleDeleteById: " & exp.Message.ToString()
+                If DbConn.State <> ConnectionState.Closed Then
+                    DbConn.Close()
+                End If
+                irc = -1
+            End Try
+        End SyncLock
+        Return irc
+    End Function
+
+End Class

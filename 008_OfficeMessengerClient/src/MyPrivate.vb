@@ -1,0 +1,65 @@
+Imports System
+Imports System.IO
+Imports System.Runtime.Serialization
+Imports System.Runtime.Serialization.Formatters.Binary
+
+Module MyPrivate
+    ''' <summary>
+    ''' Never returns Nothing: a missing file or unreadable content yields defaults, and FName is
+    ''' always set to Name.
+    ''' </summary>
+    Public Function Load(ByVal Name As String) As MySettings
+        Dim ols As BinaryFormatter
+        Dim olfs As FileStream
+
+
+        ' Try to open file 
+        Try
+            ' open the reading file
+            olfs = New FileStream(Name, FileMode.Open)
+            ols = New BinaryFormatter
+            ' only the settings types may be read from the file
+            ols.Binder = New SettingsBinder
+            ' Binary Formatter object 
+            Try
+                ' A root of any type other than MySettings fails the cast here and lands in the
+                ' catch below.
+                Load = ols.Deserialize(olfs)
+            Catch e As Exception
+                Load = Nothing
+            End Try
+            ' deserialize 
+            ' close a file  
+            olfs.Close()
+        Catch
+            Load = Nothing
+        End Try
+
+        If Load Is Nothing Then
+            Load = New MySettings
+            Load.g_Username = ""
+            Load.g_Password = ""
+            Load.g_Address = "LocalHost"
+            ' g_Port is a String, so this becomes "9007", matching the designer default.
+            Load.g_Port = 9007
+            Load.g_AutoConnect = False
+            Load.g_AudioIn = ""
+            Load.g_AudioOut = ""
+
+        End If
+        Load.FName = Name
+    End Function
+
+    Private Class SettingsBinder
+        Inherits SerializationBinder
+
+        Public Overrides Function BindToType(ByVal assemblyName As String, ByVal typeName As String) As Type
+            ' Matches on type name only and ignores assemblyName; any other type throws, which
+            ' Load turns into defaults.
+            If typeName = GetType(MySettings).FullName Then Return GetType(MySettings)
+            If typeName = GetType(Rectangle).FullName Then Return GetType(Rectangle)
+            If typeName = GetType(SortOrder).FullName Then Return GetType(SortOrder)
+            Throw New SerializationException("Unexpected type in settings file: " & typeName)
+        End Function
+    End Class
+End Module

@@ -1,0 +1,179 @@
+Option Explicit On 
+
+Imports System.ServiceProcess
+Public Class Service1
+    Inherits System.ServiceProcess.ServiceBase
+    Public WithEvents NotifyTh As EVRELIO.AlertServerClass.DispatchThreadClass
+    Private m_Lic As Licensor.Licensor
+
+#Region " Component Designer generated code "
+    Public Sub New()
+        MyBase.New()
+        'no need for autologging the event is useless
+        AutoLog = False
+
+        'This call is required by the Component Designer.
+        InitializeComponent()
+
+        'put service name in Windows Services Manager 
+        ServiceName = "DalsaRel"
+        CanShutdown = True
+        CanStop = True
+        ' ServiceMode is set here, before OnStart calls ValidateKey.
+        m_Lic = New Licensor.Licensor
+        m_Lic.ServiceMode = True
+    End Sub
+
+    'Service overrides dispose to clean up the component list.
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    ' The main entry point for the process
+    <MTAThread()> _
+    Shared Sub Main()
+        Dim ServicesToRun() As System.ServiceProcess.ServiceBase
+
+        ' More than one NT Service may run within the same process. To add
+        ' another service to this process, change the following line to
+        ' create a second service object.
+        ServicesToRun = New System.ServiceProcess.ServiceBase() {New Service1}
+        ' Run blocks until every listed service has stopped.
+        System.ServiceProcess.ServiceBase.Run(ServicesToRun)
+
+
+    End Sub
+
+
+    'Required by the Component Designer
+    Private components As System.ComponentModel.IContainer
+
+    ' NOTE: The following procedure is required by the Component Designer
+    ' It can be modified using the Component Designer. 
+    ' Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+    End Sub
+
+#End Region
+#Region " Service Event Handlers "
+    Protected Overrides Sub OnStart(ByVal args() As String)
+        Dim ReturnCode As Integer
+        Dim ConfigPath As String
+        ReturnCode = m_Lic.ValidateKey("OIM")
+        ' A code of zero or less means the licence failed. The code becomes the service exit code,
+        ' and the dispatcher is never created.
+        If ReturnCode <= 0 Then
+            Dim Err As String
+            Err = m_Lic.ErrorMsg
+            EventLog.WriteEntry(Err, EventLogEntryType.Error)
+            Err = m_Lic.licensepath
+            EventLog.WriteEntry("Searching for license at:" + Err, EventLogEntryType.Error)
+            ExitCode = ReturnCode
+            Me.Stop()
+            Return
+
+        End If
+        ' Codes 1-2 log an error, 3-6 a warning and 7-998 information, and the service starts
+        ' anyway. Codes of 999 or more log nothing.
+        If ReturnCode > 0 And ReturnCode < 999 Then
+            If ReturnCode < 3 Then
+                EventLog.WriteEntry(m_Lic.ErrorMsg, EventLogEntryType.Error)
+            ElseIf ReturnCode < 7 Then
+                EventLog.WriteEntry(m_Lic.ErrorMsg, EventLogEntryType.Warning)
+            Else
+                EventLog.WriteEntry(m_Lic.ErrorMsg, EventLogEntryType.Information)
+            End If
+        End If
+
+        EventLog.WriteEntry("ON START Office Messenger", EventLogEntryType.Information)
+        ' Example: a program named Svc in C:\Bin reads C:\Bin\Svc.Config.
+        ConfigPath = My.Application.Info.DirectoryPath & "\" & My.Application.Info.AssemblyName & ".Config"
+        EventLog.WriteEntry("Starting Office Messenger Service with config file " + ConfigPath, EventLogEntryType.Information)
+        NotifyTh = New EVRELIO.AlertServerClass.DispatchThreadClass(ConfigPath)
+    End Sub
+    Protected Overrides Sub OnStop()
+        EventLog.WriteEntry("Stopping Office Messenger Service", EventLogEntryType.Information)
+        ' NotifyTh is still Nothing when OnStart stopped on a failed licence.
+        If NotifyTh IsNot Nothing Then
+            NotifyTh.StopIt()
+        End If
+    End Sub
+    Protected Overrides Sub OnPause()
+
+        EventLog.WriteEntry("Pausing Office Messenger Service", EventLogEntryType.Information)
+    End Sub
+    Protected Overrides Sub OnContinue()
+        EventLog.WriteEntry("Continue Office Messenger Service", EventLogEntryType.Information)
+    End Sub
+#End Region
+    Private Sub RemoteMsg() Handles NotifyTh.MsgEvent
+        Dim AMsg As EVRELIO.Strucks.Strucks.ALERT_MSG
+        Dim str As String
+        Dim s1 As String = ""
+        Dim s2 As String = ""
+
+
+        ' One event may stand for several queued messages, so the whole queue is drained each
+        ' time.
+        While NotifyTh.OutMsgQue.Count > 0
+            AMsg = CType(NotifyTh.OutMsgQue.Dequeue, EVRELIO.Strucks.Strucks.ALERT_MSG)
+            ' Messages with any other Parm1 are dequeued and dropped without logging.
+            If AMsg.Parm1 = 0 Or AMsg.Parm1 = -1 Then
+
+                Select Case AMsg.Src_ID
+                    Case EVRELIO.Strucks.Strucks.HDR_ID.ID_GMAIL
+                        str = "G_Email"
+                    Case EVRELIO.Strucks.Strucks.HDR_ID.ID_GDISPATCH
+                        str = "G_Dispatch "
+                    Case EVRELIO.Strucks.Strucks.HDR_ID.ID_GREMOTING
+                        str = "g_Remoting "
+                    Case EVRELIO.Strucks.Strucks.HDR_ID.ID_SOCKET
+                        str = "G_Socket "
+
+                    Case Else
+                        str = " G_Main "
+
+                End Select
+                Select Case AMsg.Msg_Type
+                    Case EVRELIO.Strucks.Strucks.HDR_TP.TP_NONE
+                        s1 = ""
+                    Case EVRELIO.Strucks.Strucks.HDR_TP.TP_SESSION
+                        s1 = "SessionTP "
+                    Case Else
+                        ' Unmapped values fall back to the enum's ToString, with no trailing
+                        ' space.
+                        s1 = AMsg.Msg_Type.ToString
+                End Select
+                Select Case AMsg.Msg_Var
+                    Case EVRELIO.Strucks.Strucks.HDR_VAR.NONE
+                        s2 = ""
+                    Case EVRELIO.Strucks.Strucks.HDR_VAR.AckVar
+                        s2 = "AckVar "
+
+                    Case EVRELIO.Strucks.Strucks.HDR_VAR.ConnectVar
+                        s2 = "ConnectVar "
+                    Case EVRELIO.Strucks.Strucks.HDR_VAR.AlertFileMsgVar
+                        s2 = "AlertFileMsgVar "
+                    Case EVRELIO.Strucks.Strucks.HDR_VAR.AlertSystemMsgVar
+                        s2 = "AlertSystemMsgVar "
+
+                    Case Else
+                        s2 = AMsg.Msg_Var.ToString
+                End Select
+                ' Only string payloads reach the log; any other payload type is discarded.
+                If GetType(String) Is AMsg.DataObj.GetType Then
+                    Dim s3 As String = CType(AMsg.DataObj, String)
+                    EventLog.WriteEntry(str + s1 + s2 + s3, EventLogEntryType.Information)
+
+                End If
+            End If
+        End While
+    End Sub
+
+End Class
