@@ -255,25 +255,24 @@ Public Class DispatchThreadClass
 
                     If b_Action = False Then
                         If m_ReadDataEvent.WaitOne(2000, True) Then
-                            If m_Run Then
-                                If ListenMethodThread.m_Run = False Then
-                                    ListenMethodThread.StopIt()
-                                End If
-                                If EmailMethodThread.m_Run = False Then
-                                    EmailMethodThread.StopIt()
-                                End If
-                                If RemoteMethodThread.m_Run = False Then
-                                    RemoteMethodThread.StopIt()
-                                End If
-                                If HouseCleaningThread.m_Run = False Then
-                                    HouseCleaningThread.StopIt()
-                                End If
-                            End If
                             m_ReadDataEvent.Reset()
                         End If
                     End If
                 End If
             Loop
+            ' The workers are stopped once the loop ends, also when StopIt came while a message was routed.
+            If ListenMethodThread.m_Run = False Then
+                ListenMethodThread.StopIt()
+            End If
+            If EmailMethodThread.m_Run = False Then
+                EmailMethodThread.StopIt()
+            End If
+            If RemoteMethodThread.m_Run = False Then
+                RemoteMethodThread.StopIt()
+            End If
+            If HouseCleaningThread.m_Run = False Then
+                HouseCleaningThread.StopIt()
+            End If
 
             RemoteDB.ReleaseDataBase(ErrIdx)
 
@@ -838,7 +837,7 @@ Public Class DispatchThreadClass
 
         'Need to compose the time out table Find the Day of the week
         Dim dt As Date = Now
-        Dim TimeIdx As Integer = 1 + dt.Hour + (dt.DayOfWeek * 24) ' Advance One more to Adjust from zero based to location based
+        Dim TimeIdx As Integer = dt.Hour + (dt.DayOfWeek * 24) ' Same cell as the hour table editor: hour + day * 24
 
         'see if the useris enabled to receive popups
         'Popup Interface rind watch this parm2 needs to change

@@ -68,8 +68,8 @@ Public Class ListenThreadClass
         If m_Run = False Then
             amLog.Src_ID = HDR_ID.LISTEN_THREAD
             amLog.Dest_ID = HDR_ID.REMOTING_THREAD
-            amLog.Msg_Type = HDR_TP.ALERT_TRACING
-            amLog.Msg_Var = HDR_VAR.ALERT_LEVEL
+            amLog.Msg_Type = HDR_TP.ALERT_ERROR
+            amLog.Msg_Var = HDR_VAR.ALERT_LOG
             'format data to ship
             amLog.DataObj = str
             amLog.Parm1 = errorlevel
@@ -226,7 +226,7 @@ Public Class ListenThreadClass
                 End Try
             End While
             ListenSocket.Close()
-            For x = 0 To maxClientSession
+            For x = 0 To maxClientSession - 1
                 If Not (SessionSockets(x) Is Nothing) Then
                     SessionSockets(x).socket.Close()
                 End If
@@ -430,7 +430,7 @@ Public Class ListenThreadClass
         'Loop through the collection of connections to find the one that 
         'owns the passed sockethandle
         Dim i As Integer
-        For i = 0 To maxClientSession
+        For i = 0 To maxClientSession - 1
             'find message in que
             If Not (SessionSockets(i) Is Nothing) Then
                 If (SessionSockets(i).socket Is s) Then

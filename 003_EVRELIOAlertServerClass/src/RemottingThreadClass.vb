@@ -62,8 +62,8 @@ Public Class RemottingThreadClass
         If m_Run = False Then
             amLog.Src_ID = HDR_ID.REMOTING_CLASS
             amLog.Dest_ID = HDR_ID.REMOTING_THREAD
-            amLog.Msg_Type = HDR_TP.ALERT_TRACING
-            amLog.Msg_Var = HDR_VAR.ALERT_LEVEL
+            amLog.Msg_Type = HDR_TP.ALERT_ERROR
+            amLog.Msg_Var = HDR_VAR.ALERT_LOG
             'format data to ship
             amLog.DataObj = str
             amLog.Parm1 = errorlevel
