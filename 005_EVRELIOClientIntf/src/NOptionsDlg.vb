@@ -152,14 +152,14 @@ Public Class NOptionsDlg
 
 		Select Case ListView1.Sorting
 			Case SortOrder.Ascending
-				ListView1.ListViewItemSorter = New ListViewItemAscComparer(e.Column)
+				ListView1.ListViewItemSorter = New LViewItemAscComparer(e.Column)
 			Case SortOrder.Descending
-				ListView1.ListViewItemSorter = New ListViewItemDesComparer(e.Column)
+				ListView1.ListViewItemSorter = New LViewItemDesComparer(e.Column)
 		End Select
 	End Sub
 End Class
 
-Friend Class ListViewItemAscComparer
+Friend Class LViewItemAscComparer
 	Implements System.Collections.IComparer
 	Private col As Integer = 0
 
@@ -177,7 +177,7 @@ Friend Class ListViewItemAscComparer
 	End Function
 End Class
 
-Friend Class ListViewItemDesComparer
+Friend Class LViewItemDesComparer
 	Implements System.Collections.IComparer
 	Private col As Integer = 0
 
