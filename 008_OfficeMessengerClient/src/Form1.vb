@@ -117,7 +117,7 @@ Public Class Form1
         ' with 5000 ms (5 s) and only polls the setting; until that first re-arm the designer
         ' interval of 500 ms applies.
         If (Not MyOptions Is Nothing) AndAlso (MyOptions.g_AutoConnect) Then
-            If (Cli.m_Status = STATUS.DISCONNECTED) Then
+            If (Cli.m_Status = eSocketStatus.SocketClosed) Then
                 Dim DispLogin As Boolean = False
                 ' With no saved server address the login dialog is forced so that one can be
                 ' entered.
@@ -582,12 +582,12 @@ Public Class Form1
             MyOptions.g_KeepOnScreen = OpDlg.Op.g_KeepOnScreen
             If MyOptions.g_AutoConnect = True Then
                 ' Turning auto-connect on while disconnected arms the timer right away.
-                If Cli.m_Status = STATUS.DISCONNECTED Then
+                If Cli.m_Status = eSocketStatus.SocketClosed Then
                     ConnectTimer.Enabled = True
                 End If
             End If
             If (reconnect = True) Then
-                If (Not Cli.m_Status = STATUS.DISCONNECTED) Then
+                If (Not Cli.m_Status = eSocketStatus.SocketClosed) Then
                     If (MsgBox( _
                         "Options Have Changed, Restart the Session ?", _
                         MsgBoxStyle.YesNo, _
@@ -602,7 +602,7 @@ Public Class Form1
     End Sub
 
     Private Sub ConnectMenu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ConnectMenu.Click
-        If (Cli.m_Status = STATUS.DISCONNECTED) Then
+        If (Cli.m_Status = eSocketStatus.SocketClosed) Then
             m_DisconnectBtn = False
             Connectproc(True)
         Else
@@ -747,7 +747,7 @@ Public Class Form1
         ' caused by that choice raise no message box. The box shows only when the client is
         ' already disconnected, and the UI is reset in every case.
         If (m_DisconnectBtn = False) Then
-            If (Cli.m_Status <> STATUS.DISCONNECTED) Then
+            If (Cli.m_Status <> eSocketStatus.SocketClosed) Then
                 If (ConnectTimer.Enabled = False) Then
                 End If
             Else
@@ -1090,7 +1090,7 @@ Public Class Form1
         ' While disconnected nothing changes, so the message stays NEW and can be acknowledged
         ' later. The server is acknowledged only for messages still marked NEW, while the
         ' local copy becomes READ either way.
-        If (Cli.m_Status <> STATUS.DISCONNECTED) Then
+        If (Cli.m_Status <> eSocketStatus.SocketClosed) Then
             lv.Font = New Font(Me.ListCtl.Font, FontStyle.Regular)
             If DB_Items.Status = "NEW" Then
                 Cli.SendMessage(HDR_TP.SETUP, HDR_VAR.UPDATE_POPUP_STATUS, Items.Sequence, STATUS_DB.ACKNOWLEDGED)
@@ -1114,7 +1114,7 @@ Public Class Form1
         ' Items are rebuilt on every popup, so each MenuItem gets its handler only once. When
         ' disconnected the menu is left empty.
         TreeMenu.MenuItems.Clear()
-        If Cli.m_Status = STATUS.DISCONNECTED Then
+        If Cli.m_Status = eSocketStatus.SocketClosed Then
             Beep()
             Exit Sub
         End If
@@ -1358,7 +1358,7 @@ Public Class Form1
             If (m_DisplayTreeUser = "Users") Or (m_DisplayTreeUser = msg.FromName) Then
                 ListCtl.Items.Add(lv)
             End If
-            If Cli.m_Status <> STATUS.DISCONNECTED Then
+            If Cli.m_Status <> eSocketStatus.SocketClosed Then
                 If (DBmsg.Status = "NEW") Then
                     ' m_UpdateList is True only while TreeView1_AfterSelect refills the list
                     ' from the database. This keeps stored NEW messages from popping up again
@@ -1377,7 +1377,7 @@ Public Class Form1
     Private Sub ConnectToolBarButton_ButtonClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ToolBarButtonClickEventArgs) Handles ToolBar1.ButtonClick
         If e.Button Is ToolButtonConnect Then
 
-            If (Cli.m_Status = STATUS.DISCONNECTED) Then
+            If (Cli.m_Status = eSocketStatus.SocketClosed) Then
                 m_DisconnectBtn = False
                 ' A manual connect stops the auto-connect timer, which is armed again only at
                 ' load, from the Options dialog or by its own tick.
@@ -1408,7 +1408,7 @@ Public Class Form1
         Dim DB_Items As ALERT_MSG_DB
 
 
-        If (Cli.m_Status <> STATUS.DISCONNECTED) Then
+        If (Cli.m_Status <> eSocketStatus.SocketClosed) Then
             For Each item In ListCtl.SelectedItems
                 item.Font = New Font(Me.ListCtl.Font, FontStyle.Regular)
                 DB_Items = item.Tag
@@ -1693,7 +1693,7 @@ Public Class Form1
 
             ' Read marking and the server acknowledgement happen only while connected; the
             ' preview below is filled either way.
-            If (Cli.m_Status <> STATUS.DISCONNECTED) Then
+            If (Cli.m_Status <> eSocketStatus.SocketClosed) Then
                 item.Font = New Font(Me.ListCtl.Font, FontStyle.Regular)
                 If DB_Items.Status = "NEW" Then
                     Cli.SendMessage(HDR_TP.SETUP, HDR_VAR.UPDATE_POPUP_STATUS, Items.Sequence, STATUS_DB.ACKNOWLEDGED)
