@@ -23,6 +23,8 @@ Public Class ALERTClass
   m_Port = port
   m_Done = False
   m_Set = New System.Threading.ManualResetEvent(False)
+  ALERTQueue = New Queue
+  ResponceQueue = New Queue
   ALERTThread = New System.Threading.Thread(AddressOf Me.Dispatch)
   ALERTThread.Start()
  End Sub
@@ -61,8 +63,6 @@ Public Class ALERTClass
  Private Sub Dispatch()
   Dim send As Boolean = False
   Dim MsgObj As Object = Nothing
-  ALERTQueue = New Queue
-  ResponceQueue = New Queue
   Cli = New NetSocketClass
   m_Done = False
   'init Main thread message

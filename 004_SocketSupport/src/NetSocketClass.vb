@@ -70,6 +70,7 @@ Public Class NetSocketClass
  Private Shared Function ConnectSocket(ByVal server As String, ByVal port As Integer) As Socket
   Dim s As Socket = Nothing
   Dim hostEntry As IPHostEntry = Nothing
+  Dim lastError As SocketException = Nothing
 
   ' Get host related information.
   hostEntry = Dns.GetHostEntry(server)
@@ -81,7 +82,13 @@ Public Class NetSocketClass
    Dim ipe As IPEndPoint = New IPEndPoint(address, port)
    Dim tempSocket As Socket = New Socket(ipe.AddressFamily, SocketType.Stream, ProtocolType.Tcp)
 
-   tempSocket.Connect(ipe)
+   Try
+    tempSocket.Connect(ipe)
+   Catch ex As SocketException
+    lastError = ex
+    tempSocket.Close()
+    Continue For
+   End Try
 
    If tempSocket.Connected Then
     s = tempSocket
@@ -91,6 +98,7 @@ Public Class NetSocketClass
    End If
   Next address
 
+  If s Is Nothing AndAlso Not lastError Is Nothing Then Throw lastError
   Return s
  End Function
 
@@ -186,6 +194,8 @@ Public Class NetSocketClass
    msg.Src_1 = m_SessionID
    msg.Msg_Type = HDR_TP.Data
    msg.Msg_Var = HDR_VAR.DataBase
+   ' the dispatcher handles system alerts under their own name
+   If TypeOf DataObj Is SYSTEM_ALERT_MSG Then msg.Msg_Var = HDR_VAR.AlertSystemMsgVar
    msg.Dest_ID = HDR_ID.Connect_ID
    m_SeqNumber += 1
    msg.Sequence = m_SeqNumber
@@ -292,22 +302,26 @@ Public Class NetSocketClass
   Dim lenToRead As Int32
 
   Try
-   m_BufLen = MySocket.EndReceive(ar)
-   If m_BufLen < 1 Then
+   Dim received As Int32 = MySocket.EndReceive(ar)
+   If received < 1 Then
     DisConnect()
     RaiseEvent SockError("Socket Error", m_SessionID)
     Return
    End If
    If Not m_GotHdr Then
+    m_BufLen = received
     If m_BufLen = 4 Then
      HDR_Str = System.Text.Encoding.UTF8.GetString(m_Buffer)
      m_HdrLen = CInt(HDR_Str)
      m_GotHdr = True
+     m_BufLen = 0
      MySocket.BeginReceive(m_Buffer, 0, m_HdrLen, SocketFlags.None, _
       New AsyncCallback(AddressOf DoReadCallBack), MySocket)
      Return
     End If
    Else
+    ' a body may come in several reads: keep what has arrived and read the rest after it
+    m_BufLen += received
     lenToRead = m_HdrLen - m_BufLen
     If lenToRead = 0 Then
 
@@ -333,7 +347,6 @@ Public Class NetSocketClass
      MySocket.BeginReceive(m_Buffer, 0, 4, SocketFlags.None, _
       New AsyncCallback(AddressOf DoReadCallBack), MySocket)
     Else
-     Array.Clear(m_Buffer, 0, READ_BUFFER_SIZE)
      MySocket.BeginReceive(m_Buffer, m_BufLen, lenToRead, SocketFlags.None, _
       New AsyncCallback(AddressOf DoReadCallBack), MySocket)
      m_GotHdr = True
