@@ -344,6 +344,8 @@ Public Class NetSocketClass
      m_GotHdr = False
      m_HdrLen = 0
      Array.Clear(m_Buffer, 0, READ_BUFFER_SIZE)
+     ' a refused login has closed the socket: nothing more to read
+     If MySock Is Nothing Then Return
      MySocket.BeginReceive(m_Buffer, 0, 4, SocketFlags.None, _
       New AsyncCallback(AddressOf DoReadCallBack), MySocket)
     Else
@@ -375,6 +377,7 @@ Public Class NetSocketClass
      Case HDR_VAR.RequestSession
       MySock.Close()
       MySock = Nothing
+      m_Status = eSocketStatus.SocketClosed
     End Select
   End Select
   RaiseEvent SockRcvMsg(msg, m_SessionID)
