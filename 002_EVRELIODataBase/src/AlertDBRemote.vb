@@ -221,6 +221,9 @@ Imports EVRELIO.Strucks
             Dim sa As DBRemoteAccess = CType(DbConn, DBRemoteAccess)
             mRet = sa.DelGroup(group)
         End If
+        Dim keep() As Byte = Enumerable.Repeat(CByte(255), Strucks.MAX_GROUP + 1).ToArray()
+        keep(group.Index) = 0
+        If mRet > 0 Then RemoveGroupFromUsers(keep)
         UpdateServerTable(group.Name, Strucks.HDR_VAR.VR_DELETE, group)
 
         Return mRet

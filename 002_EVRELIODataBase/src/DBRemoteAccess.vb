@@ -757,6 +757,7 @@ Public Class DBRemoteAccess
 				idx = 0
 
 				If (table.Rows.Count > 0) Then
+					DbConn.Open()
 					For Each dr In table.Rows
 
 						groups = CType(dr("Groups"), Byte())
@@ -767,8 +768,12 @@ Public Class DBRemoteAccess
 
 						Next
 						dr("Groups") = groups
-
+						cmd = New OleDbCommand("Update UsersTbl Set Groups = @P1 WHERE Name = @NAME", DbConn)
+						cmd.Parameters.Add("@P1", OleDbType.Binary, groups.Length).Value = groups
+						cmd.Parameters.Add("@NAME", OleDbType.VarChar, 50).Value = dr("Name")
+						cmd.ExecuteNonQuery()
 					Next
+					DbConn.Close()
 					ds.AcceptChanges()
 
 				End If

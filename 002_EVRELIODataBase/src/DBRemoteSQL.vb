@@ -865,8 +865,8 @@ Public Class DBRemoteSQL
     End Function
 
     ''' <summary>
-    ''' Reads Name and Groups of every user and rewrites each Groups value in the filled
-    ''' DataSet. Returns 0 normally and -1 on SqlException.
+    ''' Reads Name and Groups of every user, ANDs each Groups value with Mask and writes it
+    ''' back to UsersTbl. Returns 0 normally and -1 on SqlException.
     ''' </summary>
     Public Function RemoveGroupFromUsers(ByRef Mask() As Byte)
         Dim result As Int32
@@ -897,6 +897,7 @@ Public Class DBRemoteSQL
                 ReDim dbMask(50)
                 i = 0
                 If dt.Rows.Count > 0 Then
+                    DbConn.Open()
                     For Each row In dt.Rows
                         dbMask = row.Item("Groups")
                         For i = 0 To 49
@@ -906,7 +907,12 @@ Public Class DBRemoteSQL
                             dbMask(i) = Mask(i) And dbMask(i)
                         Next
                         row.Item("Groups") = dbMask
+                        cmd = New SqlCommand("Update UsersTbl Set Groups = @P1 WHERE Name = @NAME", DbConn)
+                        cmd.Parameters.Add("@P1", SqlDbType.Binary, 50).Value = dbMask
+                        cmd.Parameters.Add("@NAME", SqlDbType.VarChar, 50).Value = row.Item("Name")
+                        cmd.ExecuteNonQuery()
                     Next
+                    DbConn.Close()
                     ds.AcceptChanges()
                 End If
             Catch ex As SqlException
@@ -1584,6 +1590,58 @@ Public Class DBRemoteSQL
 
     Public Function GetAlertMessages(ByRef Status As STATUS_DB, ByRef name As String) As ALERT_MESSAGE_DB()
 
+        Dim dt As DataTable
+        Dim sqlstring As String
+        Dim tInfo() As ALERT_MESSAGE_DB = Nothing
+        Dim index As Int32
+
+        sqlstring = "SELECT * from AlertMessagesTbl WHERE UserName = @NAME and Status = @STATUS"
+        If ((DbConn Is Nothing) = False) AndAlso (DbConn.ConnectionString = "") Then
+            DbConn = Nothing
+        End If
+
+        SyncLock MutxLockIt
+            exceptionwarning = sqlstring
+            Try
+                Dim ds As DataSet = New DataSet()
+                Dim cmd As SqlCommand = New SqlCommand(sqlstring, DbConn)
+                Dim addDataAdapter As SqlDataAdapter
+
+                cmd.Parameters.Add("@NAME", SqlDbType.VarChar, 50).Value = name
+                cmd.Parameters.Add("@STATUS", SqlDbType.Int).Value = Status
+                cmd.CommandTimeout = 30
+                addDataAdapter = New SqlDataAdapter
+                addDataAdapter.SelectCommand = cmd
+                addDataAdapter.Fill(ds, "AlertMessagesTbl")
+                dt = ds.Tables(0)
+
+                For Each row As DataRow In dt.Rows
+                    index = 0
+                    If tInfo Is Nothing Then
+                        ReDim Preserve tInfo(0)
+                    Else
+                        index = tInfo.Length
+                        ReDim Preserve tInfo(index)
+                    End If
+                    tInfo(index) = New ALERT_MESSAGE_DB()
+                    tInfo(index).MessageIndex = row.Item("MessageIndex")
+                    tInfo(index).MsgDate = row.Item("MsgDate")
+                    tInfo(index).MsgDeleted = row.Item("MsgDeleted")
+                    tInfo(index).MsgRead = row.Item("MsgRead")
+                    tInfo(index).MSequence = row.Item("Sequence")
+                    tInfo(index).Status = row.Item("Status")
+                    tInfo(index).UserName = row.Item("UserName")
+                    Dim bytes() As Byte = row.Item("Message")
+                    Dim formatter As New BinaryFormatter()
+                    formatter.AssemblyFormat = Runtime.Serialization.Formatters.FormatterAssemblyStyle.Simple
+                    tInfo(index).Message = formatter.Deserialize(New MemoryStream(bytes, 0, bytes.Length))
+                Next
+            Catch ex As SqlException
+                g_exceptionmessage = "GetAlertMessages: " & ex.Message.ToString
+                Return Nothing
+            End Try
+        End SyncLock
+        Return tInfo
     End Function
 
 
