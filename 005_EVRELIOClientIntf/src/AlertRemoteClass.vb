@@ -71,16 +71,22 @@ Public Class AlertRemoteClass
     Private Sub m_Timer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles m_Timer.Tick
         m_Timer.Enabled = False
         Try
-            While m_DBIndex >= 0 AndAlso DBObj.GetQueCount(m_DBIndex) > 0
-                Dim obj As Object = DBObj.GetQueItem(m_DBIndex)
+            Do
+                Dim obj As Object
+                Try
+                    If m_DBIndex < 0 OrElse DBObj.GetQueCount(m_DBIndex) = 0 Then Exit Do
+                    obj = DBObj.GetQueItem(m_DBIndex)
+                Catch ex As Exception
+                    m_ConnectOK = False
+                    m_LastError = ex.Message
+                    Exit Do
+                End Try
                 Dim dir As Byte = CType(obj, ALERT_MSG).Dir
                 RaiseEvent readmsg(dir, obj)
-            End While
-        Catch ex As Exception
-            m_ConnectOK = False
-            m_LastError = ex.Message
+            Loop
+        Finally
+            If Not m_Timer Is Nothing Then m_Timer.Enabled = m_ConnectOK
         End Try
-        If Not m_Timer Is Nothing Then m_Timer.Enabled = m_ConnectOK
     End Sub
 
     Public Property WantAck() As Boolean

@@ -143,7 +143,7 @@ Public Class SystemTabPage
         Dlg.Label1.Text = "Name"
         Dlg.Label2.Text = "Number"
         If Dlg.ShowDialog() = DialogResult.OK Then
-            If ComboBox3.FindString(Dlg.m_Option.Parm1) = ListBox.NoMatches Then
+            If ComboBox3.FindStringExact(Dlg.m_Option.Type) = ListBox.NoMatches Then
                 Dim i As Integer = ComboBox3.Items.Add(Dlg.m_Option.Type)
                 ComboBox3.SelectedIndex = i
             End If
@@ -156,7 +156,7 @@ Public Class SystemTabPage
         Dlg.Label1.Text = "Name"
         Dlg.Label2.Text = "Error Number"
         If Dlg.ShowDialog() = DialogResult.OK Then
-            If ComboBox4.FindString(Dlg.m_Option.Parm1) = ListBox.NoMatches Then
+            If ComboBox4.FindStringExact(Dlg.m_Option.Type) = ListBox.NoMatches Then
                 Dim i As Integer = ComboBox4.Items.Add(Dlg.m_Option.Type)
                 ComboBox4.SelectedIndex = i
             End If

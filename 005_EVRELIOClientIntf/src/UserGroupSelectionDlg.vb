@@ -179,9 +179,7 @@ Public Class UserGroupSelectionDlg
                 ' Entries are matched by their display text, not by their slot.
                 If (GroupsList.Items(I).Text = selitem.Text) Then
                     Dim item As ItemInfo = selitem.Tag
-                    If (item.type = 1) Then
-                        item.selected = False
-                    End If
+                    item.selected = False
                     GroupsList.Items(I).BackColor = System.Drawing.Color.White
                 End If
             Next

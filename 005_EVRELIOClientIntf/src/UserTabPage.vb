@@ -130,6 +130,8 @@ Public Class UserTabPage
 
     Public Sub PopulateUserTree(ByRef user() As UserSessionInfo)
         For Each u As UserSessionInfo In user
+            ' The server's session table keeps Nothing in freed slots.
+            If u Is Nothing Then Continue For
             UpdateTreeUser(u)
         Next u
     End Sub
