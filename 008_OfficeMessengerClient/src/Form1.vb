@@ -499,7 +499,9 @@ Public Class Form1
 
     Protected Sub Shutdown()
         ' ExitNow is set before Application.Exit, which raises Closing on this form. With it
-        ' True, Form1_Closing no longer cancels the close and hides to the tray.
+        ' True, Form1_Closing no longer cancels the close and hides to the tray, and the
+        ' Shutdown it calls again returns here.
+        If ExitNow Then Return
         ExitNow = True
         MyOptions.DesktopLoc = Me.DesktopBounds
         MyOptions.Mode = CInt(Me.WindowState)

@@ -1,0 +1,364 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Threading
+Imports EVRELIO.DataBase
+Imports EVRELIO.Strucks
+Imports EVRELIO.Strucks.Strucks
+Imports OfficeMessengerClient
+Imports SocketSupport
+Imports Xunit
+
+' The messenger's jobs through Form1, NetSocketClass and DBAccess as the program joins them, against an
+' in-process dispatcher; the dialogs the program opens are answered by a timer on the form's thread.
+Public Class MessengerTests
+    Implements IDisposable
+
+    Private ReadOnly m_Server As New TestServer
+    Private ReadOnly m_OldDir As String = Directory.GetCurrentDirectory()
+    Private ReadOnly m_Folder As String = Path.Combine(Path.GetTempPath(), "msg" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly m_Forms As New List(Of Form1)
+    Private ReadOnly m_Clients As New List(Of NetSocketClass)
+    ' "caption: text" of each message box the program showed
+    Private ReadOnly m_Boxes As New List(Of String)
+    ' fills a dialog (login, compose) the program opened
+    Private m_Answer As Action(Of Form)
+    Private WithEvents m_DialogTimer As New System.Windows.Forms.Timer With {.Interval = 50}
+
+    Public Sub New()
+        Dbg("ctor")
+        Watchdog()
+        m_Server.Remote.AddUser(TestServer.NewUser("ANN", "annpw"))
+        Dim bob As USER_INFO = TestServer.NewUser("BOB", "bobpw")
+        bob.Groups(1) = 1
+        m_Server.Remote.AddUser(bob)
+        Dim carl As USER_INFO = TestServer.NewUser("CARL", "carlpw")
+        carl.Popup_Send = False
+        m_Server.Remote.AddUser(carl)
+        m_Server.Remote.AddGroup(New GROUP_INFO With {.Index = 1, .Name = "SALES", .Description = ""})
+        Directory.CreateDirectory(m_Folder)
+        ' the local history from the shipped schema, as the README makes it
+        Using sqlite As Process = Process.Start(New ProcessStartInfo("sqlite3", """" & Path.Combine(m_Folder, "AlertPopup.mdb") & """") With {.UseShellExecute = False, .RedirectStandardInput = True})
+            sqlite.StandardInput.Write(File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "008_OfficeMessengerClient", "AlertPopup.sql")))
+            sqlite.StandardInput.Close()
+            sqlite.WaitForExit()
+        End Using
+        Directory.SetCurrentDirectory(m_Folder)
+        Dbg("ctor done")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_DialogTimer.Stop()
+        For Each f As Form1 In m_Forms
+            ' the link is dropped without the form hearing of it, as when the program ends
+            Dim cli As NetSocketClass = Member(Of NetSocketClass)(f, "Cli")
+            GetType(NetSocketClass).GetField("SockErrorEvent", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(cli, Nothing)
+            GetType(NetSocketClass).GetField("SockRcvMsgEvent", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(cli, Nothing)
+            cli.DisConnect()
+            f.Dispose()
+        Next
+        For Each c As NetSocketClass In m_Clients
+            c.DisConnect()
+        Next
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+            f.Close()
+        Next
+        m_Server.Dispose()
+        Directory.SetCurrentDirectory(m_OldDir)
+        Directory.Delete(m_Folder, True)
+    End Sub
+
+    Private Sub m_DialogTimer_Tick(sender As Object, e As EventArgs) Handles m_DialogTimer.Tick
+        Dbg("tick " & Application.OpenForms.Count)
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+            Dbg(" form " & f.GetType().Name & " " & f.Modal)
+            If Not f.Modal Then Continue For
+            Dim text As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+            If text Is Nothing AndAlso m_Answer Is Nothing Then
+                m_Boxes.Add("unexpected " & f.Text)
+                f.DialogResult = DialogResult.Cancel
+            ElseIf text Is Nothing Then
+                m_Answer(f)
+            Else
+                m_Boxes.Add(f.Text & ": " & CStr(text.GetValue(f)))
+                f.DialogResult = If(f.Text = "Question", DialogResult.Yes, DialogResult.OK)
+            End If
+        Next
+    End Sub
+
+    ' Pumps the window messages until the condition holds (10 s at most).
+    <Runtime.InteropServices.DllImport("libc")> Shared Function open(path As String, flags As Integer, mode As Integer) As Integer
+    End Function
+    <Runtime.InteropServices.DllImport("libc")> Shared Function dup2(a As Integer, b As Integer) As Integer
+    End Function
+    <Runtime.InteropServices.DllImport("libc")> Shared Function getpid() As Integer
+    End Function
+    <Runtime.InteropServices.DllImport("libc")> Shared Function kill(p As Integer, s As Integer) As Integer
+    End Function
+    Shared Sub RedirectOut()
+        Dim fd = open("/tmp/msgdump.txt", &H41 Or &H200, &H1B6)
+        dup2(fd, 1) : dup2(fd, 2)
+    End Sub
+    Shared s_No As Integer
+    Shared Sub Watchdog()
+        Dim fd = open("/tmp/msgdump.txt", &H41 Or &H200, &H1B6)
+        dup2(fd, 1) : dup2(fd, 2)
+        s_No += 1
+        Dim mine = s_No
+        Dim t As New Thread(Sub()
+                                Thread.Sleep(25000)
+                                If mine = s_No Then kill(getpid(), 3)
+                            End Sub)
+        t.IsBackground = True
+        t.Start()
+    End Sub
+    Shared Sub Dbg(s As String)
+        File.AppendAllText("/tmp/msgdbg.log", Now.ToString("HH:mm:ss.fff") & " " & s & vbLf)
+    End Sub
+    Private Shared Function WaitFor(condition As Func(Of Boolean)) As Boolean
+        Dbg("WaitFor " & New StackTrace().GetFrame(1).GetMethod().Name)
+        Dim sw As Stopwatch = Stopwatch.StartNew()
+        Do Until condition()
+            If sw.ElapsedMilliseconds > 10000 Then Return False
+            Application.DoEvents()
+            Thread.Sleep(10)
+        Loop
+        Return True
+    End Function
+
+    ' How many of the user's messages the server holds with this status.
+    Private Function ServerCount(name As String, status As STATUS_DB) As Integer
+        Dim found() As ALERT_MESSAGE_DB = m_Server.Remote.GetAlertMessages(status, name)
+        Return If(found Is Nothing, 0, found.Length)
+    End Function
+
+    Private Shared Function Member(Of T)(obj As Object, name As String) As T
+        Dim flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
+        Dim p As PropertyInfo = obj.GetType().GetProperty(name, flags)
+        If p IsNot Nothing Then Return CType(p.GetValue(obj), T)
+        Return CType(obj.GetType().GetField(name, flags).GetValue(obj), T)
+    End Function
+
+    Private Shared Sub CallPrivate(obj As Object, name As String, ParamArray args() As Object)
+        obj.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(obj, args)
+    End Sub
+
+    Private Function SaveSettings(user As String, password As String, Optional autoConnect As Boolean = False) As OfficeMessengerClient.MySettings
+        Dim s As New OfficeMessengerClient.MySettings With {.g_Username = user, .g_Password = password, .g_Address = "localhost",
+            .g_Port = CStr(m_Server.ListenPort), .g_AutoConnect = autoConnect, .g_SavePassword = True}
+        s.save("OfficeMessengerClient.Config")
+        Return s
+    End Function
+
+    ' Starts the messenger as its Sub Main does, with the saved settings.
+    Private Function StartMessenger() As Form1
+        Dbg("new form")
+        Dim f As New Form1
+        Dbg("show form [" & Member(Of OfficeMessengerClient.MySettings)(f, "MyOptions").FName & "] " & Member(Of OfficeMessengerClient.MySettings)(f, "MyOptions").g_Username & "/" & Member(Of OfficeMessengerClient.MySettings)(f, "MyOptions").g_Password & " in " & Directory.GetCurrentDirectory() & " " & String.Join(",", Directory.GetFiles(".")))
+        m_Forms.Add(f)
+        ' the timer ticks on the thread that starts it, the test's
+        m_DialogTimer.Start()
+        f.Show()
+        Return f
+    End Function
+
+    Private Shared Function Connected(f As Form1, user As String) As Boolean
+        Return WaitFor(Function() f.Text.EndsWith("(" & user & ")"))
+    End Function
+
+    Private Function LogIn(user As String, password As String) As Form1
+        SaveSettings(user, password)
+        Dim f As Form1 = StartMessenger()
+        Dbg("shown")
+        Dim r = f.Connectproc(False)
+        Dbg("connectproc " & r & " boxes " & String.Join("|", m_Boxes))
+        Assert.True(Connected(f, user))
+        Return f
+    End Function
+
+    ' A second user's link, as the messenger opens it, that keeps what it receives.
+    Private Function OtherUser(user As String, password As String, received As List(Of ALERT_MSG)) As NetSocketClass
+        Dim c As New NetSocketClass
+        m_Clients.Add(c)
+        AddHandler c.SockRcvMsg, Sub(ByRef obj As Object, ByRef index As Integer)
+                                     SyncLock received
+                                         received.Add(CType(obj, ALERT_MSG))
+                                     End SyncLock
+                                 End Sub
+        Assert.True(c.Connect(user, password, "localhost", m_Server.ListenPort))
+        Assert.True(WaitFor(Function() received.Any(Function(m) m.Msg_Var = HDR_VAR.ResponseSession)))
+        Return c
+    End Function
+
+    Private Shared Function Rows(f As Form1) As List(Of ListViewItem)
+        Return Member(Of ListView)(f, "ListCtl").Items.Cast(Of ListViewItem).ToList()
+    End Function
+
+    Private Shared Function Node(f As Form1, root As String, name As String) As TreeNode
+        Return Member(Of TreeView)(f, "TreeView1").Nodes.Cast(Of TreeNode).First(Function(n) n.Text = root).Nodes.Cast(Of TreeNode).FirstOrDefault(Function(n) n.Text = name)
+    End Function
+
+    <Fact>
+    Public Sub LoginDialogConnectsOrShowsTheServersReason()
+        SaveSettings("", "")
+        Dim f As Form1 = StartMessenger()
+        For Each attempt In {({"NOBODY", "x"}, "Login Error: Invalid usercode / password"),
+                             ({"ANN", "wrong"}, "Login Error: Invalid password / usercode"),
+                             ({"CARL", "carlpw"}, "Login Error: Users Popup setting not enabled")}
+            m_Answer = Sub(dlg As Form)
+                           Member(Of TextBox)(dlg, "TextBox1").Text = attempt.Item1(0)
+                           Member(Of TextBox)(dlg, "TextBox2").Text = attempt.Item1(1)
+                           Member(Of Button)(dlg, "Button1").PerformClick()
+                       End Sub
+            m_Boxes.Clear()
+            Assert.True(f.Connectproc(True))
+            Assert.True(WaitFor(Function() m_Boxes.Count > 0))
+            Assert.Equal({attempt.Item2}, m_Boxes)
+            Assert.Equal("Disconnected", Member(Of StatusBar)(f, "StatusBar1").Text)
+        Next
+        m_Answer = Sub(dlg As Form)
+                       Member(Of TextBox)(dlg, "TextBox1").Text = "ann"
+                       Member(Of TextBox)(dlg, "TextBox2").Text = "annpw"
+                       Member(Of Button)(dlg, "Button1").PerformClick()
+                   End Sub
+        Assert.True(f.Connectproc(True))
+        Assert.True(Connected(f, "ANN"))
+        Assert.Empty(m_Boxes)
+    End Sub
+
+    <Fact>
+    Public Sub SavedSettingsConnectByThemselvesAndExitSavesThem()
+        SaveSettings("ANN", "annpw", autoConnect:=True)
+        Dim f As Form1 = StartMessenger()
+        Assert.True(Connected(f, "ANN"))
+        Member(Of ListView)(f, "ListCtl").Columns(1).Width = 123
+        Member(Of OfficeMessengerClient.MySettings)(f, "MyOptions").g_SavePassword = False
+        f.Close()
+        Assert.True(WaitFor(Function() f.IsDisposed))
+
+        Dim again As Form1 = StartMessenger()
+        Dim loaded As OfficeMessengerClient.MySettings = Member(Of OfficeMessengerClient.MySettings)(again, "MyOptions")
+        Assert.Equal("ANN", loaded.g_Username)
+        Assert.Equal("", loaded.g_Password)
+        Assert.Equal(123, Member(Of ListView)(again, "ListCtl").Columns(1).Width)
+    End Sub
+
+    <Fact>
+    Public Sub TreeShowsUsersAndGroupsAndFollowsLoginsAndLogouts()
+        Dim f As Form1 = LogIn("ANN", "annpw")
+        Assert.True(WaitFor(Function() Node(f, "Groups", "SALES") IsNot Nothing))
+        Assert.Equal(2, Node(f, "Users", "BOB").ImageIndex)
+        Assert.NotNull(Node(f, "Users", "CARL"))
+        Assert.Null(Node(f, "Users", "ANN"))
+
+        Dim bob As NetSocketClass = OtherUser("BOB", "bobpw", New List(Of ALERT_MSG))
+        Assert.True(WaitFor(Function() Node(f, "Users", "BOB").ImageIndex = 3))
+        bob.DisConnect()
+        Assert.True(WaitFor(Function() Node(f, "Users", "BOB").ImageIndex <> 3))
+    End Sub
+
+    <Fact>
+    Public Sub MessageSentWhileOfflineArrivesAsToastAndBoldRowAndIsStored()
+        Dim bob As NetSocketClass = OtherUser("BOB", "bobpw", New List(Of ALERT_MSG))
+        bob.SendPopupMsg(bob.m_SessionID, "ANN", "Lunch", "At noon", 0)
+        Thread.Sleep(500)
+
+        Dim f As Form1 = LogIn("ANN", "annpw")
+        Assert.True(WaitFor(Function() Rows(f).Count = 1))
+        Dim row As ListViewItem = Rows(f)(0)
+        Assert.Equal({"BOB", "Lunch"}, {row.SubItems(1).Text, row.SubItems(2).Text})
+        Assert.True(row.Font.Bold)
+        Assert.Contains(Application.OpenForms.Cast(Of Form), Function(w) TypeOf w Is NotifyWindow AndAlso w.Text = "At noon")
+
+        Dim db As New DBAccess
+        db.SetDataBaseName("ANN", "AlertPopup.mdb")
+        Dim stored As ALERT_MSG_DB = Assert.Single(db.GetAllMessages())
+        Assert.Equal({"NEW", "BOB"}, {stored.Status, stored.FromName})
+        Assert.Equal("At noon", CType(stored.Obj, ALERT_MSG).DataObj)
+    End Sub
+
+    <Fact>
+    Public Sub ReadingAcknowledgesAndDeleteReachesTheServer()
+        Dim f As Form1 = LogIn("ANN", "annpw")
+        Dim bob As NetSocketClass = OtherUser("BOB", "bobpw", New List(Of ALERT_MSG))
+        bob.SendPopupMsg(bob.m_SessionID, "ANN", "Lunch", "At noon", 0)
+        Assert.True(WaitFor(Function() Rows(f).Count = 1))
+        Assert.True(WaitFor(Function() ServerCount("ANN", STATUS_DB.MSG_SENT) = 1))
+
+        Rows(f)(0).Selected = True
+        CallPrivate(f, "ListCtl_Click", f, EventArgs.Empty)
+        Assert.False(Rows(f)(0).Font.Bold)
+        Assert.True(WaitFor(Function() ServerCount("ANN", STATUS_DB.ACKNOWLEDGED) = 1))
+
+        CallPrivate(f, "DeleteSelectedMessages")
+        Assert.Empty(Rows(f))
+        Assert.True(WaitFor(Function() ServerCount("ANN", STATUS_DB.ACKNOWLEDGED) = 0))
+        Dim db As New DBAccess
+        db.SetDataBaseName("ANN", "AlertPopup.mdb")
+        Assert.Null(db.GetAllMessages())
+    End Sub
+
+    <Fact>
+    Public Sub SendMessageReachesTheUserAndTheGroup()
+        Dim f As Form1 = LogIn("ANN", "annpw")
+        Dim got As New List(Of ALERT_MSG)
+        OtherUser("BOB", "bobpw", got)
+        Dim tree As TreeView = Member(Of TreeView)(f, "TreeView1")
+        Dim menu As ContextMenu = Member(Of ContextMenu)(f, "TreeMenu")
+        For Each target In {({"Users", "BOB"}), ({"Groups", "SALES"})}
+            Assert.True(WaitFor(Function() Node(f, target(0), target(1)) IsNot Nothing))
+            tree.SelectedNode = Node(f, target(0), target(1))
+            m_Answer = Sub(dlg As Form)
+                           Dim chat As ChatDlgPage = CType(dlg, ChatDlgPage)
+                           Assert.Equal(target(1), chat.ComboBox1.Text)
+                           chat.TextBox1.Text = "To " & target(1)
+                           chat.MsgBox.Text = "Hello " & target(1)
+                           chat.OkButton.PerformClick()
+                       End Sub
+            CallPrivate(f, "TreeMenu_Popup", menu, EventArgs.Empty)
+            menu.MenuItems.Cast(Of MenuItem).Single(Function(m) m.Text = "Send Message").PerformClick()
+            Assert.True(WaitFor(Function() got.Any(Function(m) m.Str2 = "To " & target(1))))
+            Dim msg As ALERT_MSG = got.First(Function(m) m.Str2 = "To " & target(1))
+            Assert.Equal({"Hello " & target(1), "ANN"}, {CStr(msg.DataObj), msg.FromName})
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub HistoryListsAllOrOneSender()
+        Dim db As New DBAccess
+        db.SetDataBaseName("ANN", "AlertPopup.mdb")
+        For i = 0 To 2
+            Dim msg As New ALERT_MSG With {.FromName = If(i = 1, "CARL", "BOB"), .Src_ID = HDR_ID.USER, .DataObj = "text " & i, .Str2 = "subject " & i, .iTime = Now.ToString}
+            db.AddMsg(New ALERT_MSG_DB With {.Obj = msg, .Status = "READ", .MIndex = i, .FromName = msg.FromName, .MDate = Now, .FromID = msg.Src_ID})
+        Next
+        Dbg("added; boxes=" & String.Join("|", m_Boxes))
+        Dim all = db.GetAllMessages()
+        Dbg("read " & If(all Is Nothing, "nothing", all.Length.ToString()))
+        Dim f As Form1 = LogIn("ANN", "annpw")
+        Assert.Equal(3, Rows(f).Count)
+
+        Dim tree As TreeView = Member(Of TreeView)(f, "TreeView1")
+        Assert.True(WaitFor(Function() Node(f, "Users", "BOB") IsNot Nothing))
+        tree.SelectedNode = Node(f, "Users", "BOB")
+        Assert.Equal({"subject 0", "subject 2"}, Rows(f).Select(Function(r) r.SubItems(2).Text).OrderBy(Function(s) s))
+        tree.SelectedNode = tree.Nodes(0)
+        Assert.Equal(3, Rows(f).Count)
+    End Sub
+
+    <Fact>
+    Public Sub AlertClassRaisesFileAndSystemAlerts()
+        m_Server.Remote.AddErrorsMap(New ERRORMAP_INFO With {.Name = "DiskFull", .Description = "", .Category = CAT_CODE.Application, .ErrorCode = ERROR_CODE.e_Info, .NotifyList = "U-ANN"})
+        Dim got As New List(Of ALERT_MSG)
+        OtherUser("ANN", "annpw", got)
+        Dim app As New ALERTClass("localhost", m_Server.ListenPort)
+        Try
+            app.SendAlertMessage(New FILE_ALERT_MSG With {.Category = CAT_CODE.Application, .ErrorCode = ERROR_CODE.e_Info, .Str1 = "disk", .Str2 = "full", .Msg = "disk is full", .FileName = ""})
+            app.SendAlertMessage(New SYSTEM_ALERT_MSG With {.ToUser = "U-ANN", .ErrorCode = ERROR_CODE.e_Info, .Subject = "Backup", .Msg = "backup done"})
+            Assert.True(WaitFor(Function() got.Any(Function(m) TypeOf m.DataObj Is FILE_ALERT_MSG) AndAlso got.Any(Function(m) TypeOf m.DataObj Is SYSTEM_ALERT_MSG)))
+            Assert.Equal("disk is full", CType(got.First(Function(m) TypeOf m.DataObj Is FILE_ALERT_MSG).DataObj, FILE_ALERT_MSG).Msg)
+            Assert.Equal("Backup", CType(got.First(Function(m) TypeOf m.DataObj Is SYSTEM_ALERT_MSG).DataObj, SYSTEM_ALERT_MSG).Subject)
+        Finally
+            app.StopIt()
+        End Try
+    End Sub
+End Class
+
