@@ -26,7 +26,7 @@ Namespace Global.System.Data.OleDb
 
         Friend Overrides Function Dialect(sql As String) As String
             sql = Regex.Replace(sql, "^\s*DELETE\s+\*\s+FROM", "DELETE FROM", RegexOptions.IgnoreCase)
-            Return Regex.Replace(sql, "'[^']*'|@\w+|\?", Function(m) If(m.Value.StartsWith("'"), m.Value, "?"))
+            Return Regex.Replace(sql, "@\w+", "?")
         End Function
     End Class
 
@@ -125,10 +125,9 @@ Namespace Global.System.Data.OleDb
             For Each p As StandInParameter In Parameters.Items
                 If p.Value Is Nothing Then Throw Connection.Failure("No value given for parameter " & p.Name & ".")
                 Dim value As Object = p.Value
-                If TypeOf value Is [Enum] Then value = Convert.ToInt64(value)
                 If TypeOf value Is Byte() AndAlso p.Size > 0 Then
                     Dim fixedLength(p.Size - 1) As Byte
-                    Array.Copy(value, fixedLength, Math.Min(p.Size, value.Length))
+                    Array.Copy(CType(value, Byte()), fixedLength, Math.Min(p.Size, CType(value, Byte()).Length))
                     value = fixedLength
                 End If
                 Dim bound As New SqliteParameter With {.Value = value}
