@@ -137,7 +137,7 @@ Public Class EmailNotifyThreadClass
                     Else
                         ' Rebuilds the SmtpClient from the current settings. Payload types not
                         ' listed here are dropped with no reply.
-                        If (msg.DataObj.GetType Is GetType(SYSTEM_OPTIONS)) Then
+                        If (TypeOf msg.DataObj Is SYSTEM_OPTIONS) Then
                             If emailsvr(MyOptions.Settings.SMTPServer, MyOptions.Settings.SMTPPort, MyOptions.Settings.SMTPUsername, MyOptions.Settings.SMTPPassword) <> 0 Then
                             End If
                         ElseIf (msg.DataObj.GetType Is GetType(FILE_ALERT_MSG)) Then

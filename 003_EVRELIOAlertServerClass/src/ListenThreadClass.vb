@@ -194,7 +194,7 @@ Public Class ListenThreadClass
                             ElseIf (alert.Msg_Type = HDR_TP.SYSTEM_OPTIONS) Then
 
                                 If (alert.Msg_Var = HDR_VAR.SYSTEM_OPTIONS) Then
-                                    If (alert.DataObj.GetType Is GetType(SYSTEM_OPTIONS)) Then
+                                    If (TypeOf alert.DataObj Is SYSTEM_OPTIONS) Then
                                         'get srcuct
                                         sysoption = alert.DataObj
 
