@@ -46,6 +46,9 @@ Public Class TestServer
         config.SMTPServer = "127.0.0.1"
         config.SMTPPort = smtpPort
         config.MasterEmailAccount = "alerts@office.test"
+        ' An SMTP login: an empty one asks for default credentials, which Mono's SmtpClient does not have.
+        config.SMTPUsername = "alerts@office.test"
+        config.SMTPPassword = "smtp"
         ' CheckDataBase takes the name relative to the folder of the server's assemblies.
         config.DatabaseName = Path.GetFileName(Folder) & "\AlertDB.MDB"
         config.save(ConfigName)
