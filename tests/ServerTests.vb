@@ -210,12 +210,10 @@ Public Class ServerTests
             options.SMTPPort = smtp.Port
             options.ListenPort = TestServer.FreePort()
             srv.Remote.SetOptions(options)
-            Dim saved As New MySettings()
-            WaitUntil(Function()
-                          saved.load(srv.ConfigName)
-                          Return saved.ListenPort = options.ListenPort AndAlso saved.SMTPPort = smtp.Port
-                      End Function)
             WaitUntil(Function() Listening(options.ListenPort))
+            Dim saved As New MySettings()
+            saved.load(srv.ConfigName)
+            Assert.Equal({options.ListenPort, smtp.Port}, {saved.ListenPort, saved.SMTPPort})
             Dim a As New Session(srv, srv.UserName, srv.Password, options.ListenPort)
             Assert.NotNull(a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.VAR_ACK))
             Dim user As USER_INFO = srv.Remote.GetUser(srv.UserName)
