@@ -4,9 +4,7 @@ Public Class Form1
 
     Private m_Remote As AlertRemoteClass
     Public m_UserTab As UserTabPage
-    Public m_FileTab As FileTabPage
     Public m_SystemTab As SystemTabPage
-    Public m_OptionsTab As OptionsTabPage
     Private m_RQueThread As System.Threading.Thread
     Private m_RQueRun As Boolean = True
     Dim MyOptions As MySettings
@@ -115,8 +113,9 @@ Public Class Form1
                         m_Remote.DBObj.ModUser(MyOptions.g_Username, p36)
                         ' Reloading with the new password confirms it. An index above zero counts
                         ' as success.
-                        m_Remote.DBObj.m_Index = m_Remote.DBObj.LoadDataBase(MyOptions.g_Username, l.Password)
-                        If m_Remote.DBObj.m_Index > 0 Then
+                        m_Remote.m_DBIndex = m_Remote.DBObj.LoadDataBase(MyOptions.g_Username, l.Password)
+                        If m_Remote.m_DBIndex > 0 Then
+                            MyOptions.g_Password = l.Password
                             result = Strucks.RETURN_CODE.SUCCESS
                             m_Remote.m_DataBaseOK = True
                             m_Remote.m_LastError = "Password Changed"
