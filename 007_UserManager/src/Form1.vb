@@ -18,8 +18,7 @@ Public Class Form1
         MyOptions = MyPrivate.Load(Application.ProductName & ".Config")
         ' With no config file, these defaults leave the credentials empty, so auto-connect opens
         ' the login dialog.
-        If MyOptions Is Nothing Then
-            MyOptions = New MySettings
+        If Not System.IO.File.Exists(MyOptions.FName) Then
             MyOptions.g_Username = ""
             MyOptions.g_Password = ""
             MyOptions.g_Port = 9006
@@ -98,6 +97,7 @@ Public Class Form1
             m_Remote = Nothing
         End If
         m_Remote = New AlertRemoteClass
+        m_Remote.m_Port = MyOptions.g_Port
 
         If Not m_Remote Is Nothing Then
             result = m_Remote.Connect(MyOptions.g_Address, MyOptions.g_Username, MyOptions.g_Password)
