@@ -2,11 +2,10 @@ Imports System.IO
 Imports System.Reflection
 Imports System.Runtime.Serialization.Formatters.Binary
 Imports EVRELIO.ClientIntf
-Imports EVRELIO.DataBase
 Imports EVRELIO.Strucks.Strucks
 Imports Xunit
 
-' The user manager's jobs through its Form1 and AlertRemoteClass, against an in-process dispatcher.
+' The user manager's jobs through its Form1 and AlertRemoteClass, against the in-process server.
 Public Class UserManagerTests
     Implements IDisposable
 
@@ -19,23 +18,15 @@ Public Class UserManagerTests
         m_Server.Dispose()
     End Sub
 
-    Private Sub AddUser(name As String, password As String, Optional changePassword As Boolean = False)
-        Dim u As New USER_INFO With {.LogonName = name, .FirstName = name, .LastName = name, .Description = "",
-            .Email_Address = "", .Text_Address = "", .AlternativeUser = "", .ChangePassword = changePassword}
-        Dim b() As Byte = Text.Encoding.UTF8.GetBytes(password)
-        Array.Copy(b, u.Password, b.Length)
-        m_Server.DB.AddUser(u)
-    End Sub
-
-    ''' <summary>Saves the settings file Form1 reads at start, as a former session would have left it.</summary>
+    ''' <summary>Saves the settings file Form1 reads at start, as an earlier session leaves it.</summary>
     Private Sub SaveSettings(user As String, password As String, autoConnect As Boolean)
         Dim s As New UserManager.MySettings With {.g_Username = user, .g_Password = password, .g_SavePassword = True,
             .g_Address = "127.0.0.1", .g_Port = CStr(m_Server.RemotePort), .g_AutoConnect = autoConnect}
         s.save(m_Config)
     End Sub
 
-    Private Shared Function ReadSettings(name As String) As UserManager.MySettings
-        Using f As New FileStream(name, FileMode.Open)
+    Private Function ReadSettings() As UserManager.MySettings
+        Using f As New FileStream(m_Config, FileMode.Open)
             Return CType(New BinaryFormatter().Deserialize(f), UserManager.MySettings)
         End Using
     End Function
@@ -44,11 +35,11 @@ Public Class UserManagerTests
         Return CType(GetType(UserManager.Form1).GetField("m_Remote", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), AlertRemoteClass)
     End Function
 
-    Private Shared Function StatusText(f As Form) As String
-        Return f.Controls.OfType(Of StatusBar)().First().Text
+    Private Shared Function ConnectMenuText(f As Form) As String
+        Return f.Menu.MenuItems(0).MenuItems(0).Text
     End Function
 
-    ''' <summary>Answers the next modal dialog of type T that opens, on the dialog's own message loop.</summary>
+    ''' <summary>Answers the next dialog of type T that opens, from within its modal loop.</summary>
     Private Shared Sub Answer(Of T As Form)(answer As Action(Of T))
         Dim tm As New Timer With {.Interval = 50}
         AddHandler tm.Tick, Sub()
@@ -62,62 +53,50 @@ Public Class UserManagerTests
 
     <Fact>
     Public Sub SavedUserConnectsAtStartAndDisconnectFreesTheSlot()
-        AddUser("ANN", "secret")
-        SaveSettings("ANN", "secret", True)
+        SaveSettings(m_Server.UserName, m_Server.Password, True)
         Using f As New UserManager.Form1()
             f.Show()
             Assert.NotNull(f.m_UserTab)
+            Assert.Equal("Disconnect", ConnectMenuText(f))
             Dim slot As Integer = Remote(f).m_DBIndex
-            Assert.True(slot > 0)
-            Assert.Equal(slot, Remote(f).DBObj.MyIndex)
-            Assert.Equal("Disconnect", f.Menu.MenuItems(0).MenuItems(0).Text)
+            Assert.True(m_Server.Remote.WantAck(slot))
             f.Disconnect()
             Assert.Null(f.m_UserTab)
-            Assert.Null(AlertDBRemote.g_Remotes(slot))
-            Assert.Equal("Connect", f.Menu.MenuItems(0).MenuItems(0).Text)
+            Assert.Equal("Connect", ConnectMenuText(f))
+            Assert.Equal(slot, CInt(m_Server.Remote.LoadDataBase(m_Server.UserName, m_Server.Password)))
         End Using
     End Sub
 
     <Fact>
     Public Sub WrongPasswordShowsTheReasonAndStaysDisconnected()
-        AddUser("ANN", "secret")
-        SaveSettings("ANN", "guess", True)
+        SaveSettings(m_Server.UserName, "guess", True)
         Using f As New UserManager.Form1()
             f.Show()
             Assert.Null(f.m_UserTab)
-            Assert.Equal("Wrong password", StatusText(f))
-            Assert.Equal("Connect", f.Menu.MenuItems(0).MenuItems(0).Text)
+            Assert.Equal("Wrong password", f.Controls.OfType(Of StatusBar)().First().Text)
+            Assert.Equal("Connect", ConnectMenuText(f))
         End Using
     End Sub
 
     <Fact>
     Public Sub ForcedPasswordChangeStoresTheNewPasswordAndGoesOnWithTheNewLogin()
-        AddUser("EVE", "EVE", True)
+        Dim eve As USER_INFO = TestServer.NewUser("EVE", "EVE")
+        eve.ChangePassword = True
+        m_Server.Remote.AddUser(eve)
         SaveSettings("EVE", "EVE", True)
         Answer(Of UserManager.ChangePasswordDlg)(Sub(dlg)
                                                        dlg.Controls.OfType(Of TextBox)().First().Text = "apple"
                                                        dlg.DialogResult = DialogResult.OK
                                                    End Sub)
         Dim f As New UserManager.Form1()
-        IO.File.AppendAllText("/tmp/umdraft/dbg4.txt", "0" & vbLf)
         f.Show()
-        IO.File.AppendAllText("/tmp/umdraft/dbg4.txt", "1" & vbLf)
         Assert.NotNull(f.m_UserTab)
-        IO.File.AppendAllText("/tmp/umdraft/dbg4.txt", "2" & vbLf)
         Dim slot As Integer = Remote(f).m_DBIndex
-        IO.File.AppendAllText("/tmp/umdraft/dbg4.txt", "3" & vbLf)
-        Assert.True(slot > 0)
-        IO.File.AppendAllText("/tmp/umdraft/dbg4.txt", "4" & vbLf)
-        Assert.NotNull(AlertDBRemote.g_Remotes(slot))
-        IO.File.AppendAllText("/tmp/umdraft/dbg4.txt", "5" & vbLf)
-        Assert.Equal(slot, Remote(f).DBObj.MyIndex)
-        IO.File.AppendAllText("/tmp/umdraft/dbg4.txt", "6" & vbLf)
-        Assert.False(m_Server.DB.GetUser("EVE").ChangePassword)
-        IO.File.AppendAllText("/tmp/umdraft/dbg4.txt", "7" & vbLf)
+        Assert.True(m_Server.Remote.WantAck(slot))
+        Assert.Equal(slot, CInt(Remote(f).DBObj.MyIndex))
+        Assert.False(m_Server.Remote.GetUser("EVE").ChangePassword)
         f.Close()
-        IO.File.AppendAllText("/tmp/umdraft/dbg4.txt", "8" & vbLf)
-        Assert.Equal("apple", ReadSettings(m_Config).g_Password)
-        IO.File.AppendAllText("/tmp/umdraft/dbg4.txt", "9" & vbLf)
+        Assert.Equal("apple", ReadSettings().g_Password)
     End Sub
 
     <Fact>
@@ -135,15 +114,14 @@ Public Class UserManagerTests
 
     <Fact>
     Public Sub ExitSavesTheWindowAndTheSettings()
-        SaveSettings("ANN", "secret", False)
+        SaveSettings(m_Server.UserName, m_Server.Password, False)
         Dim f As New UserManager.Form1()
         f.Show()
         f.SetDesktopBounds(40, 50, 600, 420)
         Dim bounds As Rectangle = f.DesktopBounds
         f.Close()
-        Dim saved As UserManager.MySettings = ReadSettings(m_Config)
-        Assert.Equal(bounds, saved.DesktopLoc)
-        Assert.Equal("ANN", saved.g_Username)
+        Assert.Equal(bounds, ReadSettings().DesktopLoc)
+        Assert.Equal(m_Server.UserName, ReadSettings().g_Username)
         Using g As New UserManager.Form1()
             g.Show()
             Assert.Equal(bounds, g.DesktopBounds)
