@@ -2,7 +2,6 @@ Imports System.IO
 Imports System.ComponentModel
 Imports System.Threading
 Imports SCMAnagerClass
-Imports OfficeAlerter
 
 ''' <summary>
 ''' Main window. It polls the service through the service manager, manages the live connection to
@@ -16,10 +15,12 @@ Public Class Form1
     ''' </summary>
     Private scMan As SCMAnagerClass.SCClass
     ''' <summary>
-    ''' Checked only while this is Nothing, so the missing database engine warning is written on the
+    ''' Checked only while this is Nothing, so the missing database engine is looked up on the
     ''' first update only.
     ''' </summary>
     Private scSQLExpress As SCMAnagerClass.SCClass
+    ''' <summary>The missing database engine warning, kept at the top of the rewritten log.</summary>
+    Private m_SQLWarning As String = ""
 
     Private WithEvents m_Remote As EVRELIO.ClientIntf.AlertRemoteClass
 
@@ -66,7 +67,7 @@ Public Class Form1
             scSQLExpress = New SCClass("SQL Server (SQLEXPRESS)")
             If Not (scSQLExpress Is Nothing) Then
                 If Not scSQLExpress.IsInstalled Then
-                    Me.LogText.Text = "SQL Express is not installed. Install SQL Express " + vbNewLine + _
+                    m_SQLWarning = "SQL Express is not installed. Install SQL Express " + vbNewLine + _
                     " before Starting the DalsaRel" + vbNewLine
                 End If
             End If
@@ -95,7 +96,7 @@ Public Class Form1
             ' service are appended and must not be wiped on each tick.
             If (m_Remote Is Nothing) Then
                 Me.LogText.Clear()
-                Me.LogText.Text = "Service is Stopped. Use the Start Button" + vbNewLine
+                Me.LogText.Text = m_SQLWarning + "Service is Stopped. Use the Start Button" + vbNewLine
             End If
             Me.BtnRemote.Hide()
             Me.btnState.Show()
@@ -103,7 +104,7 @@ Public Class Form1
         Else
             Me.BtnInstall.Text = "Install"
             Me.LogText.Clear()
-            Me.LogText.Text = "Use the Install Button to Install the Alert Service " + vbNewLine
+            Me.LogText.Text = m_SQLWarning + "Use the Install Button to Install the Alert Service " + vbNewLine
             Me.StatusBar1.Text = "Service Not installed"
             Me.BtnRemote.Show()
             Me.btnState.Hide()
@@ -328,7 +329,8 @@ Public Class Form1
             Dim alr As EVRELIO.Strucks.Strucks.ALERT_MSG
             alr = CType(obj, EVRELIO.Strucks.Strucks.ALERT_MSG)
 
-            ' Only USER and SYSTEM messages are handled. Other types are dropped.
+            ' USER messages go to the manager tab; the dispatcher's log lines (DATA) and traced
+            ' messages, which keep their own types, go through the Msg_Var cases below.
             Select Case alr.Msg_Type
                 ' m_UserTab is created together with m_DebugList, so it exists whenever this point
                 ' is reached.
@@ -336,7 +338,7 @@ Public Class Form1
                     '  This section does the code to handle Clients requesting further
                     ' info about client
                     Me.m_UserTab.UpdateSessionInfo(alr)
-                Case (EVRELIO.Strucks.Strucks.HDR_TP.SYSTEM)
+                Case Else
                     Select Case alr.Msg_Var
                         Case EVRELIO.Strucks.Strucks.HDR_VAR.ALERT
                             ' If this is a Popup type message then display the popup message
