@@ -103,8 +103,11 @@ Public Class Form1
 
         Else
             Me.BtnInstall.Text = "Install"
-            Me.LogText.Clear()
-            Me.LogText.Text = m_SQLWarning + "Use the Install Button to Install the Alert Service " + vbNewLine
+            ' As above: a standalone server's log lines are appended while connected.
+            If (m_Remote Is Nothing) Then
+                Me.LogText.Clear()
+                Me.LogText.Text = m_SQLWarning + "Use the Install Button to Install the Alert Service " + vbNewLine
+            End If
             Me.StatusBar1.Text = "Service Not installed"
             Me.BtnRemote.Show()
             Me.btnState.Hide()
@@ -403,6 +406,10 @@ Public Class Form1
         ' If the Service is not being monitored Connect to the Service Monitor
         If (Me.m_Remote Is Nothing) Then
             Me.m_Remote = New EVRELIO.ClientIntf.AlertRemoteClass
+            ' The service listens on the RemotePort of its configuration, beside its program.
+            Dim config As New EVRELIO.Strucks.MySettings
+            config.load(Directory.GetCurrentDirectory + "\DalsaRel.Config")
+            Me.m_Remote.m_Port = config.RemotePort
 
             Me.LogText.AppendText(vbNewLine & "Connecting to Service" & vbNewLine)
             ' Connect to the service only

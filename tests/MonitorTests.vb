@@ -1,0 +1,247 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Reflection
+Imports EVRELIO.Strucks
+Imports EVRELIO.Strucks.Strucks
+Imports Xunit
+
+' The service monitor's jobs through its Form1, with the SCManager stand-in (its list of services
+' in the test folder) and an in-process dispatcher.
+Public Class MonitorTests
+    Implements IDisposable
+
+    Private ReadOnly m_Bin As String = AppDomain.CurrentDomain.BaseDirectory
+    Private ReadOnly m_OldDir As String = Directory.GetCurrentDirectory()
+    Private m_Form As OfficeServiceMonitor.Form1
+    Private m_Server As EVRELIO.AlertServerClass.DispatchThreadClass
+    Private m_RemotePort As Integer
+
+    Public Sub New()
+        File.Delete(Path.Combine(m_Bin, "SCManager.services"))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If m_Form IsNot Nothing Then
+            m_Form.DisconnectFromService()
+            m_Form.Dispose()
+        End If
+        Dim svc As New SCMAnagerClass.SCClass("DalsaRel")
+        svc.Stop()
+        svc.Uninstall()
+        If m_Server IsNot Nothing Then m_Server.StopIt()
+        Directory.SetCurrentDirectory(m_OldDir)
+    End Sub
+
+    ''' <summary>A dispatcher on free ports with a fresh database, its configuration DalsaRel.Config.XML
+    ''' in a new folder, which becomes the current folder (the monitor reads the port there).</summary>
+    Private Sub StartServer()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "mon" & Guid.NewGuid().ToString("N"))
+        Dim name As String = Path.Combine(folder, "DalsaRel.Config")
+        MakeDatabase(folder, DBFILETYPE.MSACCESS)
+        Dim s As New MySettings()
+        s.load(name)
+        s.ListenPort = FreePort()
+        s.RemotePort = FreePort()
+        s.save(name)
+        m_RemotePort = s.RemotePort
+        m_Server = New EVRELIO.AlertServerClass.DispatchThreadClass(name)
+        MyOptions.MyCurrentDirectory = folder
+        Directory.SetCurrentDirectory(folder)
+    End Sub
+
+    Private Shared Function FreePort() As Integer
+        Dim l As New TcpListener(IPAddress.Loopback, 0)
+        l.Start()
+        FreePort = CType(l.LocalEndpoint, IPEndPoint).Port
+        l.Stop()
+    End Function
+
+    Private Function ShowForm() As OfficeServiceMonitor.Form1
+        m_Form = New OfficeServiceMonitor.Form1()
+        m_Form.Show()
+        Application.DoEvents()
+        Return m_Form
+    End Function
+
+    Private Function Ctl(Of T As Control)(name As String) As T
+        Return CType(m_Form.Controls.Find(name, True)(0), T)
+    End Function
+
+    Private Function Tabs() As String()
+        Return Ctl(Of TabControl)("TabControl1").TabPages.Cast(Of TabPage)().Select(Function(p) p.Text).ToArray()
+    End Function
+
+    ''' <summary>What Timer1 does every 5 seconds.</summary>
+    Private Sub UpdateStatus()
+        GetType(OfficeServiceMonitor.Form1).GetMethod("UpdateServiceStatus", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(m_Form, Nothing)
+    End Sub
+
+    Private Shared Sub PumpUntil(done As Func(Of Boolean))
+        Dim until As Date = Now.AddSeconds(15)
+        Do Until done() OrElse Now > until
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+    End Sub
+
+    ''' <summary>Answers the next modal window of type T (a dialog or a message box) on its own loop.</summary>
+    Private Shared Sub Answer(Of T As Form)(answer As Action(Of T))
+        Dim tm As New Timer With {.Interval = 50}
+        AddHandler tm.Tick, Sub()
+                                Dim dlg As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Modal)
+                                If dlg Is Nothing Then Return
+                                tm.Dispose()
+                                answer(dlg)
+                            End Sub
+        tm.Start()
+    End Sub
+
+    Private Shared Sub AnswerYes()
+        Answer(Of Form)(Sub(box) box.Controls.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Yes").PerformClick())
+    End Sub
+
+    Private Sub Install()
+        Directory.SetCurrentDirectory(m_Bin)
+        Ctl(Of Button)("BtnInstall").PerformClick()
+        UpdateStatus()
+    End Sub
+
+    <Fact>
+    Public Sub NotInstalledOffersInstallAndStandaloneServerAndWarnsOfSqlExpress()
+        ShowForm()
+        Assert.Equal("Install", Ctl(Of Button)("BtnInstall").Text)
+        Assert.True(Ctl(Of Button)("BtnRemote").Visible)
+        Assert.False(Ctl(Of Button)("btnState").Visible)
+        Assert.Equal("Service Not installed", Ctl(Of StatusBar)("StatusBar1").Text)
+        Assert.StartsWith("SQL Express is not installed.", Ctl(Of TextBox)("LogText").Text)
+        Assert.Equal({"Status"}, Tabs())
+    End Sub
+
+    <Fact>
+    Public Sub InstallAddsServiceInfoAndUninstallRemovesIt()
+        ShowForm()
+        Install()
+        Assert.Equal({"Status", "Service Info"}, Tabs())
+        Assert.EndsWith("DalsaRel.exe", Ctl(Of Label)("g_FileName").Text)
+        Assert.Equal("Uninstall", Ctl(Of Button)("BtnInstall").Text)
+        Assert.True(Ctl(Of Button)("btnState").Visible)
+        Assert.False(Ctl(Of Button)("BtnRemote").Visible)
+        Assert.Equal("Service Status: SERVICE_STOPPED", Ctl(Of StatusBar)("StatusBar1").Text)
+
+        Ctl(Of Button)("BtnInstall").PerformClick()
+        UpdateStatus()
+        Assert.Equal({"Status"}, Tabs())
+        Assert.Equal("Install", Ctl(Of Button)("BtnInstall").Text)
+        Assert.False(New SCMAnagerClass.SCClass("DalsaRel").IsInstalled)
+    End Sub
+
+    <Fact>
+    Public Sub StartAndStopTheService()
+        ShowForm()
+        Install()
+        AnswerYes()
+        Ctl(Of Button)("btnState").PerformClick()
+        Assert.Equal("Stop", Ctl(Of Button)("btnState").Text)
+        Assert.False(Ctl(Of Button)("BtnInstall").Enabled)
+        Assert.Equal("Service Status: SERVICE_RUNNING", Ctl(Of StatusBar)("StatusBar1").Text)
+
+        AnswerYes()
+        Ctl(Of Button)("btnState").PerformClick()
+        Assert.Equal("Start", Ctl(Of Button)("btnState").Text)
+        Assert.True(Ctl(Of Button)("BtnInstall").Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub ConnectsToStandaloneServerAndDisconnects()
+        StartServer()
+        ShowForm()
+        Ctl(Of Button)("BtnRemote").PerformClick()
+        Assert.Equal({"Status", "Manager", "Trace Log"}, Tabs())
+        Assert.True(Ctl(Of Button)("BtnTrace").Visible)
+        Dim remote = CType(GetType(OfficeServiceMonitor.Form1).GetProperty("m_Remote", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(m_Form), EVRELIO.ClientIntf.AlertRemoteClass)
+        Dim slot As Integer = remote.m_DBIndex
+        Assert.NotNull(EVRELIO.DataBase.AlertDBRemote.g_Remotes(slot))
+
+        m_Form.DisconnectFromService()
+        Assert.Equal({"Status"}, Tabs())
+        Assert.False(Ctl(Of Button)("BtnTrace").Visible)
+        Assert.Null(EVRELIO.DataBase.AlertDBRemote.g_Remotes(slot))
+    End Sub
+
+    <Fact>
+    Public Sub TracingShowsLogLinesInTheStatusLogAndTracedMessagesInTheTraceLog()
+        StartServer()
+        ShowForm()
+        Ctl(Of Button)("BtnRemote").PerformClick()
+        Dim trace As ListView = Ctl(Of TabControl)("TabControl1").TabPages(2).Controls(0).Controls.OfType(Of ListView)().First()
+        Dim log As TextBox = Ctl(Of TextBox)("LogText")
+        Ctl(Of Button)("BtnTrace").PerformClick()
+        Assert.Equal("Tracing", Ctl(Of Button)("BtnTrace").Text)
+        ' The dispatcher logs the change, and the command is routed on while tracing is on.
+        PumpUntil(Function() log.Text.Contains("Tracing ") AndAlso trace.Items.Count > 0)
+        Assert.Contains("Tracing ", log.Text)
+        Assert.Equal(HDR_VAR.ON_VAR, CType([Enum].Parse(GetType(HDR_VAR), trace.Items(0).SubItems(3).Text), HDR_VAR))
+
+        Ctl(Of Button)("BtnTrace").PerformClick()
+        Assert.Equal("Trace", Ctl(Of Button)("BtnTrace").Text)
+        PumpUntil(Function() log.Text.Contains("Tracing " & HDR_VAR.OFF_VAR.ToString()))
+        Assert.Contains("Tracing " & HDR_VAR.OFF_VAR.ToString(), log.Text)
+    End Sub
+
+    <Fact>
+    Public Sub OptionsOpenOnTheConnectionOrElseOnTheInstalledServicesConfigurationFile()
+        StartServer()
+        ShowForm()
+        Ctl(Of Button)("BtnRemote").PerformClick()
+        Dim options As SYSTEM_OPTIONS = Nothing
+        Answer(Of EVRELIO.ClientIntf.Dlg_AlertOptions)(Sub(dlg)
+                                                          options = dlg.m_Options
+                                                          dlg.Close()
+                                                      End Sub)
+        Ctl(Of Button)("BtnOption").PerformClick()
+        Assert.Equal(m_RemotePort, options.RemotePort)
+        m_Form.DisconnectFromService()
+
+        ' Installed from the server's folder, whose name has no dot, as the file name split needs.
+        File.Copy(Path.Combine(m_Bin, "DalsaRel.exe"), "DalsaRel.exe")
+        Ctl(Of Button)("BtnInstall").PerformClick()
+        UpdateStatus()
+        Dim config As New MySettings()
+        config.load("DalsaRel.Config")
+        config.ListenPort = 4321
+        config.save("DalsaRel.Config")
+        Answer(Of EVRELIO.ClientIntf.Dlg_AlertOptions)(Sub(dlg)
+                                                          options = dlg.m_Options
+                                                          dlg.Close()
+                                                      End Sub)
+        Ctl(Of Button)("BtnOption").PerformClick()
+        Assert.Equal(4321, options.ListenPort)
+    End Sub
+
+    <Fact>
+    Public Sub RunningServiceIsConnectedAndClosingHidesToTheTrayUntilTheMenuBringsItBack()
+        StartServer()
+        Dim svc As New SCMAnagerClass.SCClass("DalsaRel")
+        svc.FilePath = """" & Path.Combine(m_Bin, "DalsaRel.exe") & """"
+        svc.Install()
+        svc.Retrieve()
+        svc.Start()
+        ShowForm()
+        Assert.Equal({"Status", "Service Info", "Manager", "Trace Log"}, Tabs())
+        Assert.Equal("Stop", Ctl(Of Button)("btnState").Text)
+
+        m_Form.Close()
+        Application.DoEvents()
+        Assert.False(m_Form.Visible)
+        Dim sysIcon = CType(GetType(OfficeServiceMonitor.Form1).GetProperty("SysIcon", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(m_Form), NotifyIcon)
+        Assert.True(sysIcon.Visible)
+        sysIcon.ContextMenu.MenuItems(0).PerformClick()
+        Assert.True(m_Form.Visible)
+
+        svc.Stop()
+        UpdateStatus()
+        Assert.Equal({"Status", "Service Info"}, Tabs())
+        Assert.Equal("Start", Ctl(Of Button)("btnState").Text)
+    End Sub
+End Class
