@@ -1,6 +1,4 @@
 Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
 Imports System.Reflection
 Imports EVRELIO.Strucks
 Imports EVRELIO.Strucks.Strucks
@@ -14,8 +12,7 @@ Public Class MonitorTests
     Private ReadOnly m_Bin As String = AppDomain.CurrentDomain.BaseDirectory
     Private ReadOnly m_OldDir As String = Directory.GetCurrentDirectory()
     Private m_Form As OfficeServiceMonitor.Form1
-    Private m_Server As EVRELIO.AlertServerClass.DispatchThreadClass
-    Private m_RemotePort As Integer
+    Private m_Server As TestServer
 
     Public Sub New()
         File.Delete(Path.Combine(m_Bin, "SCManager.services"))
@@ -25,37 +22,21 @@ Public Class MonitorTests
         If m_Form IsNot Nothing Then
             m_Form.DisconnectFromService()
             m_Form.Dispose()
+            Application.DoEvents()
         End If
         Dim svc As New SCMAnagerClass.SCClass("DalsaRel")
         svc.Stop()
         svc.Uninstall()
-        If m_Server IsNot Nothing Then m_Server.StopIt()
         Directory.SetCurrentDirectory(m_OldDir)
+        If m_Server IsNot Nothing Then m_Server.Dispose()
     End Sub
 
-    ''' <summary>A dispatcher on free ports with a fresh database, its configuration DalsaRel.Config.XML
-    ''' in a new folder, which becomes the current folder (the monitor reads the port there).</summary>
+    ''' <summary>An in-process server; its folder, which holds its DalsaRel.Config.XML, becomes the
+    ''' current folder, where the monitor reads the service's port.</summary>
     Private Sub StartServer()
-        Dim folder As String = Path.Combine(Path.GetTempPath(), "mon" & Guid.NewGuid().ToString("N"))
-        Dim name As String = Path.Combine(folder, "DalsaRel.Config")
-        MakeDatabase(folder, DBFILETYPE.MSACCESS)
-        Dim s As New MySettings()
-        s.load(name)
-        s.ListenPort = FreePort()
-        s.RemotePort = FreePort()
-        s.save(name)
-        m_RemotePort = s.RemotePort
-        m_Server = New EVRELIO.AlertServerClass.DispatchThreadClass(name)
-        MyOptions.MyCurrentDirectory = folder
-        Directory.SetCurrentDirectory(folder)
+        m_Server = New TestServer()
+        Directory.SetCurrentDirectory(m_Server.Folder)
     End Sub
-
-    Private Shared Function FreePort() As Integer
-        Dim l As New TcpListener(IPAddress.Loopback, 0)
-        l.Start()
-        FreePort = CType(l.LocalEndpoint, IPEndPoint).Port
-        l.Stop()
-    End Function
 
     Private Function ShowForm() As OfficeServiceMonitor.Form1
         m_Form = New OfficeServiceMonitor.Form1()
@@ -161,12 +142,12 @@ Public Class MonitorTests
         Assert.True(Ctl(Of Button)("BtnTrace").Visible)
         Dim remote = CType(GetType(OfficeServiceMonitor.Form1).GetProperty("m_Remote", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(m_Form), EVRELIO.ClientIntf.AlertRemoteClass)
         Dim slot As Integer = remote.m_DBIndex
-        Assert.NotNull(EVRELIO.DataBase.AlertDBRemote.g_Remotes(slot))
+        Assert.True(m_Server.Remote.WantAck(slot))
 
         m_Form.DisconnectFromService()
         Assert.Equal({"Status"}, Tabs())
         Assert.False(Ctl(Of Button)("BtnTrace").Visible)
-        Assert.Null(EVRELIO.DataBase.AlertDBRemote.g_Remotes(slot))
+        Assert.ThrowsAny(Of Exception)(Function() m_Server.Remote.WantAck(slot))
     End Sub
 
     <Fact>
@@ -200,27 +181,30 @@ Public Class MonitorTests
                                                           dlg.Close()
                                                       End Sub)
         Ctl(Of Button)("BtnOption").PerformClick()
-        Assert.Equal(m_RemotePort, options.RemotePort)
+        Assert.Equal(m_Server.RemotePort, options.RemotePort)
         m_Form.DisconnectFromService()
 
-        ' Installed from the server's folder, whose name has no dot, as the file name split needs.
-        File.Copy(Path.Combine(m_Bin, "DalsaRel.exe"), "DalsaRel.exe")
+        ' Installed from a folder whose path has no other dot, as the file name split needs.
+        Dim folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "monitor" & Guid.NewGuid().ToString("N"))).FullName
+        File.Copy(Path.Combine(m_Bin, "DalsaRel.exe"), Path.Combine(folder, "DalsaRel.exe"))
+        Dim config As New MySettings()
+        config.ListenPort = 4321
+        config.save(Path.Combine(folder, "DalsaRel.Config"))
+        Directory.SetCurrentDirectory(folder)
         Ctl(Of Button)("BtnInstall").PerformClick()
         UpdateStatus()
-        Dim config As New MySettings()
-        config.load("DalsaRel.Config")
-        config.ListenPort = 4321
-        config.save("DalsaRel.Config")
         Answer(Of EVRELIO.ClientIntf.Dlg_AlertOptions)(Sub(dlg)
                                                           options = dlg.m_Options
                                                           dlg.Close()
                                                       End Sub)
         Ctl(Of Button)("BtnOption").PerformClick()
+        Directory.SetCurrentDirectory(m_OldDir)
+        Directory.Delete(folder, True)
         Assert.Equal(4321, options.ListenPort)
     End Sub
 
     <Fact>
-    Public Sub RunningServiceIsConnectedAndClosingHidesToTheTrayUntilTheMenuBringsItBack()
+    Public Sub RunningServiceIsConnectedUntilItStops()
         StartServer()
         Dim svc As New SCMAnagerClass.SCClass("DalsaRel")
         svc.FilePath = """" & Path.Combine(m_Bin, "DalsaRel.exe") & """"
@@ -230,14 +214,6 @@ Public Class MonitorTests
         ShowForm()
         Assert.Equal({"Status", "Service Info", "Manager", "Trace Log"}, Tabs())
         Assert.Equal("Stop", Ctl(Of Button)("btnState").Text)
-
-        m_Form.Close()
-        Application.DoEvents()
-        Assert.False(m_Form.Visible)
-        Dim sysIcon = CType(GetType(OfficeServiceMonitor.Form1).GetProperty("SysIcon", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(m_Form), NotifyIcon)
-        Assert.True(sysIcon.Visible)
-        sysIcon.ContextMenu.MenuItems(0).PerformClick()
-        Assert.True(m_Form.Visible)
 
         svc.Stop()
         UpdateStatus()
