@@ -25,8 +25,6 @@ Public Class MessengerTests
     Private WithEvents m_DialogTimer As New System.Windows.Forms.Timer With {.Interval = 50}
 
     Public Sub New()
-        Dbg("ctor")
-        Watchdog()
         m_Server.Remote.AddUser(TestServer.NewUser("ANN", "annpw"))
         Dim bob As USER_INFO = TestServer.NewUser("BOB", "bobpw")
         bob.Groups(1) = 1
@@ -43,34 +41,30 @@ Public Class MessengerTests
             sqlite.WaitForExit()
         End Using
         Directory.SetCurrentDirectory(m_Folder)
-        Dbg("ctor done")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         m_DialogTimer.Stop()
+        ' the links end without the forms hearing of it, as when the program ends
         For Each f As Form1 In m_Forms
-            ' the link is dropped without the form hearing of it, as when the program ends
             Dim cli As NetSocketClass = Member(Of NetSocketClass)(f, "Cli")
             GetType(NetSocketClass).GetField("SockErrorEvent", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(cli, Nothing)
             GetType(NetSocketClass).GetField("SockRcvMsgEvent", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(cli, Nothing)
-            cli.DisConnect()
-            f.Dispose()
+            m_Clients.Add(cli)
         Next
+        m_Server.Dispose()
         For Each c As NetSocketClass In m_Clients
             c.DisConnect()
         Next
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-            f.Close()
+            f.Dispose()
         Next
-        m_Server.Dispose()
         Directory.SetCurrentDirectory(m_OldDir)
         Directory.Delete(m_Folder, True)
     End Sub
 
     Private Sub m_DialogTimer_Tick(sender As Object, e As EventArgs) Handles m_DialogTimer.Tick
-        Dbg("tick " & Application.OpenForms.Count)
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-            Dbg(" form " & f.GetType().Name & " " & f.Modal)
             If Not f.Modal Then Continue For
             Dim text As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
             If text Is Nothing AndAlso m_Answer Is Nothing Then
@@ -86,36 +80,7 @@ Public Class MessengerTests
     End Sub
 
     ' Pumps the window messages until the condition holds (10 s at most).
-    <Runtime.InteropServices.DllImport("libc")> Shared Function open(path As String, flags As Integer, mode As Integer) As Integer
-    End Function
-    <Runtime.InteropServices.DllImport("libc")> Shared Function dup2(a As Integer, b As Integer) As Integer
-    End Function
-    <Runtime.InteropServices.DllImport("libc")> Shared Function getpid() As Integer
-    End Function
-    <Runtime.InteropServices.DllImport("libc")> Shared Function kill(p As Integer, s As Integer) As Integer
-    End Function
-    Shared Sub RedirectOut()
-        Dim fd = open("/tmp/msgdump.txt", &H41 Or &H200, &H1B6)
-        dup2(fd, 1) : dup2(fd, 2)
-    End Sub
-    Shared s_No As Integer
-    Shared Sub Watchdog()
-        Dim fd = open("/tmp/msgdump.txt", &H41 Or &H200, &H1B6)
-        dup2(fd, 1) : dup2(fd, 2)
-        s_No += 1
-        Dim mine = s_No
-        Dim t As New Thread(Sub()
-                                Thread.Sleep(25000)
-                                If mine = s_No Then kill(getpid(), 3)
-                            End Sub)
-        t.IsBackground = True
-        t.Start()
-    End Sub
-    Shared Sub Dbg(s As String)
-        File.AppendAllText("/tmp/msgdbg.log", Now.ToString("HH:mm:ss.fff") & " " & s & vbLf)
-    End Sub
     Private Shared Function WaitFor(condition As Func(Of Boolean)) As Boolean
-        Dbg("WaitFor " & New StackTrace().GetFrame(1).GetMethod().Name)
         Dim sw As Stopwatch = Stopwatch.StartNew()
         Do Until condition()
             If sw.ElapsedMilliseconds > 10000 Then Return False
@@ -142,18 +107,15 @@ Public Class MessengerTests
         obj.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(obj, args)
     End Sub
 
-    Private Function SaveSettings(user As String, password As String, Optional autoConnect As Boolean = False) As OfficeMessengerClient.MySettings
+    Private Sub SaveSettings(user As String, password As String, Optional autoConnect As Boolean = False)
         Dim s As New OfficeMessengerClient.MySettings With {.g_Username = user, .g_Password = password, .g_Address = "localhost",
             .g_Port = CStr(m_Server.ListenPort), .g_AutoConnect = autoConnect, .g_SavePassword = True}
         s.save("OfficeMessengerClient.Config")
-        Return s
-    End Function
+    End Sub
 
     ' Starts the messenger as its Sub Main does, with the saved settings.
     Private Function StartMessenger() As Form1
-        Dbg("new form")
         Dim f As New Form1
-        Dbg("show form [" & Member(Of OfficeMessengerClient.MySettings)(f, "MyOptions").FName & "] " & Member(Of OfficeMessengerClient.MySettings)(f, "MyOptions").g_Username & "/" & Member(Of OfficeMessengerClient.MySettings)(f, "MyOptions").g_Password & " in " & Directory.GetCurrentDirectory() & " " & String.Join(",", Directory.GetFiles(".")))
         m_Forms.Add(f)
         ' the timer ticks on the thread that starts it, the test's
         m_DialogTimer.Start()
@@ -168,9 +130,7 @@ Public Class MessengerTests
     Private Function LogIn(user As String, password As String) As Form1
         SaveSettings(user, password)
         Dim f As Form1 = StartMessenger()
-        Dbg("shown")
-        Dim r = f.Connectproc(False)
-        Dbg("connectproc " & r & " boxes " & String.Join("|", m_Boxes))
+        f.Connectproc(False)
         Assert.True(Connected(f, user))
         Return f
     End Function
@@ -216,10 +176,11 @@ Public Class MessengerTests
             Assert.Equal("Disconnected", Member(Of StatusBar)(f, "StatusBar1").Text)
         Next
         m_Answer = Sub(dlg As Form)
-                       Member(Of TextBox)(dlg, "TextBox1").Text = "ann"
+                       Member(Of TextBox)(dlg, "TextBox1").Text = "Ann"
                        Member(Of TextBox)(dlg, "TextBox2").Text = "annpw"
                        Member(Of Button)(dlg, "Button1").PerformClick()
                    End Sub
+        m_Boxes.Clear()
         Assert.True(f.Connectproc(True))
         Assert.True(Connected(f, "ANN"))
         Assert.Empty(m_Boxes)
@@ -232,13 +193,17 @@ Public Class MessengerTests
         Assert.True(Connected(f, "ANN"))
         Member(Of ListView)(f, "ListCtl").Columns(1).Width = 123
         Member(Of OfficeMessengerClient.MySettings)(f, "MyOptions").g_SavePassword = False
+        Member(Of OfficeMessengerClient.MySettings)(f, "MyOptions").g_AutoConnect = False
         f.Close()
         Assert.True(WaitFor(Function() f.IsDisposed))
+        ' takes the quit message that Application.Exit posted, so later dialogs run
+        Application.DoEvents()
 
         Dim again As Form1 = StartMessenger()
         Dim loaded As OfficeMessengerClient.MySettings = Member(Of OfficeMessengerClient.MySettings)(again, "MyOptions")
         Assert.Equal("ANN", loaded.g_Username)
         Assert.Equal("", loaded.g_Password)
+        Assert.False(loaded.g_AutoConnect)
         Assert.Equal(123, Member(Of ListView)(again, "ListCtl").Columns(1).Width)
     End Sub
 
@@ -330,9 +295,6 @@ Public Class MessengerTests
             Dim msg As New ALERT_MSG With {.FromName = If(i = 1, "CARL", "BOB"), .Src_ID = HDR_ID.USER, .DataObj = "text " & i, .Str2 = "subject " & i, .iTime = Now.ToString}
             db.AddMsg(New ALERT_MSG_DB With {.Obj = msg, .Status = "READ", .MIndex = i, .FromName = msg.FromName, .MDate = Now, .FromID = msg.Src_ID})
         Next
-        Dbg("added; boxes=" & String.Join("|", m_Boxes))
-        Dim all = db.GetAllMessages()
-        Dbg("read " & If(all Is Nothing, "nothing", all.Length.ToString()))
         Dim f As Form1 = LogIn("ANN", "annpw")
         Assert.Equal(3, Rows(f).Count)
 
