@@ -13,6 +13,9 @@ Public Class MonitorTests
     Private ReadOnly m_OldDir As String = Directory.GetCurrentDirectory()
     Private m_Form As OfficeServiceMonitor.Form1
     Private m_Server As TestServer
+    ''' <summary>Mono leaves the window it re-creates when ShowInTaskbar changes, and its messages
+    ''' would reach a disposed form, so a form that went to the tray is kept, hidden and idle.</summary>
+    Private Shared s_TrayForm As Form
 
     Public Sub New()
         File.Delete(Path.Combine(m_Bin, "SCManager.services"))
@@ -22,7 +25,6 @@ Public Class MonitorTests
         If m_Form IsNot Nothing Then
             m_Form.DisconnectFromService()
             m_Form.Dispose()
-            Application.DoEvents()
         End If
         Dim svc As New SCMAnagerClass.SCClass("DalsaRel")
         svc.Stop()
@@ -204,7 +206,7 @@ Public Class MonitorTests
     End Sub
 
     <Fact>
-    Public Sub RunningServiceIsConnectedUntilItStops()
+    Public Sub RunningServiceIsConnectedAndClosingHidesToTheTrayUntilTheMenuBringsItBack()
         StartServer()
         Dim svc As New SCMAnagerClass.SCClass("DalsaRel")
         svc.FilePath = """" & Path.Combine(m_Bin, "DalsaRel.exe") & """"
@@ -215,9 +217,21 @@ Public Class MonitorTests
         Assert.Equal({"Status", "Service Info", "Manager", "Trace Log"}, Tabs())
         Assert.Equal("Stop", Ctl(Of Button)("btnState").Text)
 
+        m_Form.Close()
+        Application.DoEvents()
+        Assert.False(m_Form.Visible)
+        Dim sysIcon = CType(GetType(OfficeServiceMonitor.Form1).GetProperty("SysIcon", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(m_Form), NotifyIcon)
+        Assert.True(sysIcon.Visible)
+        sysIcon.ContextMenu.MenuItems(0).PerformClick()
+        Assert.True(m_Form.Visible)
+
         svc.Stop()
         UpdateStatus()
         Assert.Equal({"Status", "Service Info"}, Tabs())
         Assert.Equal("Start", Ctl(Of Button)("btnState").Text)
+        m_Form.Hide()
+        CType(GetType(OfficeServiceMonitor.Form1).GetProperty("Timer1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(m_Form), Timer).Enabled = False
+        s_TrayForm = m_Form
+        m_Form = Nothing
     End Sub
 End Class
