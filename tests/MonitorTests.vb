@@ -13,9 +13,6 @@ Public Class MonitorTests
     Private ReadOnly m_OldDir As String = Directory.GetCurrentDirectory()
     Private m_Form As OfficeServiceMonitor.Form1
     Private m_Server As TestServer
-    ''' <summary>Mono leaves the window it re-creates when ShowInTaskbar changes, and its messages
-    ''' would reach a disposed form, so a form that went to the tray is kept, hidden and idle.</summary>
-    Private Shared s_TrayForm As Form
 
     Public Sub New()
         File.Delete(Path.Combine(m_Bin, "SCManager.services"))
@@ -229,9 +226,5 @@ Public Class MonitorTests
         UpdateStatus()
         Assert.Equal({"Status", "Service Info"}, Tabs())
         Assert.Equal("Start", Ctl(Of Button)("btnState").Text)
-        m_Form.Hide()
-        CType(GetType(OfficeServiceMonitor.Form1).GetProperty("Timer1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(m_Form), Timer).Enabled = False
-        s_TrayForm = m_Form
-        m_Form = Nothing
     End Sub
 End Class

@@ -306,8 +306,8 @@ Public Class Form1
             Select Case scMan.Status
                 Case SCMAnagerClass.ServiceStatus.SERVICE_RUNNING
                     ' Only the tray icon remains. Double click or the first menu item brings the
-                    ' form back.
-                    Me.ShowInTaskbar = False
+                    ' form back. A hidden form has no taskbar button, and changing ShowInTaskbar
+                    ' re-creates the window, which Mono leaves on the screen.
                     Me.Hide()
                     Me.SysIcon.Visible = True
                     Me.SysIcon.Text = "Alert Service Monitor"
