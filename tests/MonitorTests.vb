@@ -22,7 +22,6 @@ Public Class MonitorTests
         If m_Form IsNot Nothing Then
             m_Form.DisconnectFromService()
             m_Form.Dispose()
-            Application.DoEvents()
         End If
         Dim svc As New SCMAnagerClass.SCClass("DalsaRel")
         svc.Stop()
@@ -204,7 +203,7 @@ Public Class MonitorTests
     End Sub
 
     <Fact>
-    Public Sub RunningServiceIsConnectedUntilItStops()
+    Public Sub RunningServiceIsConnectedAndClosingHidesToTheTrayUntilTheMenuBringsItBack()
         StartServer()
         Dim svc As New SCMAnagerClass.SCClass("DalsaRel")
         svc.FilePath = """" & Path.Combine(m_Bin, "DalsaRel.exe") & """"
@@ -214,6 +213,14 @@ Public Class MonitorTests
         ShowForm()
         Assert.Equal({"Status", "Service Info", "Manager", "Trace Log"}, Tabs())
         Assert.Equal("Stop", Ctl(Of Button)("btnState").Text)
+
+        m_Form.Close()
+        Application.DoEvents()
+        Assert.False(m_Form.Visible)
+        Dim sysIcon = CType(GetType(OfficeServiceMonitor.Form1).GetProperty("SysIcon", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(m_Form), NotifyIcon)
+        Assert.True(sysIcon.Visible)
+        sysIcon.ContextMenu.MenuItems(0).PerformClick()
+        Assert.True(m_Form.Visible)
 
         svc.Stop()
         UpdateStatus()
