@@ -28,6 +28,7 @@ Public Class MessengerTests
         m_Server.Remote.AddUser(TestServer.NewUser("ANN", "annpw"))
         Dim bob As USER_INFO = TestServer.NewUser("BOB", "bobpw")
         bob.Groups(1) = 1
+        bob.Groups(2) = 1
         m_Server.Remote.AddUser(bob)
         Dim carl As USER_INFO = TestServer.NewUser("CARL", "carlpw")
         carl.Popup_Send = False
@@ -145,8 +146,14 @@ Public Class MessengerTests
                                      End SyncLock
                                  End Sub
         Assert.True(c.Connect(user, password, "localhost", m_Server.ListenPort))
-        Assert.True(WaitFor(Function() received.Any(Function(m) m.Msg_Var = HDR_VAR.ResponseSession)))
+        Assert.True(WaitFor(Function() Find(received, Function(m) m.Msg_Var = HDR_VAR.ResponseSession) IsNot Nothing))
         Return c
+    End Function
+
+    Private Shared Function Find(received As List(Of ALERT_MSG), match As Func(Of ALERT_MSG, Boolean)) As ALERT_MSG
+        SyncLock received
+            Return received.FirstOrDefault(match)
+        End SyncLock
     End Function
 
     Private Shared Function Rows(f As Form1) As List(Of ListViewItem)
@@ -184,6 +191,10 @@ Public Class MessengerTests
         Assert.True(f.Connectproc(True))
         Assert.True(Connected(f, "ANN"))
         Assert.Empty(m_Boxes)
+
+        Member(Of MenuItem)(f, "ConnectMenu").PerformClick()
+        Assert.False(f.Text.Contains("(ANN)"))
+        Assert.Equal("Connect", Member(Of MenuItem)(f, "ConnectMenu").Text)
     End Sub
 
     <Fact>
@@ -219,6 +230,12 @@ Public Class MessengerTests
         Assert.True(WaitFor(Function() Node(f, "Users", "BOB").ImageIndex = 3))
         bob.DisConnect()
         Assert.True(WaitFor(Function() Node(f, "Users", "BOB").ImageIndex <> 3))
+
+        ' the administrators' changes
+        m_Server.Remote.AddUser(TestServer.NewUser("DAN", "danpw"))
+        m_Server.Remote.AddGroup(New GROUP_INFO With {.Index = 2, .Name = "OPS", .Description = ""})
+        m_Server.Remote.DelUser("CARL")
+        Assert.True(WaitFor(Function() Node(f, "Users", "DAN") IsNot Nothing AndAlso Node(f, "Groups", "OPS") IsNot Nothing AndAlso Node(f, "Users", "CARL") Is Nothing))
     End Sub
 
     <Fact>
@@ -269,7 +286,9 @@ Public Class MessengerTests
         OtherUser("BOB", "bobpw", got)
         Dim tree As TreeView = Member(Of TreeView)(f, "TreeView1")
         Dim menu As ContextMenu = Member(Of ContextMenu)(f, "TreeMenu")
-        For Each target In {({"Users", "BOB"}), ({"Groups", "SALES"})}
+        ' a group the administrator adds while the messenger runs
+        m_Server.Remote.AddGroup(New GROUP_INFO With {.Index = 2, .Name = "OPS", .Description = ""})
+        For Each target In {({"Users", "BOB"}), ({"Groups", "SALES"}), ({"Groups", "OPS"})}
             Assert.True(WaitFor(Function() Node(f, target(0), target(1)) IsNot Nothing))
             tree.SelectedNode = Node(f, target(0), target(1))
             m_Answer = Sub(dlg As Form)
@@ -281,8 +300,8 @@ Public Class MessengerTests
                        End Sub
             CallPrivate(f, "TreeMenu_Popup", menu, EventArgs.Empty)
             menu.MenuItems.Cast(Of MenuItem).Single(Function(m) m.Text = "Send Message").PerformClick()
-            Assert.True(WaitFor(Function() got.Any(Function(m) m.Str2 = "To " & target(1))))
-            Dim msg As ALERT_MSG = got.First(Function(m) m.Str2 = "To " & target(1))
+            Assert.True(WaitFor(Function() Find(got, Function(m) m.Str2 = "To " & target(1)) IsNot Nothing))
+            Dim msg As ALERT_MSG = Find(got, Function(m) m.Str2 = "To " & target(1))
             Assert.Equal({"Hello " & target(1), "ANN"}, {CStr(msg.DataObj), msg.FromName})
         Next
     End Sub
@@ -315,9 +334,9 @@ Public Class MessengerTests
         Try
             app.SendAlertMessage(New FILE_ALERT_MSG With {.Category = CAT_CODE.Application, .ErrorCode = ERROR_CODE.e_Info, .Str1 = "disk", .Str2 = "full", .Msg = "disk is full", .FileName = ""})
             app.SendAlertMessage(New SYSTEM_ALERT_MSG With {.ToUser = "U-ANN", .ErrorCode = ERROR_CODE.e_Info, .Subject = "Backup", .Msg = "backup done"})
-            Assert.True(WaitFor(Function() got.Any(Function(m) TypeOf m.DataObj Is FILE_ALERT_MSG) AndAlso got.Any(Function(m) TypeOf m.DataObj Is SYSTEM_ALERT_MSG)))
-            Assert.Equal("disk is full", CType(got.First(Function(m) TypeOf m.DataObj Is FILE_ALERT_MSG).DataObj, FILE_ALERT_MSG).Msg)
-            Assert.Equal("Backup", CType(got.First(Function(m) TypeOf m.DataObj Is SYSTEM_ALERT_MSG).DataObj, SYSTEM_ALERT_MSG).Subject)
+            Assert.True(WaitFor(Function() Find(got, Function(m) TypeOf m.DataObj Is FILE_ALERT_MSG) IsNot Nothing AndAlso Find(got, Function(m) TypeOf m.DataObj Is SYSTEM_ALERT_MSG) IsNot Nothing))
+            Assert.Equal("disk is full", CType(Find(got, Function(m) TypeOf m.DataObj Is FILE_ALERT_MSG).DataObj, FILE_ALERT_MSG).Msg)
+            Assert.Equal("Backup", CType(Find(got, Function(m) TypeOf m.DataObj Is SYSTEM_ALERT_MSG).DataObj, SYSTEM_ALERT_MSG).Subject)
         Finally
             app.StopIt()
         End Try

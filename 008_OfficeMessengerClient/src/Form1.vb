@@ -1002,7 +1002,7 @@ Public Class Form1
         If (FoundFlag = True) Then Return
         Dim NewNode As New TreeNode()
         NewNode.Text = Name
-        NewNode.Tag = 0
+        NewNode.Tag = New UserInfo With {.Name = Name, .Type = USER_TYPE.IS_GROUP}
         NewNode.ImageIndex = 1
         NewNode.SelectedImageIndex = 1
         g_GroupNode.Nodes.Add(NewNode)

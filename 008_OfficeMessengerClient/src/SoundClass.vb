@@ -6,10 +6,11 @@ Namespace Global.OfficeMessengerVoice
     Public Class SoundClass
 
         ''' <summary>
-        ''' Plays a WAV file without waiting for it to end.
+        ''' Plays a WAV file without waiting for it to end. A missing file throws here, to the caller.
         ''' </summary>
         Public Sub PlaySoundFile(ByVal path As String)
             Dim player As New System.Media.SoundPlayer(path)
+            player.Load()
             player.Play()
         End Sub
     End Class
