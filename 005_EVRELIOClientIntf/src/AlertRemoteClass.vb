@@ -32,8 +32,11 @@ Public Class AlertRemoteClass
     Public Function Connect(ByVal host As String, ByVal user As String, ByVal pass As String) As RETURN_CODE
         Dim rc As RETURN_CODE
         Try
-            If ChannelServices.GetChannel("tcp") Is Nothing Then
-                ChannelServices.RegisterChannel(New TcpClientChannel(), False)
+            ' Its own name, so that a server channel ("tcp") in the same process is not refused.
+            If ChannelServices.GetChannel("AlertRemoteClass") Is Nothing Then
+                Dim props As New Hashtable
+                props("name") = "AlertRemoteClass"
+                ChannelServices.RegisterChannel(New TcpClientChannel(props, Nothing), False)
             End If
             DBObj = CType(Activator.GetObject(GetType(AlertDBRemote), "tcp://" & host & ":" & m_Port & "/BlueSmokeDBaseClass"), AlertDBRemote)
             rc = DBObj.LoadDataBase(user, pass)
