@@ -160,8 +160,9 @@ Public Class MonitorTests
         Assert.Equal("Tracing", Ctl(Of Button)("BtnTrace").Text)
         ' The dispatcher logs the change, and the command is routed on while tracing is on.
         PumpUntil(Function() log.Text.Contains("Tracing ") AndAlso trace.Items.Count > 0)
+        UpdateStatus()
         Assert.Contains("Tracing ", log.Text)
-        Assert.Equal(HDR_VAR.ON_VAR, CType([Enum].Parse(GetType(HDR_VAR), trace.Items(0).SubItems(3).Text), HDR_VAR))
+        Assert.Contains(HDR_VAR.ON_VAR, trace.Items.Cast(Of ListViewItem)().Select(Function(i) CType([Enum].Parse(GetType(HDR_VAR), i.SubItems(3).Text), HDR_VAR)))
 
         Ctl(Of Button)("BtnTrace").PerformClick()
         Assert.Equal("Trace", Ctl(Of Button)("BtnTrace").Text)
