@@ -179,7 +179,8 @@ Public Class ListenThreadClass
 
                     'if there is something to read
                     If socketList.Count <> 0 Then
-                        m_Run = Not checkReadSockets(socketList)
+                        ' a stop asked for meanwhile (StopIt) stays asked for
+                        If Not checkReadSockets(socketList) Then m_Run = True
                     End If
 
                     'if there are any events in the que and send the messages back to the appropriate
