@@ -4,6 +4,7 @@ Imports EVRELIO.ClientIntf
 Imports EVRELIO.DataBase
 Imports EVRELIO.Strucks
 Imports EVRELIO.Strucks.Strucks
+Imports SocketSupport
 Imports Xunit
 
 ''' <summary>
@@ -462,7 +463,7 @@ Public Class ClientIntfTests
     End Sub
 
     <Fact>
-    Public Sub TreeFollowsUserTableMessages()
+    Public Sub TreeFollowsSessionAndUserTableMessages()
         OpenManager()
         Dim other As AlertRemoteClass = Connect("SERVICEMONITOR", "")
         AddUser("dave", -1, other)
@@ -470,6 +471,12 @@ Public Class ClientIntfTests
         other.DBObj.DelUser("dave")
         PumpUntil(Function() Node("Users", "dave") Is Nothing)
         other.Stopit()
+
+        Dim messenger As New NetSocketClass()
+        Assert.True(messenger.Connect(m_Server.UserName, m_Server.Password, "127.0.0.1", m_Server.ListenPort))
+        PumpUntil(Function() Node("Users", m_Server.UserName).ImageIndex = 8)
+        messenger.DisConnect()
+        PumpUntil(Function() Node("Users", m_Server.UserName).ImageIndex = 9)
     End Sub
 
     <Fact>

@@ -31,6 +31,8 @@ Public Class AlertRemoteClass
     ''' </summary>
     Public Function Connect(ByVal host As String, ByVal user As String, ByVal pass As String) As RETURN_CODE
         Dim rc As RETURN_CODE
+        m_DBIndex = -1
+        m_DataBaseOK = False
         Try
             ' Its own name, so that a server channel ("tcp") in the same process is not refused.
             If ChannelServices.GetChannel("AlertRemoteClass") Is Nothing Then
@@ -46,8 +48,10 @@ Public Class AlertRemoteClass
             Return RETURN_CODE.Failed
         End Try
         m_ConnectOK = True
-        m_Timer = New Timer
-        m_Timer.Interval = 200
+        If m_Timer Is Nothing Then
+            m_Timer = New Timer
+            m_Timer.Interval = 200
+        End If
         m_Timer.Enabled = True
         Select Case rc
             Case Is >= 0
@@ -56,7 +60,7 @@ Public Class AlertRemoteClass
                 m_LastError = "Connected"
                 Return RETURN_CODE.SUCCESS
             Case RETURN_CODE.RC_Failed
-                m_LastError = DBObj.GetErrorMsg()
+                m_LastError = "Database not available " & DBObj.GetErrorMsg()
                 Return RETURN_CODE.SUCCESS
             Case RETURN_CODE.RC_Failed_No_Name_in_DB
                 m_LastError = "User " & user & " not found"
