@@ -326,6 +326,35 @@ Public Class MessengerTests
     End Sub
 
     <Fact>
+    Public Sub MessageWhoseBodyComesInSeveralReadsArrivesWhole()
+        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        listener.Start()
+        Dim got As New List(Of ALERT_MSG)
+        Dim c As New NetSocketClass
+        m_Clients.Add(c)
+        AddHandler c.SockRcvMsg, Sub(ByRef obj As Object, ByRef index As Integer)
+                                     SyncLock got
+                                         got.Add(CType(obj, ALERT_MSG))
+                                     End SyncLock
+                                 End Sub
+        Assert.True(c.Connect("ANN", "annpw", "localhost", CType(listener.LocalEndpoint, Net.IPEndPoint).Port))
+        Using peer As Net.Sockets.Socket = listener.AcceptSocket()
+            For Each word In {"first", "second"}
+                Dim body As New MemoryStream
+                Call New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Serialize(body, New ALERT_MSG With {.DataObj = word, .Str2 = word})
+                Dim header() As Byte = System.Text.Encoding.UTF8.GetBytes(body.Length.ToString().PadRight(4, Chr(0)))
+                peer.Send(header)
+                peer.Send(body.ToArray(), 0, 100, Net.Sockets.SocketFlags.None)
+                Thread.Sleep(200)
+                peer.Send(body.ToArray(), 100, CInt(body.Length) - 100, Net.Sockets.SocketFlags.None)
+            Next
+            Assert.True(WaitFor(Function() Find(got, Function(m) m.Str2 = "second") IsNot Nothing))
+            Assert.Equal({"first", "second"}, {CStr(Find(got, Function(m) m.Str2 = "first").DataObj), CStr(Find(got, Function(m) m.Str2 = "second").DataObj)})
+        End Using
+        listener.Stop()
+    End Sub
+
+    <Fact>
     Public Sub AlertClassRaisesFileAndSystemAlerts()
         m_Server.Remote.AddErrorsMap(New ERRORMAP_INFO With {.Name = "DiskFull", .Description = "", .Category = CAT_CODE.Application, .ErrorCode = ERROR_CODE.e_Info, .NotifyList = "U-ANN"})
         Dim got As New List(Of ALERT_MSG)
