@@ -116,20 +116,45 @@ Public Class MonitorTests
         Assert.False(New SCMAnagerClass.SCClass("DalsaRel").IsInstalled)
     End Sub
 
+    ''' <summary>A service that keeps running until it is stopped: a process whose id the stand-in's
+    ''' lock file holds (DalsaRel itself stops on its licence refusal).</summary>
+    Private Function RunningService() As Process
+        Dim p As Process = Process.Start("sleep", "60")
+        File.WriteAllText(Path.Combine(m_Bin, "DalsaRel.lock"), CStr(p.Id))
+        Return p
+    End Function
+
     <Fact>
-    Public Sub StartAndStopTheService()
+    Public Sub StartedServiceStopsOnItsLicenceRefusalAndStopEndsARunningOne()
+        Dim events As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "events" & Guid.NewGuid().ToString("N"))).FullName
         ShowForm()
         Install()
         AnswerYes()
+        ' The service's process writes its event log as files there.
+        Dim eventLogType As String = Environment.GetEnvironmentVariable("MONO_EVENTLOG_TYPE")
+        Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" & events)
         Ctl(Of Button)("btnState").PerformClick()
+        Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", eventLogType)
+        PumpUntil(Function()
+                      UpdateStatus()
+                      Return Ctl(Of Button)("btnState").Text = "Start"
+                  End Function)
+        Assert.Equal("Service Status: SERVICE_STOPPED", Ctl(Of StatusBar)("StatusBar1").Text)
+        Assert.True(Ctl(Of Button)("BtnInstall").Enabled)
+        Dim log As String = String.Concat(Directory.GetFiles(events, "*.log", SearchOption.AllDirectories).Select(Function(f) File.ReadAllText(f)))
+        Directory.Delete(events, True)
+        Assert.Contains("No licence for OIM", log)
+        Assert.Contains("Stopping Office Messenger Service", log)
+
+        Dim service As Process = RunningService()
+        UpdateStatus()
         Assert.Equal("Stop", Ctl(Of Button)("btnState").Text)
         Assert.False(Ctl(Of Button)("BtnInstall").Enabled)
         Assert.Equal("Service Status: SERVICE_RUNNING", Ctl(Of StatusBar)("StatusBar1").Text)
-
         AnswerYes()
         Ctl(Of Button)("btnState").PerformClick()
         Assert.Equal("Start", Ctl(Of Button)("btnState").Text)
-        Assert.True(Ctl(Of Button)("BtnInstall").Enabled)
+        Assert.True(service.WaitForExit(5000))
     End Sub
 
     <Fact>
@@ -209,8 +234,7 @@ Public Class MonitorTests
         Dim svc As New SCMAnagerClass.SCClass("DalsaRel")
         svc.FilePath = """" & Path.Combine(m_Bin, "DalsaRel.exe") & """"
         svc.Install()
-        svc.Retrieve()
-        svc.Start()
+        RunningService()
         ShowForm()
         Assert.Equal({"Status", "Service Info", "Manager", "Trace Log"}, Tabs())
         Assert.Equal("Stop", Ctl(Of Button)("btnState").Text)

@@ -1,8 +1,8 @@
 ' Stand-in for the Windows service manager, which this machine does not have. The installed
 ' services are kept one a line (name, display name, description, file path, start mode, tab
-' separated) in SCManager.services beside this assembly. A service's program runs under
-' mono-service with a lock file holding its process id beside that file; the status is
-' whether that process runs.
+' separated) in SCManager.services beside this assembly. A service's program runs under this
+' assembly's host (ServiceHost.vb) with a lock file holding its process id beside that file; the
+' status is whether that process runs.
 
 Public Enum ServiceStatus
     SERVICE_STOPPED = 1
@@ -79,14 +79,15 @@ Public Class SCClass
         End Get
     End Property
 
-    ''' <summary>Runs the program under mono-service and waits up to 5 seconds for it to run.</summary>
+    ''' <summary>Runs the program under the host in this assembly, in the program's folder.</summary>
     Public Sub Start()
         If Not m_Installed Then Throw New InvalidOperationException("Service " & m_Name & " is not installed")
         If ProcessId() > 0 Then Return
-        File.Delete(LockFile())
         Dim exe As String = FilePath.Trim(Chr(34)).Replace("\", "/")
-        Process.Start("mono-service", "-l:" & LockFile() & " -d:" & Path.GetDirectoryName(exe) & " " & exe)
-        WaitFor(True)
+        Dim host As New ProcessStartInfo("mono", Chr(34) & GetType(SCClass).Assembly.Location & Chr(34) & " " & Chr(34) & exe & Chr(34))
+        host.UseShellExecute = False
+        host.WorkingDirectory = Path.GetDirectoryName(exe)
+        File.WriteAllText(LockFile(), CStr(Process.Start(host).Id))
     End Sub
 
     ''' <summary>Sends the program the stop signal and waits up to 5 seconds for it to end.</summary>
