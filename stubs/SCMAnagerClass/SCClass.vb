@@ -113,9 +113,14 @@ Public Class SCClass
     Private Function ProcessId() As Integer
         Dim pid As Integer
         If Not File.Exists(LockFile()) Then Return 0
-        ' A process that has ended but is not yet reaped keeps an empty command line.
-        If Not Integer.TryParse(File.ReadAllText(LockFile()).Trim(), pid) OrElse Not File.Exists("/proc/" & pid & "/cmdline") Then Return 0
-        If File.ReadAllText("/proc/" & pid & "/cmdline").Length = 0 Then Return 0
+        ' A process that has ended but is not yet reaped is in state Z (its command line is empty,
+        ' as it also is for a moment while a process starts).
+        If Not Integer.TryParse(File.ReadAllText(LockFile()).Trim(), pid) OrElse Not File.Exists("/proc/" & pid & "/stat") _
+            OrElse File.ReadAllText("/proc/" & pid & "/stat").Split(")"c).Last().Trim().StartsWith("Z") Then
+            ' The id of an ended process may be given to another one.
+            File.Delete(LockFile())
+            Return 0
+        End If
         Return pid
     End Function
 
