@@ -219,6 +219,23 @@ Public Class MessengerTests
     End Sub
 
     <Fact>
+    Public Sub OptionsAreTakenIntoTheSettings()
+        SaveSettings("ANN", "annpw")
+        Dim f As Form1 = StartMessenger()
+        m_Answer = Sub(dlg As Form)
+                       Dim boxes As List(Of Control) = dlg.Controls.Cast(Of Control).ToList()
+                       boxes.OfType(Of CheckBox).Single(Function(b) b.Text = "Sound").Checked = True
+                       boxes.OfType(Of CheckBox).Single(Function(b) b.Text = "Show applications").Checked = True
+                       boxes.OfType(Of Button).Single(Function(b) b.Text = "OK").PerformClick()
+                   End Sub
+        Member(Of MenuItem)(f, "MenuItem6").PerformClick()
+        Dim options As OfficeMessengerClient.MySettings = Member(Of OfficeMessengerClient.MySettings)(f, "MyOptions")
+        Assert.True(options.g_Sound)
+        Assert.Equal({"ANN", "annpw", CStr(m_Server.ListenPort)}, {options.g_Username, options.g_Password, options.g_Port})
+        Assert.Contains("Applications", Member(Of TreeView)(f, "TreeView1").Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+    End Sub
+
+    <Fact>
     Public Sub TreeShowsUsersAndGroupsAndFollowsLoginsAndLogouts()
         Dim f As Form1 = LogIn("ANN", "annpw")
         Assert.True(WaitFor(Function() Node(f, "Groups", "SALES") IsNot Nothing))
