@@ -328,7 +328,7 @@ Public Class MessengerTests
         Dim db As New DBAccess
         db.SetDataBaseName("ANN", "AlertPopup.mdb")
         For i = 0 To 2
-            Dim msg As New ALERT_MSG With {.FromName = If(i = 1, "CARL", "BOB"), .Src_ID = HDR_ID.USER, .DataObj = "text " & i, .Str2 = "subject " & i, .iTime = Now.ToString}
+            Dim msg As New ALERT_MSG With {.FromName = If(i = 2, "CARL", "BOB"), .Src_ID = HDR_ID.USER, .DataObj = "text " & i, .Str2 = "subject " & i, .iTime = Now.ToString}
             db.AddMsg(New ALERT_MSG_DB With {.Obj = msg, .Status = "READ", .MIndex = i, .FromName = msg.FromName, .MDate = Now, .FromID = msg.Src_ID})
         Next
         Dim f As Form1 = LogIn("ANN", "annpw")
@@ -337,9 +337,16 @@ Public Class MessengerTests
         Dim tree As TreeView = Member(Of TreeView)(f, "TreeView1")
         Assert.True(WaitFor(Function() Node(f, "Users", "BOB") IsNot Nothing))
         tree.SelectedNode = Node(f, "Users", "BOB")
-        Assert.Equal({"subject 0", "subject 2"}, Rows(f).Select(Function(r) r.SubItems(2).Text).OrderBy(Function(s) s))
+        Assert.Equal({"subject 0", "subject 1"}, Rows(f).Select(Function(r) r.SubItems(2).Text).OrderBy(Function(s) s))
         tree.SelectedNode = tree.Nodes(0)
         Assert.Equal(3, Rows(f).Count)
+
+        ' a message that comes after the list of one sender was shown takes an index of its own
+        tree.SelectedNode = Node(f, "Users", "BOB")
+        Dim bob As NetSocketClass = OtherUser("BOB", "bobpw", New List(Of ALERT_MSG))
+        bob.SendPopupMsg(bob.m_SessionID, "ANN", "subject 3", "text 3", 0)
+        Assert.True(WaitFor(Function() Rows(f).Count = 3))
+        Assert.Equal(4, db.GetAllMessages().Select(Function(m) m.MIndex).Distinct().Count())
     End Sub
 
     <Fact>

@@ -1254,9 +1254,6 @@ Public Class Form1
                     For Each msg In vList
                         WriteToWindow(msg)
                     Next
-                    ' As in the overload above, the index continues from the last record of
-                    ' this sender's list, so MIndex 7 makes the next message 8.
-                    m_MasterIndex = msg.MIndex + 1
                 End If
             End If
         Catch
