@@ -48,6 +48,10 @@ Public Class DataBaseTests
         Assert.Equal(RETURN_CODE.RC_Failed_Wrong_Password, db.LoadDataBase("ann", "secreT"))
         Assert.Equal(RETURN_CODE.RC_Failed_No_Name_in_DB, db.LoadDataBase("nobody", "secret"))
         Assert.Equal(RETURN_CODE.RC_Failed_Password_Change_Needed, db.LoadDataBase("eve", "eve"))
+        ' The messenger and the user manager send the name upper-cased; names compare without case.
+        Dim upper As Integer = db.LoadDataBase("ANN", "secret")
+        Assert.True(upper >= 0)
+        db.ReleaseDataBase(upper)
         db.ReleaseDataBase(slot)
         Assert.Null(AlertDBRemote.g_Remotes(slot))
     End Sub

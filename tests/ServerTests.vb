@@ -117,7 +117,9 @@ Public Class ServerTests
             carl.Email_Send = True
             carl.Email_Address = "carl@office.test"
             carl.Email_Level = CType(4, ALERT_LEVEL)
-            carl.Email_Time(Now.Hour + Now.DayOfWeek * 24) = 1
+            For hour As Integer = 0 To carl.Email_Time.Length - 1
+                carl.Email_Time(hour) = 1
+            Next
             carl.Text_Send = True
             carl.Text_Address = "5550100@sms.office.test"
             carl.Text_Level = CType(4, ALERT_LEVEL)
@@ -129,7 +131,7 @@ Public Class ServerTests
             srv.Remote.SendSystemAlertMsg(inx, New SYSTEM_ALERT_MSG With {.ToUser = "G-ops,U-" & srv.UserName & ",U-carl",
                 .ErrorCode = ERROR_CODE.e_Severe, .Subject = "Disk full", .Msg = "C: is full", .Ack_Req = ACK_CODE.ACK_WANTED})
             Assert.Equal("Disk full", CType(a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.VAR_ALERT_SYSTEM).DataObj, SYSTEM_ALERT_MSG).Subject)
-            ' carl's email hour is off and dana takes only info alerts: the text to carl is the first mail.
+            ' carl's email hours are all off and dana takes only info alerts: the text to carl is the first mail.
             Dim mail As String = smtp.NextMail()
             Assert.Contains("RCPT TO:<5550100@sms.office.test>", mail)
             Assert.Contains("Subject: Disk full", mail)

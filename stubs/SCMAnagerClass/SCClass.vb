@@ -112,11 +112,16 @@ Public Class SCClass
     ''' <summary>The id of the service's running process, or 0.</summary>
     Private Function ProcessId() As Integer
         Dim pid As Integer
+        Dim stat As String = ""
         If Not File.Exists(LockFile()) Then Return 0
+        Try
+            If Integer.TryParse(File.ReadAllText(LockFile()).Trim(), pid) Then stat = File.ReadAllText("/proc/" & pid & "/stat")
+        Catch ex As IOException
+            ' The process (or its lock file) went between the check and the read: it has ended.
+        End Try
         ' A process that has ended but is not yet reaped is in state Z (its command line is empty,
         ' as it also is for a moment while a process starts).
-        If Not Integer.TryParse(File.ReadAllText(LockFile()).Trim(), pid) OrElse Not File.Exists("/proc/" & pid & "/stat") _
-            OrElse File.ReadAllText("/proc/" & pid & "/stat").Split(")"c).Last().Trim().StartsWith("Z") Then
+        If stat = "" OrElse stat.Split(")"c).Last().Trim().StartsWith("Z") Then
             ' The id of an ended process may be given to another one.
             File.Delete(LockFile())
             Return 0
