@@ -100,6 +100,7 @@ Public Class DataBaseTests
         Assert.Equal(1, db.ModGroup(New GROUP_INFO With {.Index = 3, .Name = "operations", .Description = "night shift"}))
         Assert.Equal("night shift", db.GetGroup("operations").Description)
         Assert.Equal({3, 4}, db.GetAllGroups().Select(Function(g) g.Index))
+        Assert.Equal({"night shift", "the dev"}, db.GetAllGroups().Select(Function(g) g.Description))
         Assert.Equal({"ann"}, db.GetAllUsersInGroup({"operations"}).Cast(Of String)())
         Dim mask(MAX_GROUP) As Byte
         mask(4) = 1

@@ -38,9 +38,12 @@ Public Class Form1
         Me.Shutdown()
     End Sub
 
+    Dim ExitNow As Boolean = False
+
     Protected Sub Shutdown()
         ' The tray icon is hidden before exit so it does not stay in the tray after the process
-        ' ends.
+        ' ends. ExitNow lets the Closing that Application.Exit raises close the form.
+        ExitNow = True
         Me.SysIcon.Visible = False
         Me.DisconnectFromService()
         Application.Exit()
@@ -302,7 +305,7 @@ Public Class Form1
 
     Private Sub Form1_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         ' If Service is running Minimize the form to the system tray
-        If Not scMan Is Nothing AndAlso scMan.IsInstalled Then
+        If Not ExitNow AndAlso Not scMan Is Nothing AndAlso scMan.IsInstalled Then
             Select Case scMan.Status
                 Case SCMAnagerClass.ServiceStatus.SERVICE_RUNNING
                     ' Only the tray icon remains. Double click or the first menu item brings the
@@ -436,6 +439,7 @@ Public Class Form1
                     Me.TabControl1.TabPages.Add(Me.m_ConnTab)
                     ' This is the trace messages from the Other Monitor
                     Me.m_DebugList = New DebugMessagesTab
+                    Me.m_DebugList.Dock = DockStyle.Fill
                     Me.m_MsgTab = New TabPage("Trace Log")
                     Me.m_MsgTab.Dock = DockStyle.Fill
                     Me.m_MsgTab.Controls.Add(Me.m_DebugList)

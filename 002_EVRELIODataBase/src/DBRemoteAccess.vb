@@ -431,6 +431,7 @@ Public Class DBRemoteAccess
 						With returnValue(count)
 							.Index = CType(dr("Index_nbr"), Integer)
 							.Name = CType(dr("Name"), String)
+							If Not dr("Description") Is DBNull.Value Then .Description = CType(dr("Description"), String)
 						End With
 					Next
 				End If

@@ -559,6 +559,9 @@ Public Class DBRemoteSQL
                         tInfo(index) = New GROUP_INFO()
                         tInfo(index).Index = row.Item("Number")
                         tInfo(index).Name = row.Item("Name")
+                        If row.Item("Description") Is DBNull.Value = False Then
+                            tInfo(index).Description = row.Item("Description")
+                        End If
                     Next
                 End If
             Catch ex As SqlException

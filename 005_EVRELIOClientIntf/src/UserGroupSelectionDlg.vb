@@ -79,6 +79,7 @@ Public Class UserGroupSelectionDlg
                                 GroupItem.Tag = GroupItems(GroupIndex)
                                 GroupItem.ImageIndex = 1
                                 Me.UsersList.Items.Add(GroupItem)
+                                GroupItems(GroupIndex).selected = True
 
                                 ' Yellow in the left pane marks an entry that is already chosen.
                                 litem.BackColor = System.Drawing.Color.Yellow
@@ -123,6 +124,7 @@ Public Class UserGroupSelectionDlg
                                 GroupItem.Tag = GroupItems(GroupIndex)
                                 GroupItem.ImageIndex = 0
                                 Me.UsersList.Items.Add(GroupItem)
+                                GroupItems(GroupIndex).selected = True
                                 litem.BackColor = System.Drawing.Color.Yellow
 
                             End If
