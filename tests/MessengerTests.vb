@@ -300,7 +300,7 @@ Public Class MessengerTests
     Public Sub SendMessageReachesTheUserAndTheGroup()
         Dim f As Form1 = LogIn("ANN", "annpw")
         Dim got As New List(Of ALERT_MSG)
-        OtherUser("BOB", "bobpw", got)
+        Dim bob As NetSocketClass = OtherUser("BOB", "bobpw", got)
         Dim tree As TreeView = Member(Of TreeView)(f, "TreeView1")
         Dim menu As ContextMenu = Member(Of ContextMenu)(f, "TreeMenu")
         ' a group the administrator adds while the messenger runs
@@ -321,6 +321,18 @@ Public Class MessengerTests
             Dim msg As ALERT_MSG = Find(got, Function(m) m.Str2 = "To " & target(1))
             Assert.Equal({"Hello " & target(1), "ANN"}, {CStr(msg.DataObj), msg.FromName})
         Next
+
+        ' a reply quotes each line of the message
+        tree.SelectedNode = Node(f, "Users", "BOB")
+        bob.SendPopupMsg(bob.m_SessionID, "ANN", "Two", "first line" & vbCrLf & "second line", 0)
+        Assert.True(WaitFor(Function() Rows(f).Count = 1))
+        Rows(f)(0).Selected = True
+        m_Answer = Sub(dlg As Form) CType(dlg, ChatDlgPage).OkButton.PerformClick()
+        CallPrivate(f, "ReplyToMessage")
+        Assert.True(WaitFor(Function() Find(got, Function(m) m.Str2 = "REPLY:Two") IsNot Nothing))
+        Dim quoted() As String = CStr(Find(got, Function(m) m.Str2 = "REPLY:Two").DataObj).Split({vbCrLf, vbLf}, StringSplitOptions.None)
+        Assert.Contains(">first line", quoted)
+        Assert.Contains(">second line", quoted)
     End Sub
 
     <Fact>
@@ -381,15 +393,18 @@ Public Class MessengerTests
     <Fact>
     Public Sub AlertClassRaisesFileAndSystemAlerts()
         m_Server.Remote.AddErrorsMap(New ERRORMAP_INFO With {.Name = "DiskFull", .Description = "", .Category = CAT_CODE.Application, .ErrorCode = ERROR_CODE.e_Info, .NotifyList = "U-ANN"})
-        Dim got As New List(Of ALERT_MSG)
-        OtherUser("ANN", "annpw", got)
+        Dim f As Form1 = LogIn("ANN", "annpw")
         Dim app As New ALERTClass("localhost", m_Server.ListenPort)
         Try
             app.SendAlertMessage(New FILE_ALERT_MSG With {.Category = CAT_CODE.Application, .ErrorCode = ERROR_CODE.e_Info, .Str1 = "disk", .Str2 = "full", .Msg = "disk is full", .FileName = ""})
             app.SendAlertMessage(New SYSTEM_ALERT_MSG With {.ToUser = "U-ANN", .ErrorCode = ERROR_CODE.e_Info, .Subject = "Backup", .Msg = "backup done"})
-            Assert.True(WaitFor(Function() Find(got, Function(m) TypeOf m.DataObj Is FILE_ALERT_MSG) IsNot Nothing AndAlso Find(got, Function(m) TypeOf m.DataObj Is SYSTEM_ALERT_MSG) IsNot Nothing))
-            Assert.Equal("disk is full", CType(Find(got, Function(m) TypeOf m.DataObj Is FILE_ALERT_MSG).DataObj, FILE_ALERT_MSG).Msg)
-            Assert.Equal("Backup", CType(Find(got, Function(m) TypeOf m.DataObj Is SYSTEM_ALERT_MSG).DataObj, SYSTEM_ALERT_MSG).Subject)
+            Assert.True(WaitFor(Function() Rows(f).Count = 2))
+            Assert.Equal({"Backup", "disk / full"}, Rows(f).Select(Function(r) r.SubItems(2).Text).OrderBy(Function(s) s))
+            ' both are kept in the history, though an application's session has no name
+            Dim db As New DBAccess
+            db.SetDataBaseName("ANN", "AlertPopup.mdb")
+            Assert.Equal({"backup done", "disk is full"}, db.GetAllMessages().Select(Function(m) CStr(CType(m.Obj, ALERT_MSG).DataObj.Msg)).OrderBy(Function(s) s))
+            Assert.Empty(m_Boxes)
         Finally
             app.StopIt()
         End Try

@@ -115,7 +115,7 @@ Public Class DBAccess
                 cmd = New OleDbCommand(sqlstr, DbConn)
                 cmd.Parameters.Add("@P1", OleDbType.VarChar).Value = msg.Status
                 cmd.Parameters.Add("@P2", OleDbType.Integer).Value = msg.MIndex
-                cmd.Parameters.Add("@P3", OleDbType.VarChar, 50).Value = msg.FromName
+                cmd.Parameters.Add("@P3", OleDbType.VarChar, 50).Value = If(msg.FromName, "")
                 cmd.Parameters.Add("@P4", OleDbType.Binary, bret).Value = buf
                 cmd.Parameters.Add("@P5", OleDbType.Date).Value = msg.MDate
                 cmd.Parameters.Add("@P6", OleDbType.Integer).Value = msg.FromID

@@ -1503,9 +1503,8 @@ Public Class Form1
                     SubjectStr = uInfo2.Str1 & " / " & uInfo2.Str2
                 End If
 
-                ' The CrLf string converts to its first Char here, so the text is split on CR
-                ' alone.
-                strarray = Msgstr.Split(LineBreak)
+                ' Text typed in a RichTextBox breaks its lines with LF alone.
+                strarray = Msgstr.Split(New String() {LineBreak, ControlChars.Lf}, StringSplitOptions.None)
                 bf = RtfStr.Font
                 nf = New Font(RtfStr.Font, FontStyle.Bold)
 
@@ -1531,7 +1530,7 @@ Public Class Form1
                 RtfStr.AppendText(ControlChars.CrLf)
 
                 For X = 0 To strarray.Length - 1
-                    RtfStr.AppendText(">" & strarray(X))
+                    RtfStr.AppendText(">" & strarray(X) & LineBreak)
                 Next
 
                 RtfStr = Nothing
@@ -1625,7 +1624,7 @@ Public Class Form1
                     SubjectStr = uInfo2.Str1 & " / " & uInfo2.Str2
                 End If
 
-                strarray = Msgstr.Split(LineBreak)
+                strarray = Msgstr.Split(New String() {LineBreak, ControlChars.Lf}, StringSplitOptions.None)
                 bf = RtfStr.Font
                 nf = New Font(RtfStr.Font, FontStyle.Bold)
 
@@ -1649,7 +1648,7 @@ Public Class Form1
                 RtfStr.AppendText(ControlChars.CrLf)
 
                 For X = 0 To strarray.Length - 1
-                    RtfStr.AppendText(">" & strarray(X))
+                    RtfStr.AppendText(">" & strarray(X) & LineBreak)
                 Next
 
                 RtfStr = Nothing
