@@ -79,15 +79,6 @@ Public Class ClientIntfTests
         target.GetType().GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(target, New Object() {e})
     End Sub
 
-    Private Shared Sub PumpUntil(ByVal done As Func(Of Boolean))
-        Dim sw As Stopwatch = Stopwatch.StartNew()
-        While Not done() AndAlso sw.ElapsedMilliseconds < 10000
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        End While
-        Assert.True(done())
-    End Sub
-
     ''' <summary>
     ''' Runs act on the next shown form of type T once ready holds; the caller then opens it modally.
     ''' </summary>
@@ -427,7 +418,7 @@ Public Class ClientIntfTests
         ClickMenu(Node("Users", "bob"), "Send Message")
         Assert.Equal(2, Db.GetAllOptions("CategoryType").Length)
         Assert.Equal(3, Db.GetAllOptions("ErrorType").Length)
-        PumpUntil(Function() Waiting("bob") = 1)
+        Assert.True(PumpUntil(Function() Waiting("bob") = 1))
 
         OnDialog(Of SendMsgDlg)(
             Sub(dlg)
@@ -435,7 +426,7 @@ Public Class ClientIntfTests
                 dlg.Close()
             End Sub)
         ClickMenu(Node("Groups", "OPS"), "Send Message")
-        PumpUntil(Function() Waiting("bob") = 2)
+        Assert.True(PumpUntil(Function() Waiting("bob") = 2))
     End Sub
 
     <Fact>
@@ -475,16 +466,16 @@ Public Class ClientIntfTests
         OpenManager()
         Dim other As AlertRemoteClass = Connect("SERVICEMONITOR", "")
         AddUser("dave", -1, other)
-        PumpUntil(Function() Node("Users", "dave") IsNot Nothing)
+        Assert.True(PumpUntil(Function() Node("Users", "dave") IsNot Nothing))
         other.DBObj.DelUser("dave")
-        PumpUntil(Function() Node("Users", "dave") Is Nothing)
+        Assert.True(PumpUntil(Function() Node("Users", "dave") Is Nothing))
         other.Stopit()
 
         Dim messenger As New NetSocketClass()
         Assert.True(messenger.Connect(m_Server.UserName, m_Server.Password, "127.0.0.1", m_Server.ListenPort))
-        PumpUntil(Function() Node("Users", m_Server.UserName).ImageIndex = 8)
+        Assert.True(PumpUntil(Function() Node("Users", m_Server.UserName).ImageIndex = 8))
         messenger.DisConnect()
-        PumpUntil(Function() Node("Users", m_Server.UserName).ImageIndex = 9)
+        Assert.True(PumpUntil(Function() Node("Users", m_Server.UserName).ImageIndex = 9))
     End Sub
 
     <Fact>
@@ -497,7 +488,7 @@ Public Class ClientIntfTests
                 Find(Of Button)(dlg, "OK_Button").PerformClick()
             End Sub)
         m_Remote.OptionsDialog(1).ShowDialog()
-        PumpUntil(Function() Db.GetOptions().SMTPServer = "mail.example.test")
+        Assert.True(PumpUntil(Function() Db.GetOptions().SMTPServer = "mail.example.test"))
 
         Dim name As String = Path.Combine(Path.GetTempPath(), "opt" & Guid.NewGuid().ToString("N"))
         OnDialog(Of Dlg_AlertOptions)(
@@ -523,9 +514,9 @@ Public Class ClientIntfTests
                                         If TypeOf msg.DataObj Is String Then lines.Add(msg.DataObj)
                                     End Sub
         monitor.TurnTracingON()
-        PumpUntil(Function() lines.Exists(Function(l) l = String.Format("Tracing {0}", HDR_VAR.VAR_DISPATCH_TRACE)))
+        Assert.True(PumpUntil(Function() lines.Exists(Function(l) l = String.Format("Tracing {0}", HDR_VAR.VAR_DISPATCH_TRACE))))
         monitor.TurnTracingOFF()
-        PumpUntil(Function() lines.Exists(Function(l) l = String.Format("Tracing {0}", HDR_VAR.OFF_VAR)))
+        Assert.True(PumpUntil(Function() lines.Exists(Function(l) l = String.Format("Tracing {0}", HDR_VAR.OFF_VAR))))
     End Sub
 
     <Fact>

@@ -80,17 +80,6 @@ Public Class MessengerTests
         Next
     End Sub
 
-    ' Pumps the window messages until the condition holds (10 s at most).
-    Private Shared Function WaitFor(condition As Func(Of Boolean)) As Boolean
-        Dim sw As Stopwatch = Stopwatch.StartNew()
-        Do Until condition()
-            If sw.ElapsedMilliseconds > 10000 Then Return False
-            Application.DoEvents()
-            Thread.Sleep(10)
-        Loop
-        Return True
-    End Function
-
     ' How many of the user's messages the server holds with this status.
     Private Function ServerCount(name As String, status As STATUS_DB) As Integer
         Dim found() As ALERT_MESSAGE_DB = m_Server.Remote.GetAlertMessages(status, name)
@@ -125,7 +114,7 @@ Public Class MessengerTests
     End Function
 
     Private Shared Function Connected(f As Form1, user As String) As Boolean
-        Return WaitFor(Function() f.Text.EndsWith("(" & user & ")"))
+        Return PumpUntil(Function() f.Text.EndsWith("(" & user & ")"))
     End Function
 
     Private Function LogIn(user As String, password As String) As Form1
@@ -146,7 +135,7 @@ Public Class MessengerTests
                                      End SyncLock
                                  End Sub
         Assert.True(c.Connect(user, password, "localhost", m_Server.ListenPort))
-        Assert.True(WaitFor(Function() Find(received, Function(m) m.Msg_Var = HDR_VAR.ResponseSession) IsNot Nothing))
+        Assert.True(PumpUntil(Function() Find(received, Function(m) m.Msg_Var = HDR_VAR.ResponseSession) IsNot Nothing))
         Return c
     End Function
 
@@ -178,7 +167,7 @@ Public Class MessengerTests
                        End Sub
             m_Boxes.Clear()
             Assert.True(f.Connectproc(True))
-            Assert.True(WaitFor(Function() m_Boxes.Count > 0))
+            Assert.True(PumpUntil(Function() m_Boxes.Count > 0))
             Assert.Equal({attempt.Item2}, m_Boxes)
             Assert.Equal("Disconnected", Member(Of StatusBar)(f, "StatusBar1").Text)
         Next
@@ -206,7 +195,7 @@ Public Class MessengerTests
         Member(Of OfficeMessengerClient.MySettings)(f, "MyOptions").g_SavePassword = False
         Member(Of OfficeMessengerClient.MySettings)(f, "MyOptions").g_AutoConnect = False
         f.Close()
-        Assert.True(WaitFor(Function() f.IsDisposed))
+        Assert.True(PumpUntil(Function() f.IsDisposed))
         ' takes the quit message that Application.Exit posted, so later dialogs run
         Application.DoEvents()
 
@@ -238,21 +227,21 @@ Public Class MessengerTests
     <Fact>
     Public Sub TreeShowsUsersAndGroupsAndFollowsLoginsAndLogouts()
         Dim f As Form1 = LogIn("ANN", "annpw")
-        Assert.True(WaitFor(Function() Node(f, "Groups", "SALES") IsNot Nothing))
+        Assert.True(PumpUntil(Function() Node(f, "Groups", "SALES") IsNot Nothing))
         Assert.Equal(2, Node(f, "Users", "BOB").ImageIndex)
         Assert.NotNull(Node(f, "Users", "CARL"))
         Assert.Null(Node(f, "Users", "ANN"))
 
         Dim bob As NetSocketClass = OtherUser("BOB", "bobpw", New List(Of ALERT_MSG))
-        Assert.True(WaitFor(Function() Node(f, "Users", "BOB").ImageIndex = 3))
+        Assert.True(PumpUntil(Function() Node(f, "Users", "BOB").ImageIndex = 3))
         bob.DisConnect()
-        Assert.True(WaitFor(Function() Node(f, "Users", "BOB").ImageIndex <> 3))
+        Assert.True(PumpUntil(Function() Node(f, "Users", "BOB").ImageIndex <> 3))
 
         ' the administrators' changes
         m_Server.Remote.AddUser(TestServer.NewUser("DAN", "danpw"))
         m_Server.Remote.AddGroup(New GROUP_INFO With {.Index = 2, .Name = "OPS", .Description = ""})
         m_Server.Remote.DelUser("CARL")
-        Assert.True(WaitFor(Function() Node(f, "Users", "DAN") IsNot Nothing AndAlso Node(f, "Groups", "OPS") IsNot Nothing AndAlso Node(f, "Users", "CARL") Is Nothing))
+        Assert.True(PumpUntil(Function() Node(f, "Users", "DAN") IsNot Nothing AndAlso Node(f, "Groups", "OPS") IsNot Nothing AndAlso Node(f, "Users", "CARL") Is Nothing))
     End Sub
 
     <Fact>
@@ -262,7 +251,7 @@ Public Class MessengerTests
         Thread.Sleep(500)
 
         Dim f As Form1 = LogIn("ANN", "annpw")
-        Assert.True(WaitFor(Function() Rows(f).Count = 1))
+        Assert.True(PumpUntil(Function() Rows(f).Count = 1))
         Dim row As ListViewItem = Rows(f)(0)
         Assert.Equal({"BOB", "Lunch"}, {row.SubItems(1).Text, row.SubItems(2).Text})
         Assert.True(row.Font.Bold)
@@ -280,17 +269,17 @@ Public Class MessengerTests
         Dim f As Form1 = LogIn("ANN", "annpw")
         Dim bob As NetSocketClass = OtherUser("BOB", "bobpw", New List(Of ALERT_MSG))
         bob.SendPopupMsg(bob.m_SessionID, "ANN", "Lunch", "At noon", 0)
-        Assert.True(WaitFor(Function() Rows(f).Count = 1))
-        Assert.True(WaitFor(Function() ServerCount("ANN", STATUS_DB.MSG_SENT) = 1))
+        Assert.True(PumpUntil(Function() Rows(f).Count = 1))
+        Assert.True(PumpUntil(Function() ServerCount("ANN", STATUS_DB.MSG_SENT) = 1))
 
         Rows(f)(0).Selected = True
         CallPrivate(f, "ListCtl_Click", f, EventArgs.Empty)
         Assert.False(Rows(f)(0).Font.Bold)
-        Assert.True(WaitFor(Function() ServerCount("ANN", STATUS_DB.ACKNOWLEDGED) = 1))
+        Assert.True(PumpUntil(Function() ServerCount("ANN", STATUS_DB.ACKNOWLEDGED) = 1))
 
         CallPrivate(f, "DeleteSelectedMessages")
         Assert.Empty(Rows(f))
-        Assert.True(WaitFor(Function() ServerCount("ANN", STATUS_DB.ACKNOWLEDGED) = 0))
+        Assert.True(PumpUntil(Function() ServerCount("ANN", STATUS_DB.ACKNOWLEDGED) = 0))
         Dim db As New DBAccess
         db.SetDataBaseName("ANN", "AlertPopup.mdb")
         Assert.Null(db.GetAllMessages())
@@ -306,7 +295,7 @@ Public Class MessengerTests
         ' a group the administrator adds while the messenger runs
         m_Server.Remote.AddGroup(New GROUP_INFO With {.Index = 2, .Name = "OPS", .Description = ""})
         For Each target In {({"Users", "BOB"}), ({"Groups", "SALES"}), ({"Groups", "OPS"})}
-            Assert.True(WaitFor(Function() Node(f, target(0), target(1)) IsNot Nothing))
+            Assert.True(PumpUntil(Function() Node(f, target(0), target(1)) IsNot Nothing))
             tree.SelectedNode = Node(f, target(0), target(1))
             m_Answer = Sub(dlg As Form)
                            Dim chat As ChatDlgPage = CType(dlg, ChatDlgPage)
@@ -317,7 +306,7 @@ Public Class MessengerTests
                        End Sub
             CallPrivate(f, "TreeMenu_Popup", menu, EventArgs.Empty)
             menu.MenuItems.Cast(Of MenuItem).Single(Function(m) m.Text = "Send Message").PerformClick()
-            Assert.True(WaitFor(Function() Find(got, Function(m) m.Str2 = "To " & target(1)) IsNot Nothing))
+            Assert.True(PumpUntil(Function() Find(got, Function(m) m.Str2 = "To " & target(1)) IsNot Nothing))
             Dim msg As ALERT_MSG = Find(got, Function(m) m.Str2 = "To " & target(1))
             Assert.Equal({"Hello " & target(1), "ANN"}, {CStr(msg.DataObj), msg.FromName})
         Next
@@ -325,11 +314,11 @@ Public Class MessengerTests
         ' a reply quotes each line of the message
         tree.SelectedNode = Node(f, "Users", "BOB")
         bob.SendPopupMsg(bob.m_SessionID, "ANN", "Two", "first line" & vbCrLf & "second line", 0)
-        Assert.True(WaitFor(Function() Rows(f).Count = 1))
+        Assert.True(PumpUntil(Function() Rows(f).Count = 1))
         Rows(f)(0).Selected = True
         m_Answer = Sub(dlg As Form) CType(dlg, ChatDlgPage).OkButton.PerformClick()
         CallPrivate(f, "ReplyToMessage")
-        Assert.True(WaitFor(Function() Find(got, Function(m) m.Str2 = "REPLY:Two") IsNot Nothing))
+        Assert.True(PumpUntil(Function() Find(got, Function(m) m.Str2 = "REPLY:Two") IsNot Nothing))
         Dim quoted() As String = CStr(Find(got, Function(m) m.Str2 = "REPLY:Two").DataObj).Split({vbCrLf, vbLf}, StringSplitOptions.None)
         Assert.Contains(">first line", quoted)
         Assert.Contains(">second line", quoted)
@@ -347,7 +336,7 @@ Public Class MessengerTests
         Assert.Equal(3, Rows(f).Count)
 
         Dim tree As TreeView = Member(Of TreeView)(f, "TreeView1")
-        Assert.True(WaitFor(Function() Node(f, "Users", "BOB") IsNot Nothing))
+        Assert.True(PumpUntil(Function() Node(f, "Users", "BOB") IsNot Nothing))
         tree.SelectedNode = Node(f, "Users", "BOB")
         Assert.Equal({"subject 0", "subject 1"}, Rows(f).Select(Function(r) r.SubItems(2).Text).OrderBy(Function(s) s))
         tree.SelectedNode = tree.Nodes(0)
@@ -357,7 +346,7 @@ Public Class MessengerTests
         tree.SelectedNode = Node(f, "Users", "BOB")
         Dim bob As NetSocketClass = OtherUser("BOB", "bobpw", New List(Of ALERT_MSG))
         bob.SendPopupMsg(bob.m_SessionID, "ANN", "subject 3", "text 3", 0)
-        Assert.True(WaitFor(Function() Rows(f).Count = 3))
+        Assert.True(PumpUntil(Function() Rows(f).Count = 3))
         Assert.Equal(4, db.GetAllMessages().Select(Function(m) m.MIndex).Distinct().Count())
     End Sub
 
@@ -384,7 +373,7 @@ Public Class MessengerTests
                 Thread.Sleep(200)
                 peer.Send(body.ToArray(), 100, CInt(body.Length) - 100, Net.Sockets.SocketFlags.None)
             Next
-            Assert.True(WaitFor(Function() Find(got, Function(m) m.Str2 = "second") IsNot Nothing))
+            Assert.True(PumpUntil(Function() Find(got, Function(m) m.Str2 = "second") IsNot Nothing))
             Assert.Equal({"first", "second"}, {CStr(Find(got, Function(m) m.Str2 = "first").DataObj), CStr(Find(got, Function(m) m.Str2 = "second").DataObj)})
         End Using
         listener.Stop()
@@ -398,7 +387,7 @@ Public Class MessengerTests
         Try
             app.SendAlertMessage(New FILE_ALERT_MSG With {.Category = CAT_CODE.Application, .ErrorCode = ERROR_CODE.e_Info, .Str1 = "disk", .Str2 = "full", .Msg = "disk is full", .FileName = ""})
             app.SendAlertMessage(New SYSTEM_ALERT_MSG With {.ToUser = "U-ANN", .ErrorCode = ERROR_CODE.e_Info, .Subject = "Backup", .Msg = "backup done"})
-            Assert.True(WaitFor(Function() Rows(f).Count = 2))
+            Assert.True(PumpUntil(Function() Rows(f).Count = 2))
             Assert.Equal({"Backup", "disk / full"}, Rows(f).Select(Function(r) r.SubItems(2).Text).OrderBy(Function(s) s))
             ' both are kept in the history, though an application's session has no name
             Dim db As New DBAccess

@@ -57,26 +57,6 @@ Public Class MonitorTests
         GetType(OfficeServiceMonitor.Form1).GetMethod("UpdateServiceStatus", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(m_Form, Nothing)
     End Sub
 
-    Private Shared Sub PumpUntil(done As Func(Of Boolean))
-        Dim until As Date = Now.AddSeconds(15)
-        Do Until done() OrElse Now > until
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        Loop
-    End Sub
-
-    ''' <summary>Answers the next modal window of type T (a dialog or a message box) on its own loop.</summary>
-    Private Shared Sub Answer(Of T As Form)(answer As Action(Of T))
-        Dim tm As New Timer With {.Interval = 50}
-        AddHandler tm.Tick, Sub()
-                                Dim dlg As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Modal)
-                                If dlg Is Nothing Then Return
-                                tm.Dispose()
-                                answer(dlg)
-                            End Sub
-        tm.Start()
-    End Sub
-
     Private Shared Sub AnswerYes()
         Answer(Of Form)(Sub(box) box.Controls.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Yes").PerformClick())
     End Sub
@@ -136,11 +116,11 @@ Public Class MonitorTests
         Ctl(Of Button)("btnState").PerformClick()
         Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", eventLogType)
         Dim log As Func(Of String) = Function() String.Concat(Directory.GetFiles(events, "*.log", SearchOption.AllDirectories).Select(Function(f) File.ReadAllText(f)))
-        PumpUntil(Function() log().Contains("Stopping Office Messenger Service"))
+        PumpUntil(Function() log().Contains("Stopping Office Messenger Service"), 15)
         PumpUntil(Function()
                       UpdateStatus()
                       Return Ctl(Of Button)("btnState").Text = "Start"
-                  End Function)
+                  End Function, 15)
         Assert.Equal("Service Status: SERVICE_STOPPED", Ctl(Of StatusBar)("StatusBar1").Text)
         Assert.True(Ctl(Of Button)("BtnInstall").Enabled)
         Assert.Contains("No licence for OIM", log())
@@ -185,14 +165,14 @@ Public Class MonitorTests
         Ctl(Of Button)("BtnTrace").PerformClick()
         Assert.Equal("Tracing", Ctl(Of Button)("BtnTrace").Text)
         ' The dispatcher logs the change, and the command is routed on while tracing is on.
-        PumpUntil(Function() log.Text.Contains("Tracing ") AndAlso trace.Items.Count > 0)
+        PumpUntil(Function() log.Text.Contains("Tracing ") AndAlso trace.Items.Count > 0, 15)
         UpdateStatus()
         Assert.Contains("Tracing ", log.Text)
         Assert.Contains(HDR_VAR.ON_VAR, trace.Items.Cast(Of ListViewItem)().Select(Function(i) CType([Enum].Parse(GetType(HDR_VAR), i.SubItems(3).Text), HDR_VAR)))
 
         Ctl(Of Button)("BtnTrace").PerformClick()
         Assert.Equal("Trace", Ctl(Of Button)("BtnTrace").Text)
-        PumpUntil(Function() log.Text.Contains("Tracing " & HDR_VAR.OFF_VAR.ToString()))
+        PumpUntil(Function() log.Text.Contains("Tracing " & HDR_VAR.OFF_VAR.ToString()), 15)
         Assert.Contains("Tracing " & HDR_VAR.OFF_VAR.ToString(), log.Text)
     End Sub
 

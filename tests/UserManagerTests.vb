@@ -39,18 +39,6 @@ Public Class UserManagerTests
         Return f.Menu.MenuItems(0).MenuItems(0).Text
     End Function
 
-    ''' <summary>Answers the next dialog of type T that opens, from within its modal loop.</summary>
-    Private Shared Sub Answer(Of T As Form)(answer As Action(Of T))
-        Dim tm As New Timer With {.Interval = 50}
-        AddHandler tm.Tick, Sub()
-                                Dim dlg As T = Application.OpenForms.OfType(Of T)().FirstOrDefault()
-                                If dlg Is Nothing Then Return
-                                tm.Dispose()
-                                answer(dlg)
-                            End Sub
-        tm.Start()
-    End Sub
-
     <Fact>
     Public Sub SavedUserConnectsAtStartAndDisconnectFreesTheSlot()
         SaveSettings(m_Server.UserName, m_Server.Password, True)
