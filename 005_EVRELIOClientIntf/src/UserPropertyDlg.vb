@@ -129,7 +129,7 @@ Public Class UserPropertyDlg
             End If
             u = New USER_INFO
         End If
-        u.LogonName = TxtLogonName.Text
+        u.LogonName = TxtLogonName.Text.ToUpper
         u.FirstName = TxtFirstName.Text
         u.LastName = TxtLastName.Text
         u.Description = TxtDescription.Text
