@@ -1507,6 +1507,7 @@ Public Class DBRemoteAccess
 
 							Dim stmMemStream As New MemoryStream(bval, 0, bval.Length)
 							Dim bin As New Runtime.Serialization.Formatters.Binary.BinaryFormatter
+							bin.Binder = New Strucks.AlertMsgBinder
 							bin.AssemblyFormat = Runtime.Serialization.Formatters.FormatterAssemblyStyle.Simple
 							Dim mt As Strucks.ALERT_MSG
 							mt = CType(bin.Deserialize(stmMemStream), Strucks.ALERT_MSG)

@@ -1636,6 +1636,7 @@ Public Class DBRemoteSQL
                     tInfo(index).UserName = row.Item("UserName")
                     Dim bytes() As Byte = row.Item("Message")
                     Dim formatter As New BinaryFormatter()
+                    formatter.Binder = New AlertMsgBinder
                     formatter.AssemblyFormat = Runtime.Serialization.Formatters.FormatterAssemblyStyle.Simple
                     tInfo(index).Message = formatter.Deserialize(New MemoryStream(bytes, 0, bytes.Length))
                 Next

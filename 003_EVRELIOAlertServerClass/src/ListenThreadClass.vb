@@ -410,6 +410,7 @@ Public Class ListenThreadClass
 
         'allocate binary formatter
         Dim bin As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+        bin.Binder = New AlertMsgBinder
 
         Try
             'translate stream to object

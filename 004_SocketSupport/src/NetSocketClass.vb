@@ -328,6 +328,7 @@ Public Class NetSocketClass
      Dim inMsg As ALERT_MSG = Nothing
      Dim stream = New MemoryStream(m_Buffer, 0, m_HdrLen)
      Dim formatter = New BinaryFormatter
+     formatter.Binder = New AlertMsgBinder
 
      formatter.AssemblyFormat = Runtime.Serialization.Formatters.FormatterAssemblyStyle.Simple
 

@@ -520,6 +520,27 @@ Public Module Strucks
             Return RETURN_CODE.OK
         End Function
     End Class
+
+    ''' <summary>
+    ''' Set as the Binder of every BinaryFormatter that reads an ALERT_MSG or its DataObj from a
+    ''' socket or a database: only the types of this library, plain values, strings, ArrayList and
+    ''' arrays of these are read; any other type throws a SerializationException.
+    ''' </summary>
+    Public Class AlertMsgBinder
+        Inherits System.Runtime.Serialization.SerializationBinder
+
+        Public Overrides Function BindToType(ByVal assemblyName As String, ByVal typeName As String) As Type
+            Dim asm As Reflection.Assembly = GetType(ALERT_MSG).Assembly
+            If New Reflection.AssemblyName(assemblyName).Name <> asm.GetName().Name Then asm = GetType(String).Assembly
+            Dim t As Type = asm.GetType(typeName)
+            Dim e As Type = t
+            While e IsNot Nothing AndAlso e.IsArray
+                e = e.GetElementType()
+            End While
+            If e IsNot Nothing AndAlso (e.Assembly Is GetType(ALERT_MSG).Assembly OrElse e.IsPrimitive OrElse e Is GetType(String) OrElse e Is GetType(Date) OrElse e Is GetType(Decimal) OrElse e Is GetType(Object) OrElse e Is GetType(ArrayList)) Then Return t
+            Throw New System.Runtime.Serialization.SerializationException("Unexpected type in message: " & typeName)
+        End Function
+    End Class
 #Region "Alert Message"
     <Serializable()> _
     Public Structure FILE_ALERT_MSG

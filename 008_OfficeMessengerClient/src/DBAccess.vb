@@ -185,6 +185,7 @@ Public Class DBAccess
                         buf = row.Item("AlertMsg")
                         packbuf = New MemoryStream(buf, 0, buf.Length)
                         formatter = New BinaryFormatter
+                        formatter.Binder = New AlertMsgBinder
                         formatter.AssemblyFormat = Runtime.Serialization.Formatters.FormatterAssemblyStyle.Simple
                         ser = formatter.Deserialize(packbuf)
                         value(idx).Obj = ser
@@ -246,6 +247,7 @@ Public Class DBAccess
                         buf = row.Item("AlertMsg")
                         packbuf = New MemoryStream(buf, 0, buf.Length)
                         formatter = New BinaryFormatter
+                        formatter.Binder = New AlertMsgBinder
                         formatter.AssemblyFormat = Runtime.Serialization.Formatters.FormatterAssemblyStyle.Simple
                         ser = formatter.Deserialize(packbuf)
                         value(idx).Obj = ser
