@@ -48,6 +48,10 @@ Public Class DataBaseTests
         Assert.Equal(RETURN_CODE.RC_Failed_Wrong_Password, db.LoadDataBase("ann", "secreT"))
         Assert.Equal(RETURN_CODE.RC_Failed_No_Name_in_DB, db.LoadDataBase("nobody", "secret"))
         Assert.Equal(RETURN_CODE.RC_Failed_Password_Change_Needed, db.LoadDataBase("eve", "eve"))
+        ' The built-in accounts need their own password, and an application may not pose as the monitor.
+        Assert.Equal(RETURN_CODE.RC_Failed_No_Name_in_DB, db.LoadDataBase("Dispatch", "guess"))
+        Assert.Equal(RETURN_CODE.RC_Failed_No_Name_in_DB, db.LoadDataBase("SERVICEMONITOR", "guess"))
+        Assert.Equal(RETURN_CODE.RC_Failed_No_Name_in_DB, db.LoadDataBase("APPLICATION", "SERVICEMONITOR"))
         ' The messenger and the user manager send the name upper-cased; names compare without case.
         Dim upper As Integer = db.LoadDataBase("ANN", "secret")
         Assert.True(upper >= 0)
@@ -96,6 +100,9 @@ Public Class DataBaseTests
         Assert.Equal(-1, db.AddGroup(Group(5, "ops")))
         db.AddUser(User("ann", "a", 3))
         db.AddUser(User("bob", "b", 4))
+        db.AddUser(User("cy", "c"))
+        ' The Access variant allows a user row without Groups.
+        If type = DBFILETYPE.MSACCESS Then Process.Start("sqlite3", """" & m_File & """ ""UPDATE UsersTbl SET Groups = NULL WHERE Name = 'cy'""").WaitForExit()
 
         Assert.Equal(1, db.ModGroup(New GROUP_INFO With {.Index = 3, .Name = "operations", .Description = "night shift"}))
         Assert.Equal("night shift", db.GetGroup("operations").Description)
@@ -150,7 +157,7 @@ Public Class DataBaseTests
         Dim db As AlertDBRemote = Fresh(type)
         Dim hello As New ALERT_MSG With {.Sequence = 111, .ToName = "ann", .DataObj = "hello"}
         Dim old As New ALERT_MSG With {.Sequence = 222, .ToName = "ann", .DataObj = "old"}
-        Dim forBob As New ALERT_MSG With {.Sequence = 333, .ToName = "bob", .DataObj = "hi bob"}
+        Dim forBob As New ALERT_MSG With {.Sequence = 333, .ToName = "bob", .DataObj = New String("b"c, 6000)}
         For Each m As ALERT_MSG In {hello, old, forBob}
             Dim day As Date = If(m Is old, Now.AddDays(-10), Now)
             Assert.Equal(1, db.AddAlertMessage(New ALERT_MESSAGE_DB With {.MSequence = m.Sequence.ToString, .Status = STATUS_DB.MSG_NEW,
@@ -166,7 +173,14 @@ Public Class DataBaseTests
         Assert.Equal(1, db.DelAlertMessageFromDate(5))
         Assert.Null(db.GetAlertMessages(STATUS_DB.MSG_NEW, "ann"))
         Assert.Single(db.GetAlertMessages(STATUS_DB.MSG_SENT, "ann"))
+        Assert.Equal(forBob.DataObj, CType(db.GetAlertMessages(STATUS_DB.MSG_NEW, "bob")(0).Message, ALERT_MSG).DataObj)
+        MyOptions.Settings.DatabaseFakeDelete = False
         Assert.Equal(1, db.DeleteAlertMessage(forBob, STATUS_DB.MSG_DELETED, "bob"))
         Assert.Null(db.GetAlertMessages(STATUS_DB.MSG_NEW, "bob"))
+        Assert.Null(db.GetAlertMessages(STATUS_DB.MSG_DELETED, "bob"))
+        ' With fake delete the row stays, marked deleted.
+        MyOptions.Settings.DatabaseFakeDelete = True
+        Assert.Equal(1, db.DeleteAlertMessage(hello, STATUS_DB.MSG_DELETED, "ann"))
+        Assert.Single(db.GetAlertMessages(STATUS_DB.MSG_DELETED, "ann"))
     End Sub
 End Class

@@ -100,7 +100,8 @@ Public Class ServerTests
             WaitUntil(Function() srv.Remote.GetAlertMessages(STATUS_DB.MSG_READ, "bob") IsNot Nothing)
             b.Sock.SendMessage(HDR_TP.SETUP, HDR_VAR.UPDATE_POPUP_STATUS, replay.Sequence, STATUS_DB.DELETED)
             WaitUntil(Function() srv.Remote.GetAlertMessages(STATUS_DB.MSG_READ, "bob") Is Nothing)
-            Assert.Null(srv.Remote.GetAlertMessages(STATUS_DB.MSG_DELETED, "bob"))
+            ' The default configuration (DatabaseFakeDelete) only marks the message deleted.
+            Assert.Single(srv.Remote.GetAlertMessages(STATUS_DB.MSG_DELETED, "bob"))
         End Using
     End Sub
 

@@ -416,7 +416,7 @@ Public Class Form1
 
             Me.LogText.AppendText(vbNewLine & "Connecting to Service" & vbNewLine)
             ' Connect to the service only
-            If Me.m_Remote.Connect("localhost", "SERVICEMONITOR", "") = 0 Then
+            If Me.m_Remote.Connect("localhost", "SERVICEMONITOR", config.MonitorPassword) = 0 Then
                 Me.LogText.AppendText("Connected to Service" & vbNewLine)
                 Me.m_Remote.WantAck = True
                 AddHandler Me.m_Remote.readmsg, AddressOf Me.RemoteMessageRecv

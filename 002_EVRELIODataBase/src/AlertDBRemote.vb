@@ -9,6 +9,7 @@ Imports EVRELIO.Strucks
 
 
     Public Shared g_Remotes() As RemoteUser
+    Private Shared g_RemotesLock As New Object
     Public Shared g_ToDispatchEvent As Threading.ManualResetEvent
 
     Public Shared g_ToDispatchQue As Queue = Nothing
@@ -487,14 +488,16 @@ Imports EVRELIO.Strucks
 
 
     Private Sub FreeRemoteUser(ByRef index As Integer)
-        If index > -1 AndAlso index < g_Remotes.Length Then
-            If g_Remotes(index) IsNot Nothing Then
-                WriteDisconnectVar(index)
+        SyncLock g_RemotesLock
+            If index > -1 AndAlso index < g_Remotes.Length Then
+                If g_Remotes(index) IsNot Nothing Then
+                    WriteDisconnectVar(index)
 
-                g_Remotes(index) = Nothing
-                WriteToLog(ALERT_LEVEL.DEBUG, "DB FreeRemoteUser inx=" & index)
+                    g_Remotes(index) = Nothing
+                    WriteToLog(ALERT_LEVEL.DEBUG, "DB FreeRemoteUser inx=" & index)
+                End If
             End If
-        End If
+        End SyncLock
 
     End Sub
 
@@ -655,31 +658,33 @@ Imports EVRELIO.Strucks
 
     Public Function RegisterRemoteUser(ByRef user As String, ByRef pass As String) As Integer
         Dim mindex As Integer = -1
-        If g_Remotes Is Nothing Then
-            ReDim g_Remotes(0)
-            mindex = 0
-            g_Remotes(mindex) = New RemoteUser
-            g_Remotes(mindex).Que = New Queue
-            WriteToLog(ALERT_LEVEL.DEBUG, "DB Allocate AllocateRemoteUser inx=" & mindex)
-
-        Else
-            For mindex = 0 To g_Remotes.Length - 1
-                If g_Remotes(mindex) Is Nothing Then
-                    g_Remotes(mindex) = New RemoteUser
-                    g_Remotes(mindex).Que = New Queue
-                    WriteToLog(ALERT_LEVEL.DEBUG, "DB Reuse AllocateRemoteUser inx=" & mindex)
-
-                    Exit For
-                End If
-            Next
-            If mindex = g_Remotes.Length Then
-                ReDim Preserve g_Remotes(mindex)
+        SyncLock g_RemotesLock
+            If g_Remotes Is Nothing Then
+                ReDim g_Remotes(0)
+                mindex = 0
                 g_Remotes(mindex) = New RemoteUser
-                g_Remotes(mindex).Que = New Queue
-                WriteToLog(ALERT_LEVEL.DEBUG, "DB Expand AllocateRemoteUser inx=" & mindex)
+                g_Remotes(mindex).Que = Queue.Synchronized(New Queue)
+                WriteToLog(ALERT_LEVEL.DEBUG, "DB Allocate AllocateRemoteUser inx=" & mindex)
 
+            Else
+                For mindex = 0 To g_Remotes.Length - 1
+                    If g_Remotes(mindex) Is Nothing Then
+                        g_Remotes(mindex) = New RemoteUser
+                        g_Remotes(mindex).Que = Queue.Synchronized(New Queue)
+                        WriteToLog(ALERT_LEVEL.DEBUG, "DB Reuse AllocateRemoteUser inx=" & mindex)
+
+                        Exit For
+                    End If
+                Next
+                If mindex = g_Remotes.Length Then
+                    ReDim Preserve g_Remotes(mindex)
+                    g_Remotes(mindex) = New RemoteUser
+                    g_Remotes(mindex).Que = Queue.Synchronized(New Queue)
+                    WriteToLog(ALERT_LEVEL.DEBUG, "DB Expand AllocateRemoteUser inx=" & mindex)
+
+                End If
             End If
-        End If
+        End SyncLock
         Return mindex
 
     End Function
@@ -740,11 +745,14 @@ Imports EVRELIO.Strucks
         index = RegisterRemoteUser(uname, upass)
         If CheckDataBase() = RETURN_CODE.RC_SUCCESS Then
 
-            If (uname = "Dispatch") Then
+            ' The built-in accounts need their own password: "Dispatch" for the dispatcher, the
+            ' MonitorPassword setting (empty by default) for the service monitor. An application
+            ' may not name its session SERVICEMONITOR. Anything else is checked as a user's login.
+            If (uname = "Dispatch") AndAlso (upass = "Dispatch") Then
                 WriteConnectVar(uname, upass, index)
                 Return index
             End If
-            If (uname = "APPLICATION") Then
+            If (uname = "APPLICATION") AndAlso (upass <> "SERVICEMONITOR") Then
                 ' '' For automatic test (test appliance)
                 If (upass = "") Then
                     WriteConnectVar(uname, upass, index)
@@ -754,7 +762,7 @@ Imports EVRELIO.Strucks
 
                 Return index
             End If
-            If (uname = "SERVICEMONITOR") Then
+            If (uname = "SERVICEMONITOR") AndAlso (upass = MyOptions.Settings.MonitorPassword) Then
                 WriteConnectVar(uname, upass, index)
                 Return index
             End If
@@ -763,18 +771,18 @@ Imports EVRELIO.Strucks
             Dim user As USER_INFO
             user = GetUser(uname)
             If user Is Nothing Then
-                Return RETURN_CODE.RC_Failed_No_Name_in_DB
+                Return FreeFailedLogin(index, RETURN_CODE.RC_Failed_No_Name_in_DB)
             End If
             Dim b() As Byte
             b = System.Text.Encoding.UTF8.GetBytes(upass)
             ReDim Preserve b(9)
             For i = 0 To 9
-                If (b(i) <> user.Password(i)) Then Return RETURN_CODE.RC_Failed_Wrong_Password
+                If (b(i) <> user.Password(i)) Then Return FreeFailedLogin(index, RETURN_CODE.RC_Failed_Wrong_Password)
             Next
 
             If (user.ChangePassword = True) Then
                 If (upass.ToUpper = uname.ToUpper) Then
-                    Return RETURN_CODE.RC_Failed_Password_Change_Needed
+                    Return FreeFailedLogin(index, RETURN_CODE.RC_Failed_Password_Change_Needed)
                 Else
                     WriteConnectVar(uname, upass, index)
                     Return index
@@ -785,8 +793,16 @@ Imports EVRELIO.Strucks
             End If
 
         Else
-            Return RETURN_CODE.RC_Failed
+            Return FreeFailedLogin(index, RETURN_CODE.RC_Failed)
         End If
+    End Function
+
+    ' A refused login gives its slot back; it was never announced to the dispatcher.
+    Private Function FreeFailedLogin(ByVal index As Integer, ByVal rc As RETURN_CODE) As RETURN_CODE
+        SyncLock g_RemotesLock
+            g_Remotes(index) = Nothing
+        End SyncLock
+        Return rc
     End Function
 
     Public Function CheckDataBase() As RETURN_CODE
@@ -947,18 +963,18 @@ Imports EVRELIO.Strucks
         If DbConn.GetType Is GetType(DBRemoteSQL) Then
             Dim sa As DBRemoteSQL = CType(DbConn, DBRemoteSQL)
             If MyOptions.Settings.DatabaseFakeDelete = True Then
-                mRet = sa.DeleteAlertMessage(msg, State, Name)
-            Else
                 mRet = sa.UpdateAlertMessage(msg, State, Name)
+            Else
+                mRet = sa.DeleteAlertMessage(msg, State, Name)
             End If
 
         End If
         If DbConn.GetType Is GetType(DBRemoteAccess) Then
             Dim sa As DBRemoteAccess = CType(DbConn, DBRemoteAccess)
             If MyOptions.Settings.DatabaseFakeDelete = True Then
-                mRet = sa.DeleteAlertMessage(msg, State, Name)
-            Else
                 mRet = sa.UpdateAlertMessage(msg, State, Name)
+            Else
+                mRet = sa.DeleteAlertMessage(msg, State, Name)
             End If
 
         End If

@@ -190,7 +190,7 @@ Public Class DBRemoteAccess
 		  & "RequireResponce,IntervalTime,MaxSend,AlternativeUser,Email_Time,Text_Time,Popup_Time,Groups,PWD,ChangePassword) " _
 		 & "VALUES (@P1,@P2,@P3,@P4,@P6,@P7,@P8,@P9,@P10,@P11,@P12,@P14,@P15,@P16,@P17,@P18,@P19,@P20,@P21,@P22,@P23,@P24) "
 		Dim retValue As Integer
-		Dim oleError As OleDbException
+		Dim oleError As Exception
 
 		If Not DbConn Is Nothing Then
 			If (DbConn.ConnectionString = "") Then
@@ -252,7 +252,7 @@ Public Class DBRemoteAccess
 			& "RequireResponce = ?, IntervalTime = ?, MaxSend = ?, AlternativeUser = ?, FirstName = ?, LastName = ?, Description = ?, Email_Time = ?, Text_Time = ?, Popup_Time = ?, PWD = ?, ChangePassword = ? WHERE Name = ?"
 
 		Dim retValue As Integer
-		Dim oleError As OleDbException
+		Dim oleError As Exception
 
 		If Not DbConn Is Nothing Then
 			If (DbConn.ConnectionString = "") Then
@@ -697,6 +697,7 @@ Public Class DBRemoteAccess
 				If (table.Rows.Count > 0) Then
 					For Each dr In table.Rows
 						name = CType(dr("Name"), String)
+						If dr("Groups") Is DBNull.Value Then Continue For
 						groups = CType(dr("Groups"), Byte())
 						newMask = 0
 						For idx = 0 To 49
@@ -760,7 +761,7 @@ Public Class DBRemoteAccess
 				If (table.Rows.Count > 0) Then
 					DbConn.Open()
 					For Each dr In table.Rows
-
+						If dr("Groups") Is DBNull.Value Then Continue For
 						groups = CType(dr("Groups"), Byte())
 
 
@@ -1536,7 +1537,7 @@ Public Class DBRemoteAccess
 		Dim storeBuffer() As Byte
 		Dim PositionCnt As Integer
 		storeBuffer = New Byte(5000) {}
-		Dim stmMemStream As New MemoryStream(storeBuffer)
+		Dim stmMemStream As New MemoryStream()
 		Dim b As System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
 
 		Try
@@ -1544,6 +1545,7 @@ Public Class DBRemoteAccess
 			b = New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
 			b.Serialize(stmMemStream, msg.Message)
 			PositionCnt = CType(stmMemStream.Position, Integer)
+			storeBuffer = stmMemStream.ToArray()
 
 		Catch
 

@@ -1665,19 +1665,18 @@ Public Class DBRemoteSQL
           "(Sequence,Status,MsgDate,MsgRead,MsgDeleted,UserName,Message,MessageIndex) " + _
           "VALUES (@P1,@P2,@P3,@P4,@P5,@P6,@P7,@P8) "
 
-        ' The MemoryStream wraps this fixed 5001-byte array and cannot grow. A message whose
-        ' serialized form is larger makes Serialize throw; that exception is ignored and size
-        ' keeps its initial 0.
+        ' The MemoryStream grows with the message, and bytes then holds the whole serialized
+        ' form. If Serialize throws, that exception is ignored and size keeps its initial 0.
         Dim bytes(5000) As Byte
-        Dim Stream As New MemoryStream(bytes)
+        Dim Stream As New MemoryStream()
         Dim size As Integer
         Try
             Dim formatter As New BinaryFormatter()
             formatter.Serialize(Stream, msg.Message)
-            ' Position after Serialize is the serialized length. @P7 is sized with it so that
-            ' only those bytes of the buffer are sent, not the unused tail. Example: a
-            ' 312-byte serialization gives size 312.
+            ' Position after Serialize is the serialized length, and @P7 is sized with it.
+            ' Example: a 312-byte serialization gives size 312.
             size = Stream.Position
+            bytes = Stream.ToArray()
         Catch ex As Exception
         End Try
 

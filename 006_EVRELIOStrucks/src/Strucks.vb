@@ -64,6 +64,7 @@ Public Class MySettings
         ' falls back to its default.
         writer.WriteStartElement("Remotting")
         writer.WriteAttributeString("Port", RemotePort.ToString())
+        writer.WriteAttributeString("MonitorPassword", MonitorPassword)
         writer.WriteEndElement()
 
         writer.WriteStartElement("Database")
@@ -104,6 +105,7 @@ Public Class MySettings
         SMTPPort = 25
         ListenPort = 9007
         RemotePort = 9006
+        MonitorPassword = ""
         DatabaseType = DBFILETYPE.ACCESSDATAFILE
         DatabaseName = "AlertDB.MDB"
         DatabaseAddress = ""
@@ -191,6 +193,10 @@ Public Class MySettings
                 Att = node.Attributes.GetNamedItem("Port")
                 If (Not Att Is Nothing) Then
                     RemotePort = CInt(Att.InnerText)
+                End If
+                Att = node.Attributes.GetNamedItem("MonitorPassword")
+                If (Not Att Is Nothing) Then
+                    MonitorPassword = Att.InnerText
                 End If
             Next
             nodelist = xt.SelectNodes("/Config/Database")
@@ -287,6 +293,8 @@ Public Module Strucks
         ' socket information
         Public ListenPort As Integer
         Public RemotePort As Integer
+        ' password of the SERVICEMONITOR login over remoting; GetOptions does not hand it out
+        Public MonitorPassword As String
 
 
         ' database information
