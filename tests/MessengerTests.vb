@@ -191,6 +191,8 @@ Public Class MessengerTests
         SaveSettings("ANN", "annpw", autoConnect:=True)
         Dim f As Form1 = StartMessenger()
         Assert.True(Connected(f, "ANN"))
+        ' the saved password is not kept as plain text
+        Assert.DoesNotContain("annpw", File.ReadAllText("OfficeMessengerClient.Config"))
         Member(Of ListView)(f, "ListCtl").Columns(1).Width = 123
         Member(Of OfficeMessengerClient.MySettings)(f, "MyOptions").g_SavePassword = False
         Member(Of OfficeMessengerClient.MySettings)(f, "MyOptions").g_AutoConnect = False
@@ -221,7 +223,13 @@ Public Class MessengerTests
         Dim options As OfficeMessengerClient.MySettings = Member(Of OfficeMessengerClient.MySettings)(f, "MyOptions")
         Assert.True(options.g_Sound)
         Assert.Equal({"ANN", "annpw", CStr(m_Server.ListenPort)}, {options.g_Username, options.g_Password, options.g_Port})
-        Assert.Contains("Applications", Member(Of TreeView)(f, "TreeView1").Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+        Dim tree As TreeView = Member(Of TreeView)(f, "TreeView1")
+        Assert.Contains("Applications", tree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+        ' the Applications root offers nothing to send to
+        Assert.True(f.Connectproc(False) AndAlso Connected(f, "ANN"))
+        tree.SelectedNode = tree.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "Applications")
+        CallPrivate(f, "TreeMenu_Popup", Member(Of ContextMenu)(f, "TreeMenu"), EventArgs.Empty)
+        Assert.Empty(Member(Of ContextMenu)(f, "TreeMenu").MenuItems)
     End Sub
 
     <Fact>
@@ -241,7 +249,8 @@ Public Class MessengerTests
         m_Server.Remote.AddUser(TestServer.NewUser("DAN", "danpw"))
         m_Server.Remote.AddGroup(New GROUP_INFO With {.Index = 2, .Name = "OPS", .Description = ""})
         m_Server.Remote.DelUser("CARL")
-        Assert.True(PumpUntil(Function() Node(f, "Users", "DAN") IsNot Nothing AndAlso Node(f, "Groups", "OPS") IsNot Nothing AndAlso Node(f, "Users", "CARL") Is Nothing))
+        m_Server.Remote.DelGroup("SALES")
+        Assert.True(PumpUntil(Function() Node(f, "Users", "DAN") IsNot Nothing AndAlso Node(f, "Groups", "OPS") IsNot Nothing AndAlso Node(f, "Users", "CARL") Is Nothing AndAlso Node(f, "Groups", "SALES") Is Nothing))
     End Sub
 
     <Fact>
@@ -328,6 +337,8 @@ Public Class MessengerTests
     Public Sub HistoryListsAllOrOneSender()
         Dim db As New DBAccess
         db.SetDataBaseName("ANN", "AlertPopup.mdb")
+        ' a message too long for the stored form is refused, not kept as a broken row
+        Assert.ThrowsAny(Of Exception)(Function() db.AddMsg(New ALERT_MSG_DB With {.Obj = New ALERT_MSG With {.DataObj = New String("x"c, 6000)}, .Status = "NEW", .MDate = Now}))
         For i = 0 To 2
             Dim msg As New ALERT_MSG With {.FromName = If(i = 2, "CARL", "BOB"), .Src_ID = HDR_ID.USER, .DataObj = "text " & i, .Str2 = "subject " & i, .iTime = Now.ToString}
             db.AddMsg(New ALERT_MSG_DB With {.Obj = msg, .Status = "READ", .MIndex = i, .FromName = msg.FromName, .MDate = Now, .FromID = msg.Src_ID})
@@ -348,6 +359,9 @@ Public Class MessengerTests
         bob.SendPopupMsg(bob.m_SessionID, "ANN", "subject 3", "text 3", 0)
         Assert.True(PumpUntil(Function() Rows(f).Count = 3))
         Assert.Equal(4, db.GetAllMessages().Select(Function(m) m.MIndex).Distinct().Count())
+        ' a row whose blob holds no message does not cost the rows before it
+        db.AddMsg(New ALERT_MSG_DB With {.Obj = "no message", .Status = "READ", .MIndex = 9, .FromName = "BOB", .MDate = Now})
+        Assert.Equal(4, db.GetAllMessages().Count(Function(m) m.Obj IsNot Nothing))
     End Sub
 
     <Fact>
@@ -375,6 +389,10 @@ Public Class MessengerTests
             Next
             Assert.True(PumpUntil(Function() Find(got, Function(m) m.Str2 = "second") IsNot Nothing))
             Assert.Equal({"first", "second"}, {CStr(Find(got, Function(m) m.Str2 = "first").DataObj), CStr(Find(got, Function(m) m.Str2 = "second").DataObj)})
+            ' a link that can no longer send is closed, not left as connected
+            c.MySock.Shutdown(Net.Sockets.SocketShutdown.Send)
+            c.SendData("lost")
+            Assert.Equal(CInt(eSocketStatus.SocketClosed), c.m_Status)
         End Using
         listener.Stop()
     End Sub

@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Reflection
-Imports System.Runtime.Serialization.Formatters.Binary
 Imports EVRELIO.ClientIntf
 Imports EVRELIO.Strucks.Strucks
 Imports Xunit
@@ -25,10 +24,9 @@ Public Class UserManagerTests
         s.save(m_Config)
     End Sub
 
+    ' Reads the settings file as the program does (its module MyPrivate), the password back in plain text.
     Private Function ReadSettings() As UserManager.MySettings
-        Using f As New FileStream(m_Config, FileMode.Open)
-            Return CType(New BinaryFormatter().Deserialize(f), UserManager.MySettings)
-        End Using
+        Return CType(GetType(UserManager.Form1).Assembly.GetType("UserManager.MyPrivate").GetMethod("Load").Invoke(Nothing, {m_Config}), UserManager.MySettings)
     End Function
 
     Private Shared Function Remote(f As UserManager.Form1) As AlertRemoteClass

@@ -23,7 +23,8 @@ Public Class ALERTClass
   m_Port = port
   m_Done = False
   m_Set = New System.Threading.ManualResetEvent(False)
-  ALERTQueue = New Queue
+  ' the caller enqueues while the worker thread dequeues
+  ALERTQueue = Queue.Synchronized(New Queue)
   ResponceQueue = New Queue
   ALERTThread = New System.Threading.Thread(AddressOf Me.Dispatch)
   ALERTThread.Start()
@@ -102,7 +103,8 @@ Public Class ALERTClass
      End If
      If Cli.m_Status = eSocketStatus.Connected Then
       Cli.SendData(MsgObj)
-      send = False
+      ' a send that closed the link is tried again after the reconnect
+      If Cli.m_Status = eSocketStatus.Connected Then send = False
      Else
       Me.Display("Retry")
      End If

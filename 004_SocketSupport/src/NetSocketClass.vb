@@ -51,6 +51,9 @@ Public Class NetSocketClass
    ' Establish the remote endpoint for the socket.
    MySock = ConnectSocket(IpAddress, Port)
    ' Connect to a Remote server
+   ' a new link starts with a header, whatever the last one left half read
+   m_GotHdr = False
+   m_BufLen = 0
 
    MySock.BeginReceive(m_Buffer, 0, 4, SocketFlags.None, New AsyncCallback(AddressOf DoReadCallBack), MySock)
    m_Status = eSocketStatus.Connected
@@ -288,6 +291,9 @@ Public Class NetSocketClass
 
   Catch e As SocketException
    Console.WriteLine("Failed to serialize. Reason: " & e.Message)
+   ' the link is gone: close it and tell the caller, as a failed read does
+   DisConnect()
+   RaiseEvent SockError(e.Message, m_SessionID)
   Catch e As SerializationException
    Console.WriteLine("Failed to serialize. Reason: " & e.Message)
    Throw
@@ -309,9 +315,9 @@ Public Class NetSocketClass
     Return
    End If
    If Not m_GotHdr Then
-    m_BufLen = received
+    m_BufLen += received
     If m_BufLen = 4 Then
-     HDR_Str = System.Text.Encoding.UTF8.GetString(m_Buffer)
+     HDR_Str = System.Text.Encoding.UTF8.GetString(m_Buffer, 0, 4)
      m_HdrLen = CInt(HDR_Str)
      m_GotHdr = True
      m_BufLen = 0
@@ -319,6 +325,9 @@ Public Class NetSocketClass
       New AsyncCallback(AddressOf DoReadCallBack), MySocket)
      Return
     End If
+    ' a header that came short: read the rest of it after what came
+    MySocket.BeginReceive(m_Buffer, m_BufLen, 4 - m_BufLen, SocketFlags.None, _
+     New AsyncCallback(AddressOf DoReadCallBack), MySocket)
    Else
     ' a body may come in several reads: keep what has arrived and read the rest after it
     m_BufLen += received
@@ -343,6 +352,7 @@ Public Class NetSocketClass
      End Try
      m_GotHdr = False
      m_HdrLen = 0
+     m_BufLen = 0
      Array.Clear(m_Buffer, 0, READ_BUFFER_SIZE)
      ' a refused login has closed the socket: nothing more to read
      If MySock Is Nothing Then Return

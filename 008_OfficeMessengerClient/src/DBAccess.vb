@@ -15,7 +15,11 @@ Public Class DBAccess
     Private g_MyName As String = ""
 
     Sub DBrelease()
-        MutxLock.ReleaseMutex()
+        ' Only the thread that created the mutex owns it; elsewhere ReleaseMutex throws.
+        Try
+            MutxLock.ReleaseMutex()
+        Catch exp As ApplicationException
+        End Try
         DbConn.Close()
         DbConn.Dispose()
     End Sub
@@ -105,7 +109,8 @@ Public Class DBAccess
             formatter.Serialize(ser, msg.Obj)
             bret = ser.Position() ' current position of the stream is the serialized length
         Catch exp
-
+            ' a message that does not fit the buffer is not stored as a broken row
+            Throw
         End Try
         SyncLock (MutxLock)
             exceptionwarning = sqlstr
@@ -146,7 +151,7 @@ Public Class DBAccess
         Dim cmd As OleDbCommand
         Dim ser As EVRELIO.Strucks.Strucks.ALERT_MSG
         Dim idx, irc As Integer
-        Dim exp As OleDbException
+        Dim exp As Exception
         Dim formatter As BinaryFormatter
         Dim buf() As Byte
         Dim packbuf As MemoryStream
@@ -206,7 +211,7 @@ Public Class DBAccess
         Dim cmd As OleDbCommand
         Dim ser As EVRELIO.Strucks.Strucks.ALERT_MSG
         Dim idx, irc As Integer
-        Dim exp As OleDbException
+        Dim exp As Exception
         Dim formatter As BinaryFormatter
         Dim buf() As Byte
         Dim packbuf As MemoryStream

@@ -449,20 +449,24 @@ Public Class Form1
         If (MyOptions.g_IconInTaskBar) Then
             SysIcon.Visible = False
             Me.Show()
+            ' a window minimized to the tray comes back restored
+            If Me.WindowState = FormWindowState.Minimized Then Me.WindowState = FormWindowState.Normal
         End If
 
     End Sub
     Private Sub MenuItem4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem4.Click
         If (MyOptions.g_IconInTaskBar) Then
             Me.Show()
+            If Me.WindowState = FormWindowState.Minimized Then Me.WindowState = FormWindowState.Normal
         End If
     End Sub
     Private Sub MenuItem5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem5.Click
         Shutdown()
     End Sub
     Dim ExitNow As Boolean = False
-    Private Sub Form1_MinimumSizeChanged1(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.MinimumSizeChanged
-        If (MyOptions.g_IconInTaskBar) Then
+    Private Sub Form1_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
+        ' Minimizing hides the window to the tray when the option is on.
+        If (Me.WindowState = FormWindowState.Minimized) AndAlso (MyOptions.g_IconInTaskBar) Then
             FakeClose()
         End If
     End Sub
@@ -1121,13 +1125,14 @@ Public Class Form1
             Exit Sub
         End If
         Dim FatherNode As String
-        ' The "Users" root offers broadcast and the "Groups" root nothing. Other nodes are
-        ' matched by their parent's text, so children of Applications get no entries.
+        ' The "Users" root offers broadcast and the "Groups" and "Applications" roots nothing.
+        ' Other nodes are matched by their parent's text, so children of Applications get no
+        ' entries.
         Select Case TreeView1.SelectedNode.Text
             Case "Users"
                 MenuAdd = TreeMenu.MenuItems.Add("Broadcast Message")
                 AddHandler MenuAdd.Click, AddressOf BroadcaseMsg_Click
-            Case "Groups"
+            Case "Groups", "Applications"
 
             Case Else
                 FatherNode = TreeView1.SelectedNode.Parent.Text

@@ -2,11 +2,12 @@ Imports System
 Imports System.IO
 Imports System.Runtime.Serialization
 Imports System.Runtime.Serialization.Formatters.Binary
+Imports System.Security.Cryptography
 
 Module MyPrivate
     ''' <summary>
     ''' Never returns Nothing: a missing file or unreadable content yields defaults, and FName is
-    ''' always set to Name.
+    ''' always set to Name. The password comes back plain.
     ''' </summary>
     Public Function Load(ByVal Name As String) As MySettings
         Dim ols As BinaryFormatter
@@ -46,6 +47,12 @@ Module MyPrivate
             Load.g_AudioIn = ""
             Load.g_AudioOut = ""
 
+        Else
+            ' save keeps the password protected for this user; a file saved before that holds it plain
+            Try
+                Load.g_Password = Text.Encoding.UTF8.GetString(ProtectedData.Unprotect(Convert.FromBase64String(Load.g_Password), Nothing, DataProtectionScope.CurrentUser))
+            Catch
+            End Try
         End If
         Load.FName = Name
     End Function

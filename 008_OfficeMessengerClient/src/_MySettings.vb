@@ -1,6 +1,7 @@
 Imports System
 Imports System.Runtime.Serialization.Formatters.Binary
 Imports System.IO
+Imports System.Security.Cryptography
 Imports System.Collections
 
 ''' <summary>
@@ -58,7 +59,11 @@ Public Class MySettings
         ' This clears the password in this object too, not only in the file.
         If Not g_SavePassword Then g_Password = ""
 
+        ' The file holds the password protected for this user (Load reads it back); this object keeps it plain.
+        Dim plain As String = g_Password
+        If plain <> "" Then g_Password = Convert.ToBase64String(ProtectedData.Protect(Text.Encoding.UTF8.GetBytes(plain), Nothing, DataProtectionScope.CurrentUser))
         ols.Serialize(olfs, Me)
+        g_Password = plain
         ' serialize the object 
         olfs.Close()
         ' close a file 
