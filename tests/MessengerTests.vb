@@ -337,10 +337,9 @@ Public Class MessengerTests
     Public Sub HistoryListsAllOrOneSender()
         Dim db As New DBAccess
         db.SetDataBaseName("ANN", "AlertPopup.mdb")
-        ' a message too long for the stored form is refused, not kept as a broken row
-        Assert.ThrowsAny(Of Exception)(Function() db.AddMsg(New ALERT_MSG_DB With {.Obj = New ALERT_MSG With {.DataObj = New String("x"c, 6000)}, .Status = "NEW", .MDate = Now}))
+        ' message 1 is longer than 5000 bytes and is stored whole
         For i = 0 To 2
-            Dim msg As New ALERT_MSG With {.FromName = If(i = 2, "CARL", "BOB"), .Src_ID = HDR_ID.USER, .DataObj = "text " & i, .Str2 = "subject " & i, .iTime = Now.ToString}
+            Dim msg As New ALERT_MSG With {.FromName = If(i = 2, "CARL", "BOB"), .Src_ID = HDR_ID.USER, .DataObj = "text " & i & New String("x"c, If(i = 1, 6000, 0)), .Str2 = "subject " & i, .iTime = Now.ToString}
             db.AddMsg(New ALERT_MSG_DB With {.Obj = msg, .Status = "READ", .MIndex = i, .FromName = msg.FromName, .MDate = Now, .FromID = msg.Src_ID})
         Next
         Dim f As Form1 = LogIn("ANN", "annpw")

@@ -103,13 +103,14 @@ Public Class DBAccess
         Dim bret As Integer
         Dim buf(5000) As Byte
 
-        ser = New MemoryStream(buf)
+        ser = New MemoryStream()
         Try
             formatter = New BinaryFormatter()
             formatter.Serialize(ser, msg.Obj)
             bret = ser.Position() ' current position of the stream is the serialized length
+            buf = ser.ToArray()
         Catch exp
-            ' a message that does not fit the buffer is not stored as a broken row
+            ' a message that can't be serialized is not stored as a broken row
             Throw
         End Try
         SyncLock (MutxLock)
