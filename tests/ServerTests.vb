@@ -47,6 +47,8 @@ Public Class ServerTests
             Dim quiet As USER_INFO = TestServer.NewUser("quiet", "pw")
             quiet.Popup_Send = False
             srv.Remote.AddUser(quiet)
+            Dim a As New Session(srv, srv.UserName, srv.Password)
+            a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.VAR_ACK)
             Dim sessions = {(srv.UserName, "wrong", USTATUS.US_BAD_PASSWORD), ("nobody", "pw", USTATUS.US_UNKNOWN), ("quiet", "pw", USTATUS.US_USER_DISABLED)}.
                 Select(Function(r) (New Session(srv, r.Item1, r.Item2), r.Item3)).ToList()
             For Each refused In sessions
@@ -54,6 +56,9 @@ Public Class ServerTests
                 Assert.Equal(HDR_VAR.VAR_NAK, nak.Msg_Var)
                 Assert.Equal(CInt(refused.Item2), nak.Parm1)
             Next
+            ' A refused session is not kept under the name: its end is announced to no one.
+            Dim b As New Session(srv, srv.UserName, srv.Password)
+            Assert.Equal(HDR_VAR.VAR_USER_CONNECT, a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.VAR_USER_CONNECT OrElse m.Msg_Var = HDR_VAR.VAR_USER_DISCONNECT).Msg_Var)
             Assert.Equal(RETURN_CODE.RC_Failed_Wrong_Password, srv.Remote.LoadDataBase(srv.UserName, "wrong"))
             Assert.Equal(RETURN_CODE.RC_Failed_No_Name_in_DB, srv.Remote.LoadDataBase("nobody", "pw"))
         End Using
@@ -75,9 +80,11 @@ Public Class ServerTests
             Assert.Equal({"at noon", "Lunch", srv.UserName}, {popup.DataObj, popup.Str2, popup.FromName})
             a.Sock.SendGroupMsg(a.Sock.m_SessionID, "ops", "Ops", "deploy", 0)
             Assert.Equal("deploy", b.WaitFor(Function(m) m.Msg_Var = HDR_VAR.VAR_POPUP_MESSAGE).DataObj)
-            srv.Remote.SendPopupMsg(srv.Remote.LoadDataBase(srv.UserName, srv.Password), "BROADCAST", "All", "fire drill", 0)
-            Assert.NotNull(a.WaitFor(Function(m) "fire drill".Equals(m.DataObj)))
-            Assert.NotNull(b.WaitFor(Function(m) "fire drill".Equals(m.DataObj)))
+            ' Some 5 KB serialized: past the server's old 5001-byte send buffer, within the messenger's 5121-byte read buffer.
+            Dim drill As String = "fire drill" & New String("!"c, 4050)
+            srv.Remote.SendPopupMsg(srv.Remote.LoadDataBase(srv.UserName, srv.Password), "BROADCAST", "All", drill, 0)
+            Assert.NotNull(a.WaitFor(Function(m) drill.Equals(m.DataObj)))
+            Assert.NotNull(b.WaitFor(Function(m) drill.Equals(m.DataObj)))
         End Using
     End Sub
 
@@ -128,7 +135,8 @@ Public Class ServerTests
             Dim a As New Session(srv, srv.UserName, srv.Password)
             a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.VAR_ACK)
             Dim inx As Integer = srv.Remote.LoadDataBase(srv.UserName, srv.Password)
-            srv.Remote.SendSystemAlertMsg(inx, New SYSTEM_ALERT_MSG With {.ToUser = "G-ops,U-" & srv.UserName & ",U-carl",
+            ' A listed name that no user has is passed over.
+            srv.Remote.SendSystemAlertMsg(inx, New SYSTEM_ALERT_MSG With {.ToUser = "G-ops,U-nobody,U-" & srv.UserName & ",U-carl",
                 .ErrorCode = ERROR_CODE.e_Severe, .Subject = "Disk full", .Msg = "C: is full", .Ack_Req = ACK_CODE.ACK_WANTED})
             Assert.Equal("Disk full", CType(a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.VAR_ALERT_SYSTEM).DataObj, SYSTEM_ALERT_MSG).Subject)
             ' carl's email hours are all off and dana takes only info alerts: the text to carl is the first mail.
@@ -207,6 +215,7 @@ Public Class ServerTests
     <Fact>
     Public Sub OptionsAreReadAndChangedRemotelyAndTheListenerAndEmailTakeThem()
         Using smtp As New SmtpListener(), srv As New TestServer()
+            Dim monitor As Integer = srv.Remote.LoadDataBase("SERVICEMONITOR", "")
             Dim options As MySettings = srv.Remote.GetOptions()
             Assert.Equal({srv.ListenPort, srv.RemotePort, srv.SmtpPort}, {options.ListenPort, options.RemotePort, options.SMTPPort})
             options.SMTPPort = smtp.Port
@@ -216,6 +225,8 @@ Public Class ServerTests
             Dim saved As New MySettings()
             saved.load(srv.ConfigName)
             Assert.Equal({options.ListenPort, smtp.Port}, {saved.ListenPort, saved.SMTPPort})
+            ' The same options again leave the listener open.
+            srv.Remote.SetOptions(options)
             Dim a As New Session(srv, srv.UserName, srv.Password, options.ListenPort)
             Assert.NotNull(a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.VAR_ACK))
             Dim user As USER_INFO = srv.Remote.GetUser(srv.UserName)
@@ -226,7 +237,23 @@ Public Class ServerTests
             srv.Remote.SendSystemAlertMsg(srv.Remote.LoadDataBase(srv.UserName, srv.Password),
                 New SYSTEM_ALERT_MSG With {.ToUser = "U-" & srv.UserName, .Subject = "New port", .Msg = ""})
             Assert.Contains("Subject: New port", smtp.NextMail())
+            a.Sock.DisConnect()
+            Dim logs As New List(Of String)
+            Assert.NotNull(Poll(srv.Remote, monitor, Function(m)
+                                                         logs.Add(TryCast(m.DataObj, String))
+                                                         Return logs.Last() IsNot Nothing AndAlso logs.Last().StartsWith("Disconnected")
+                                                     End Function))
+            Assert.Single(logs, Function(l) l IsNot Nothing AndAlso l.StartsWith("Opening New Port"))
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub RemotingOnAPortInUseLetsTheStartGoOn()
+        Dim busy As New TcpListener(IPAddress.Any, 0)
+        busy.Start()
+        Dim start As Task = Task.Run(Sub() Call New EVRELIO.AlertServerClass.RemottingThreadClass(CType(busy.LocalEndpoint, IPEndPoint).Port).StopIt())
+        Assert.True(start.Wait(10000), "the start hangs")
+        busy.Stop()
     End Sub
 
     Private Shared Function Listening(port As Integer) As Boolean

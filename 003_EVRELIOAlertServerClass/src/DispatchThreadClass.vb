@@ -105,9 +105,9 @@ Public Class DispatchThreadClass
     'Public interface to stop Thread ----------------------------------------
     Public Sub StopIt()
         If m_Run Then Exit Sub
+        m_Done.Reset()
         m_Run = True
         m_ReadDataEvent.Set()
-        m_Done.Reset()
         m_Done.WaitOne()
     End Sub
 
@@ -123,7 +123,7 @@ Public Class DispatchThreadClass
 
             'setup the Incomming Queue
             InMsgQue = New Queue
-            OutMsgQue = New Queue
+            OutMsgQue = Queue.Synchronized(New Queue) ' the constructor's thread logs to it too
             m_Run = False
 
             Dim RepostSteps As String = "Started " & c_Version & vbCrLf
@@ -132,7 +132,7 @@ Public Class DispatchThreadClass
 
             'Allocate and start all Remote Threads Waiting for in commming
             RepostSteps &= "Allocate DB In que " & vbCrLf
-            DBMsgQue = New Queue
+            DBMsgQue = Queue.Synchronized(New Queue) ' the remoting clients' threads add to it
 
             RepostSteps &= "Allocate DataBase Remotting" & vbCrLf
             RemoteDB = New AlertDBRemote(DBMsgQue, Me.m_ReadDataEvent)
@@ -278,6 +278,7 @@ Public Class DispatchThreadClass
 
         Catch ex As Exception
             WriteToLog(CType(0, ALERT_LEVEL), "Exception" & ex.ToString)
+            m_Start.Set() ' a setup that failed still releases the constructor
         Finally
             WriteToLog(CType(2, ALERT_LEVEL), "Killed")
 
@@ -624,6 +625,7 @@ Public Class DispatchThreadClass
             msg.Msg_Var = HDR_VAR.VAR_NAK
             file_info.Msg = "Exception File" & ex.Message
             msg.DataObj = file_info
+            b_Error = True
         End Try
 
         If b_Error Then
@@ -834,6 +836,7 @@ Public Class DispatchThreadClass
 
         'Find the User in the Local Table
         usr = RemoteDB.GetUser(msg.ToName)
+        If usr Is Nothing Then Exit Sub ' a listed name that no user has; the others still get it
 
         'Need to compose the time out table Find the Day of the week
         Dim dt As Date = Now
@@ -1010,6 +1013,7 @@ Public Class DispatchThreadClass
                     reply.Src_1 = index2
                     reply.Parm1 = CInt(g_Users(index2).Status)
                     RouteMessage(reply)
+                    g_Users(index2) = Nothing ' a refused session is not kept under the user's name
                 End If
 
             Case HDR_VAR.VAR_USER_DISCONNECT

@@ -95,7 +95,7 @@ Public Class EmailNotifyThreadClass
 
       ' Created here when needed, because WriteToLog can run from the constructor before the
       ' worker starts.
-      If OutQue Is Nothing Then OutQue = New Queue
+      If OutQue Is Nothing Then OutQue = Queue.Synchronized(New Queue)
       OutQue.Enqueue(msg)
    End Sub
 
@@ -105,10 +105,10 @@ Public Class EmailNotifyThreadClass
 
       Try
          m_Run = False
-         InMsgQue = New Queue
+         InMsgQue = Queue.Synchronized(New Queue) ' the dispatcher adds to it, as it takes from OutQue
          ' An OutQue that already exists is kept, so entries queued during construction stay in
          ' it.
-         If OutQue Is Nothing Then OutQue = New Queue
+         If OutQue Is Nothing Then OutQue = Queue.Synchronized(New Queue)
 
             e = "Started " + c_Version + vbCrLf
             If MyOptions.Settings.MasterEmailAccount = "" Then
@@ -139,6 +139,7 @@ Public Class EmailNotifyThreadClass
                         ' listed here are dropped with no reply.
                         If (TypeOf msg.DataObj Is SYSTEM_OPTIONS) Then
                             If emailsvr(MyOptions.Settings.SMTPServer, MyOptions.Settings.SMTPPort, MyOptions.Settings.SMTPUsername, MyOptions.Settings.SMTPPassword) <> 0 Then
+                                WriteToLog(ALERT_LEVEL.Warning, "Error " & ErrorMsg)
                             End If
                         ElseIf (msg.DataObj.GetType Is GetType(FILE_ALERT_MSG)) Then
                             ProcessFileEmailMsg(msg)
@@ -337,6 +338,7 @@ ExitAndClose:
             Return (0)
         End If
         Try
+            If SmtpMail IsNot Nothing Then SmtpMail.Dispose() ' the client it replaces
             SmtpMail = New SmtpClient(Host, Port)
             ' 30000 ms is a 30-second limit for each Send.
             SmtpMail.Timeout = 30000

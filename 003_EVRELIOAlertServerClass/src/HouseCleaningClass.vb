@@ -4,7 +4,7 @@ Imports EVRELIO.Strucks
 Imports EVRELIO.Strucks.Strucks
 
 ''' <summary>
-''' Worker that checks its queue once a minute and deletes old alert records each hour.
+''' Worker that checks its queue when a message is queued, else once a minute, and deletes old alert records each hour.
 ''' </summary>
 Public Class HouseCleaningClass
     Dim c_Version As String = "0.0.0.1"
@@ -83,10 +83,10 @@ Public Class HouseCleaningClass
         Dim cleared As Integer
         Try
             m_Run = False
-            InMsgQue = New Queue
+            InMsgQue = Queue.Synchronized(New Queue) ' MessageQue adds to it from the caller's thread
             ' Any OutQue that already exists is replaced, so entries queued in it earlier are not
-            ' kept.
-            OutQue = New Queue
+            ' kept. The dispatcher takes from it.
+            OutQue = Queue.Synchronized(New Queue)
 
             s = "Started " + c_Version + vbCrLf
             If MyOptions.Settings.DatabaseLog = True Then
@@ -115,9 +115,11 @@ Public Class HouseCleaningClass
 
                     End If
                 Else             ' no incoming message. So just do some Idle processing 
-                    ' The hour is checked only after a full 60-second wait with nothing queued.
-                    ' Cleanup therefore runs up to about a minute after the hour changes.
-                    If (m_Done.WaitOne(60000, True)) Then
+                    ' Waits up to 60 seconds, or until StopIt or a queued message wakes it; the hour
+                    ' is then checked. Cleanup therefore runs up to about a minute after the hour changes.
+                    Dim woke As Integer = WaitHandle.WaitAny(New WaitHandle() {m_Done, m_InMessag}, 60000, True)
+                    m_InMessag.Reset()
+                    If (woke = 0) Then
                         GoTo ExitAndClose
                     Else
                         If clear_db <> Now.Hour Then                  '' Do every Hour

@@ -125,9 +125,9 @@ Public Class ListenThreadClass
 
         Try
             'inputQue
-            InMsgQue = New Queue
+            InMsgQue = Queue.Synchronized(New Queue) ' the dispatcher adds to it
             'outputQue
-            m_ToDispatch = New Queue
+            m_ToDispatch = Queue.Synchronized(New Queue) ' the dispatcher takes from it
             'create listsocket array
             socketList = New ArrayList
 
@@ -175,7 +175,7 @@ Public Class ListenThreadClass
                     ' "readable" during the call to Select(), and when it returns, it will have removed all the
                     ' sockets that AREN'T readable frome the list. The other sockets still in the list have something
                     ' to be read.
-                    Socket.Select(socketList, Nothing, Nothing, 250000)
+                    If socketList.Count > 0 Then Socket.Select(socketList, Nothing, Nothing, 250000)
 
                     'if there is something to read
                     If socketList.Count <> 0 Then
@@ -203,10 +203,12 @@ Public Class ListenThreadClass
                                         If (sysoption.ListenPort <> m_PortNum) Then
                                             WriteToLog(ALERT_LEVEL.ERROR_MSG, "Closing Old Port = " & m_PortNum)
                                             'clos socket
-                                            ListenSocket.Close()
+                                            If ListenSocket IsNot Nothing Then ListenSocket.Close()
                                             'drop object
                                             ListenSocket = Nothing
                                             WriteToLog(ALERT_LEVEL.ERROR_MSG, "Opening New Port = " & sysoption.ListenPort)
+                                            'set new port
+                                            m_PortNum = sysoption.ListenPort
                                             'start up again
                                             ListenSocket = setupServerSocket(sysoption.ListenPort)
                                         End If
@@ -226,7 +228,7 @@ Public Class ListenThreadClass
                     WriteToLog(ALERT_LEVEL.ERROR_EXIT, e.ToString)
                 End Try
             End While
-            ListenSocket.Close()
+            If ListenSocket IsNot Nothing Then ListenSocket.Close()
             For x = 0 To maxClientSession - 1
                 If Not (SessionSockets(x) Is Nothing) Then
                     SessionSockets(x).socket.Close()
@@ -254,8 +256,10 @@ Public Class ListenThreadClass
             serverSock.Listen(5)
         Catch sc As SocketException
             statusStr += sc.ToString & vbCrLf
+            serverSock = Nothing ' not bound: no listen socket
         Catch ex As Exception
             statusStr += ex.ToString & vbCrLf
+            serverSock = Nothing
         End Try
 
         WriteToLog(ALERT_LEVEL.INFORMATION, statusStr)
@@ -263,7 +267,8 @@ Public Class ListenThreadClass
     End Function
 
     Private Sub WriteToClient(ByRef Sock As Socket, ByRef msg As ALERT_MSG)
-        Dim bufOut(5000) As Byte
+        ' 9999 bytes: the most the 4-digit length header can frame
+        Dim bufOut(9998) As Byte
 
         ' Allocate a memorystream for holding the serialized objects.
         Dim ms As New MemoryStream(bufOut)
@@ -387,6 +392,10 @@ Public Class ListenThreadClass
                 DisconnectSession(sess)
                 Exit Sub
             End If
+        Catch ex As Exception
+            'a header that is no length ends this session, the other sockets are still read
+            DisconnectSession(sess)
+            Exit Sub
         End Try
         'check for 0 bytes (sockcet closed)
         If buflen = 0 Then

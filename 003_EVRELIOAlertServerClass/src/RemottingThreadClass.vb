@@ -145,6 +145,8 @@ Public Class RemottingThreadClass
             End While
         Catch e As System.Exception
             WriteToLog(ALERT_LEVEL.ERROR_EXIT, "Exception" & e.ToString)
+            'a port in use: the constructor is still released
+            m_Start.Set()
         Finally
             If (serverChannel IsNot Nothing) Then
 
