@@ -379,7 +379,8 @@ Public Class MessengerTests
         Using peer As Net.Sockets.Socket = listener.AcceptSocket()
             For Each word In {"first", "second"}
                 Dim body As New MemoryStream
-                Call New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Serialize(body, New ALERT_MSG With {.DataObj = word, .Str2 = word})
+                ' a body of over 6000 bytes, which the 4-digit length header still frames
+                Call New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Serialize(body, New ALERT_MSG With {.DataObj = word, .Str2 = word, .Str1 = New String("x"c, 6000)})
                 Dim header() As Byte = System.Text.Encoding.UTF8.GetBytes(body.Length.ToString().PadRight(4, Chr(0)))
                 peer.Send(header)
                 peer.Send(body.ToArray(), 0, 100, Net.Sockets.SocketFlags.None)

@@ -15,7 +15,7 @@ Public Class NetSocketClass
  Public m_SeqNumber As Int32
  Public m_UserName, m_Password As String
  Public m_UsersList As System.Collections.ArrayList
- Const READ_BUFFER_SIZE As Int32 = 5120
+ Const READ_BUFFER_SIZE As Int32 = 9999 ' the most the 4-digit length header can frame
  Dim m_Buffer() As Byte
  Dim m_BufLen As Int32
  Dim m_GotHdr As Boolean
@@ -276,7 +276,7 @@ Public Class NetSocketClass
 
 
  Private Sub WriteAlertMsg(ByRef MySock As Socket, ByRef msg As ALERT_MSG)
-  Dim bytes(5000) As Byte
+  Dim bytes(9998) As Byte
   Dim bytesI(4) As Byte
   Dim stream = New MemoryStream(bytes)
   Dim formatter = New BinaryFormatter
