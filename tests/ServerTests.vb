@@ -80,8 +80,8 @@ Public Class ServerTests
             Assert.Equal({"at noon", "Lunch", srv.UserName}, {popup.DataObj, popup.Str2, popup.FromName})
             a.Sock.SendGroupMsg(a.Sock.m_SessionID, "ops", "Ops", "deploy", 0)
             Assert.Equal("deploy", b.WaitFor(Function(m) m.Msg_Var = HDR_VAR.VAR_POPUP_MESSAGE).DataObj)
-            ' Some 5 KB serialized: past the server's old 5001-byte send buffer, within the messenger's 5121-byte read buffer.
-            Dim drill As String = "fire drill" & New String("!"c, 4050)
+            ' Some 7 KB serialized: past the old 5001-byte send buffer and 5121-byte read buffer, within the 4-digit header.
+            Dim drill As String = "fire drill" & New String("!"c, 7000)
             srv.Remote.SendPopupMsg(srv.Remote.LoadDataBase(srv.UserName, srv.Password), "BROADCAST", "All", drill, 0)
             Assert.NotNull(a.WaitFor(Function(m) drill.Equals(m.DataObj)))
             Assert.NotNull(b.WaitFor(Function(m) drill.Equals(m.DataObj)))
