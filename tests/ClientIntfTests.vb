@@ -332,12 +332,24 @@ Public Class ClientIntfTests
         ClickMenu(Node("Groups", "OPS"), "Delete")
         Assert.Null(Db.GetGroup("OPS"))
         Assert.Null(Node("Groups", "OPS"))
+
+        ' A group deleted elsewhere while the tree still lists it: the dialog opens empty.
+        AddGroup("DAY", 4)
+        Assert.True(PumpUntil(Function() Node("Groups", "DAY") IsNot Nothing))
+        Tree().SelectedNode = Node("Groups", "DAY")
+        Db.DelGroup("DAY")
+        Answer(DialogResult.OK)
+        OnDialog(Of GroupAddUsers)(Sub(dlg) dlg.Close())
+        ClickMenu(Node("Groups", "DAY"), "Add Users to Group")
     End Sub
 
     <Fact>
     Public Sub ErrorMapIsAddedWithItsNotifyListEditedAndDeleted()
         AddUser("bob", -1)
-        AddGroup("OPS", 0)
+        AddGroup("OPS-1", 0)
+        For i As Integer = 1 To 50
+            AddUser("u" & i, -1)
+        Next
         OpenManager()
         Db.AddOption(New OPTION_INFO("CategoryType", "General", "0", ""))
         Db.AddOption(New OPTION_INFO("CategoryType", "Application", "1", ""))
@@ -350,7 +362,7 @@ Public Class ClientIntfTests
                     Sub(sel)
                         Dim all As ListView = Find(Of ListView)(sel, "GroupsList")
                         Dim chosen As ListView = Find(Of ListView)(sel, "UsersList")
-                        SelectOnly(all, "OPS")
+                        SelectOnly(all, "OPS-1")
                         Find(Of Button)(sel, "AddBtn").PerformClick()
                         SelectOnly(all, "bob")
                         Find(Of Button)(sel, "AddBtn").PerformClick()
@@ -364,7 +376,7 @@ Public Class ClientIntfTests
             End Sub)
         ClickMenu(Node("Error Map"), "Add")
         Dim map As ERRORMAP_INFO = Db.GetErrorsMap("FULL")
-        Assert.Equal("G-OPS,U-bob", map.NotifyList)
+        Assert.Equal("G-OPS-1,U-bob", map.NotifyList)
         Assert.Equal(1, map.Category)
         Assert.Equal(7, map.ErrorCode)
         Assert.NotNull(Node("Error Map", "FULL"))
@@ -373,10 +385,10 @@ Public Class ClientIntfTests
             Sub(dlg)
                 Assert.Equal("Application", Find(Of ComboBox)(dlg, "CmbCategory").Text)
                 Find(Of TextBox)(dlg, "TxtDescription").Text = "volume full"
-                ' OPS is listed already: adding it again leaves the list as it is.
+                ' OPS-1 is listed already: adding it again leaves the list as it is.
                 OnDialog(Of UserGroupSelectionDlg)(
                     Sub(sel)
-                        SelectOnly(Find(Of ListView)(sel, "GroupsList"), "OPS")
+                        SelectOnly(Find(Of ListView)(sel, "GroupsList"), "OPS-1")
                         Find(Of Button)(sel, "AddBtn").PerformClick()
                         Find(Of Button)(sel, "SaveBtn").PerformClick()
                     End Sub)
@@ -386,7 +398,7 @@ Public Class ClientIntfTests
         ClickMenu(Node("Error Map", "FULL"), "Modify")
         map = Db.GetErrorsMap("FULL")
         Assert.Equal("volume full", map.Description)
-        Assert.Equal("G-OPS,U-bob", map.NotifyList)
+        Assert.Equal("G-OPS-1,U-bob", map.NotifyList)
 
         Answer(DialogResult.Yes)
         ClickMenu(Node("Error Map", "FULL"), "Delete")
@@ -423,6 +435,7 @@ Public Class ClientIntfTests
 
         OnDialog(Of SendMsgDlg)(
             Sub(dlg)
+                Find(Of TextBox)(dlg, "TextBox5").Text = ""
                 Find(Of Button)(dlg, "Button2").PerformClick()
                 dlg.Close()
             End Sub)

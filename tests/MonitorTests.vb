@@ -135,6 +135,7 @@ Public Class MonitorTests
         AnswerYes()
         Ctl(Of Button)("btnState").PerformClick()
         Assert.Equal("Start", Ctl(Of Button)("btnState").Text)
+        Assert.Contains("Stopping the service", Ctl(Of TextBox)("LogText").Text)
         Assert.True(service.WaitForExit(5000))
     End Sub
 
@@ -219,6 +220,7 @@ Public Class MonitorTests
         ShowForm()
         Assert.Equal({"Status", "Service Info", "Manager", "Trace Log"}, Tabs())
         Assert.Equal("Stop", Ctl(Of Button)("btnState").Text)
+        Assert.DoesNotContain("Service is Stopped", Ctl(Of TextBox)("LogText").Text)
 
         m_Form.Close()
         Application.DoEvents()

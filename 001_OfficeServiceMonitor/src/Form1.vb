@@ -19,8 +19,6 @@ Public Class Form1
     ''' first update only.
     ''' </summary>
     Private scSQLExpress As SCMAnagerClass.SCClass
-    ''' <summary>The missing database engine warning, kept at the top of the rewritten log.</summary>
-    Private m_SQLWarning As String = ""
 
     Private WithEvents m_Remote As EVRELIO.ClientIntf.AlertRemoteClass
 
@@ -70,7 +68,7 @@ Public Class Form1
             scSQLExpress = New SCClass("SQL Server (SQLEXPRESS)")
             If Not (scSQLExpress Is Nothing) Then
                 If Not scSQLExpress.IsInstalled Then
-                    m_SQLWarning = "SQL Express is not installed. Install SQL Express " + vbNewLine + _
+                    Me.LogText.Text = "SQL Express is not installed. Install SQL Express " + vbNewLine + _
                     " before Starting the DalsaRel" + vbNewLine
                 End If
             End If
@@ -95,21 +93,19 @@ Public Class Form1
         If scMan.IsInstalled Then
             scMan.Retrieve()
             Me.BtnInstall.Text = "Uninstall"
-            ' The log is replaced only while disconnected. Once connected, log lines from the
-            ' service are appended and must not be wiped on each tick.
-            If (m_Remote Is Nothing) Then
-                Me.LogText.Clear()
-                Me.LogText.Text = m_SQLWarning + "Service is Stopped. Use the Start Button" + vbNewLine
+            ' While disconnected, a stopped service's line is added once. The notes and the
+            ' service's log lines above it stay.
+            If (m_Remote Is Nothing) AndAlso scMan.Status = SCMAnagerClass.ServiceStatus.SERVICE_STOPPED AndAlso Not Me.LogText.Text.TrimEnd().EndsWith("Service is Stopped. Use the Start Button") Then
+                Me.LogText.AppendText("Service is Stopped. Use the Start Button" + vbNewLine)
             End If
             Me.BtnRemote.Hide()
             Me.btnState.Show()
 
         Else
             Me.BtnInstall.Text = "Install"
-            ' As above: a standalone server's log lines are appended while connected.
-            If (m_Remote Is Nothing) Then
-                Me.LogText.Clear()
-                Me.LogText.Text = m_SQLWarning + "Use the Install Button to Install the Alert Service " + vbNewLine
+            ' As above; a standalone server's log lines are appended while connected.
+            If (m_Remote Is Nothing) AndAlso Not Me.LogText.Text.TrimEnd().EndsWith("Use the Install Button to Install the Alert Service") Then
+                Me.LogText.AppendText("Use the Install Button to Install the Alert Service " + vbNewLine)
             End If
             Me.StatusBar1.Text = "Service Not installed"
             Me.BtnRemote.Show()
@@ -196,34 +192,34 @@ Public Class Form1
         Dim st As String = Chr(34) + Directory.GetCurrentDirectory + "\DalsaRel.exe" + Chr(34)
         scMan.FilePath = st
         Me.Cursor = Cursors.WaitCursor
-        If Me.BtnInstall.Text = "Install" Then
-            ' If service is not installed then install it
-            scMan.DisplayName = "ZenraNix Office Messenger Server"
-            scMan.Description = " Processes Inter Office messages from applications and  sends the message to selected users and computers of the Message. If the service is stopped, then these messages will not be processed. "
-            ' Demand start means the service does not run at boot. It is started with the Start
-            ' button.
-            scMan.StartMode = ServiceStartMode.SERVICE_DEMAND_START
-            Me.LogText.AppendText("Installing the service" & vbNewLine)
-
-            scMan.Install()
-            ' Refreshes IsInstalled and FilePath before the driver info page is built from them.
-            scMan.Retrieve()
-            Me.UpdateDriverInfo()
-        Else
-            ' If service is installed then Uninstall it
-            Me.LogText.AppendText("Uninstalling the service" & vbNewLine)
-            scMan.Uninstall()
-            scMan.Retrieve()
-            ' Remove the Service info Tab if it exists
-            If Not (Me.m_DriverInfo Is Nothing) Then
-                ' The page describes a service file that is no longer registered.
-                Me.TabControl1.TabPages.Remove(Me.m_DriverTab)
-                Me.m_DriverTab = Nothing
-                Me.m_DriverInfo = Nothing
-            End If
-
-        End If
         Try
+            If Me.BtnInstall.Text = "Install" Then
+                ' If service is not installed then install it
+                scMan.DisplayName = "ZenraNix Office Messenger Server"
+                scMan.Description = " Processes Inter Office messages from applications and  sends the message to selected users and computers of the Message. If the service is stopped, then these messages will not be processed. "
+                ' Demand start means the service does not run at boot. It is started with the Start
+                ' button.
+                scMan.StartMode = ServiceStartMode.SERVICE_DEMAND_START
+                Me.LogText.AppendText("Installing the service" & vbNewLine)
+
+                scMan.Install()
+                ' Refreshes IsInstalled and FilePath before the driver info page is built from them.
+                scMan.Retrieve()
+                Me.UpdateDriverInfo()
+            Else
+                ' If service is installed then Uninstall it
+                Me.LogText.AppendText("Uninstalling the service" & vbNewLine)
+                scMan.Uninstall()
+                scMan.Retrieve()
+                ' Remove the Service info Tab if it exists
+                If Not (Me.m_DriverInfo Is Nothing) Then
+                    ' The page describes a service file that is no longer registered.
+                    Me.TabControl1.TabPages.Remove(Me.m_DriverTab)
+                    Me.m_DriverTab = Nothing
+                    Me.m_DriverInfo = Nothing
+                End If
+
+            End If
         Catch ex As Exception
             Me.StatusBarPanel2.Text = ex.Message
         End Try
@@ -259,6 +255,7 @@ Public Class Form1
             End Select
         Catch ex As Exception
             Me.StatusBarPanel2.Text = ex.Message
+            Me.Cursor = Cursors.Default
         End Try
 
         ' Refresh now rather than waiting up to 5 seconds for Timer1.
@@ -449,7 +446,9 @@ Public Class Form1
 
                 Else
                     Me.LogText.AppendText("Database Connection Failed" & vbNewLine)
-                    ' Dropped so UpdateServiceStatus retries the connection on its next tick.
+                    ' Stopped and dropped so UpdateServiceStatus retries the connection on its next
+                    ' tick.
+                    Me.m_Remote.Stopit()
                     Me.m_Remote = Nothing
                 End If
             Else

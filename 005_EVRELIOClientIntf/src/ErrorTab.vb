@@ -59,6 +59,7 @@ Public Class ErrorTab
             End If
 
             Catch ex As Exception
+            MessageBox.Show(ex.Message, "ErrorMap " & name, MessageBoxButtons.OK)
        End Try
     End Sub
 

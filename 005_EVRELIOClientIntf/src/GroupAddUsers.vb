@@ -16,7 +16,7 @@ Partial Public Class GroupAddUsers
         Me.New(dbaseptr)
         gGroup = db.GetGroup(name)
         If gGroup Is Nothing Then
-            MessageBox.Show("Group Not Found?", "", MessageBoxButtons.YesNo)
+            MessageBox.Show("Group Not Found?", "", MessageBoxButtons.OK)
             Return
         End If
     End Sub
@@ -34,6 +34,8 @@ Partial Public Class GroupAddUsers
     ''' into UsersList and marked yellow, checked, with image 1.
     ''' </summary>
     Public Sub FillUserList()
+        ' Without a group there is no membership to show.
+        If gGroup Is Nothing Then Return
         UsersTbl = db.GetAllUsers
         If UsersTbl Is Nothing Then Return
         If UsersTbl.Length > 0 Then

@@ -58,8 +58,8 @@ Partial Public Class GroupMtnDlg
             Return 0
         End If
         ' last is the index of the final group in list order. For example, indices 0, 1, 3 give 2,
-        ' and 0, 1, 2 give 3. Returns -1 when slots 0 to last+1 are all taken.
-        For i = 0 To last + 1
+        ' and 0, 1, 2 give 3. Returns -1 when slots 0 to last+1, at most 50, are all taken.
+        For i = 0 To Math.Min(last + 1, TmpList.GetUpperBound(0))
             If TmpList(i) Is Nothing Then Return i
         Next i
         Return Index
@@ -69,8 +69,8 @@ Partial Public Class GroupMtnDlg
         Return gGroup
     End Function
     ''' <summary>
-    ''' New names are stored upper case. An existing name keeps the dialog open and resets gGroup,
-    ''' so the next Save tries again as a new group.
+    ''' New names are stored upper case. An existing name, or no free index, keeps the dialog open
+    ''' and resets gGroup, so the next Save tries again as a new group.
     ''' </summary>
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         If gGroup Is Nothing Then
@@ -78,6 +78,11 @@ Partial Public Class GroupMtnDlg
             gGroup.Name = TextBox1.Text.ToUpper
             gGroup.Description = TextBox2.Text
             gGroup.Index = FindAvailableGroupIndex()
+            If gGroup.Index < 0 Then
+                MsgBox("No Free Group Slot", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Error")
+                gGroup = Nothing
+                Return
+            End If
             Dim it As GROUP_INFO
             it = db.GetGroup(gGroup.Name)
             If Not it Is Nothing Then

@@ -102,13 +102,14 @@ Public Class NOptionsDlg
 			item1.SubItems.Add(a.m_Option.Description)
 			ListView1.Items.Add(item1)
 		End If
+		a.Dispose()
 
 	End Sub
 
 	Private Sub ModIt()
 		If ListView1.SelectedItems.Count = 0 Then Exit Sub
 		Dim item1 As ListViewItem = ListView1.SelectedItems(0)
-		' OPTION_INFO is a reference type, so OptionsDlg edits this same record.
+		' OptionsDlg edits a copy of this record, which replaces it on OK.
 		Dim opitem As OPTION_INFO = CType(item1.Tag, OPTION_INFO)
 		Dim a As New OptionsDlg(db, opitem)
 		a.Text = "Custom " + CatType + " Types"
@@ -122,6 +123,7 @@ Public Class NOptionsDlg
 			item1.SubItems(2).Text = a.m_Option.Description
 			item1.Tag = a.m_Option		'save record
 		End If
+		a.Dispose()
 
 	End Sub
 

@@ -34,7 +34,8 @@ Public Class OptionsDlg
         InitializeComponent()
 
         'Add any initialization after the InitializeComponent() call
-        m_Option = op
+        ' A copy, so values that a failed check rejects never reach the caller's record.
+        m_Option = New OPTION_INFO(op.Category, op.Type, op.Parm1, op.Description)
         db = dbaseptr
         ' The old name is the key ModOption updates. The old number may be kept without a
         ' duplicate error.
@@ -78,9 +79,13 @@ Public Class OptionsDlg
             Next
         End If
         If (ModifyBit = True) Then
+            ' A new name must not be another option's.
+            If String.Compare(m_Option.Type, SaveName, True) <> 0 AndAlso Not db.GetOption(m_Option.Category, m_Option.Type) Is Nothing Then
+                MsgBox(Label1.Text + " " + m_Option.Type + " Already exis", MsgBoxStyle.Information, "Error")
+                Exit Sub
+            End If
             db.ModOption(m_Option.Category, SaveName, m_Option)
         Else
-            ' Duplicate names are checked only when adding.
             optnfo = db.GetOption(m_Option.Category, m_Option.Type)
             If optnfo Is Nothing Then
                 db.AddOption(m_Option)

@@ -125,8 +125,8 @@ Public Class SystemTabPage
         If Not opt Is Nothing Then msg.ErrorCode = opt.Parm1
         msg.ToUser = ComboBox5.Text
         msg.Msg = TextBox4.Text
-        ' Seq must hold a whole number, or CInt raises an exception before anything is sent.
-        msg.Sequence = CInt(TextBox5.Text)
+        ' Seq is read as a number; an empty box or one without a leading number sends 0.
+        msg.Sequence = CInt(Val(TextBox5.Text))
         ' The index is sent as the code, so the designer item order sets the meaning: 0 Not
         ' Required, 1 Required, 2 NAK Only.
         msg.Ack_Req = ComboBox1.SelectedIndex

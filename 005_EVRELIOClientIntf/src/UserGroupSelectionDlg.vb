@@ -23,7 +23,7 @@ Public Class UserGroupSelectionDlg
     Public m_NotifyList As String
     ''' <summary>
     ''' Groups and users share these slots. Groups take the first indices and users follow on from
-    ''' GroupIndex.
+    ''' GroupIndex. Each fill grows the array to hold what it adds.
     ''' </summary>
     Dim GroupItems(50) As ItemInfo
 
@@ -56,6 +56,7 @@ Public Class UserGroupSelectionDlg
             Return
         End If
         If (groups.Length > 0) Then
+            ReDim Preserve GroupItems(GroupIndex + groups.Length)
             For Each ginfo In groups
                 ' A slot that is already filled is skipped, so its item is not listed a second
                 ' time.
@@ -72,7 +73,7 @@ Public Class UserGroupSelectionDlg
                     For Each rec As String In UserGroups
                         ' Covers the unused Nothing slots left when the first constructor is used.
                         If rec Is Nothing Then Continue For
-                        Dim fields As String() = rec.Split("-"c)
+                        Dim fields As String() = rec.Split(New Char() {"-"c}, 2)
                         If (fields(0) = "G") Then
                             If (fields(1) = ginforec.Name) Then
                                 Dim GroupItem As New System.Windows.Forms.ListViewItem(ginforec.Name)
@@ -105,6 +106,7 @@ Public Class UserGroupSelectionDlg
             Return
         End If
         If (users.Length > 0) Then
+            ReDim Preserve GroupItems(GroupIndex + users.Length)
             For Each uinfo In users
                 If (GroupItems(GroupIndex) Is Nothing) Then
                     GroupItems(GroupIndex) = New ItemInfo
@@ -117,7 +119,7 @@ Public Class UserGroupSelectionDlg
                     Dim litem As New System.Windows.Forms.ListViewItem(ginforec.Name)
                     For Each rec As String In UserGroups
                         If rec Is Nothing Then Continue For
-                        Dim fields As String() = rec.Split("-"c)
+                        Dim fields As String() = rec.Split(New Char() {"-"c}, 2)
                         If (fields(0) = "U") Then
                             If (fields(1) = ginforec.Name) Then
                                 Dim GroupItem As New System.Windows.Forms.ListViewItem(ginforec.Name)

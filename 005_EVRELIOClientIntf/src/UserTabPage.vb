@@ -702,6 +702,8 @@ Public Class UserTabPage
     Private Sub RedrawItem()
         If DBObj Is Nothing Then Return
 
+        ' The shared list is kept for reuse; a detail control is released.
+        If Panel2.Controls.Count > 0 AndAlso Not Panel2.Controls(0) Is m_ListView Then Panel2.Controls(0).Dispose()
         Panel2.Controls.Clear()
         Select Case TreeView1.SelectedNode.Text
             Case "Users"

@@ -34,9 +34,9 @@ Public Class Form1
     End Sub
 
     Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' Saved bounds are applied only when Y is above zero, so a fresh settings object keeps the
-        ' designer layout.
-        If MyOptions.DesktopLoc.Y > 0 Then
+        ' Saved bounds are applied only when they have a size, so a fresh settings object keeps the
+        ' designer layout, and not for a window closed minimized, whose bounds lie off the screen.
+        If MyOptions.DesktopLoc.Width > 0 And MyOptions.Mode <> FormWindowState.Minimized Then
             Me.SuspendLayout()
             Me.SetDesktopBounds(MyOptions.DesktopLoc.X, MyOptions.DesktopLoc.Y, MyOptions.DesktopLoc.Width, MyOptions.DesktopLoc.Height)
             Me.SetDesktopLocation(MyOptions.DesktopLoc.X, MyOptions.DesktopLoc.Y)
@@ -136,7 +136,7 @@ Public Class Form1
                     m_Remote.DBObj.MyIndex = m_Remote.m_DBIndex
                     m_Remote.WantAck = True
                 Else
-                    StatusBar1.Text = "Database Not Available Check Options"
+                    m_Remote.m_LastError &= " Check Options"
                 End If
                 MenuItem10.Visible = True
                 MenuItem3.Text = "Disconnect"
