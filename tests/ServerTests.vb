@@ -151,20 +151,20 @@ Public Class ServerTests
     <Fact>
     Public Sub FileAlertGoesToTheErrorMapsNotifyListFromRemotingOrSocket()
         Using smtp As New SmtpListener(), srv As New TestServer(smtp.Port)
-            Dim erin As USER_INFO = TestServer.NewUser("erin", "pw")
+            Dim erin As USER_INFO = TestServer.NewUser("erin-lee", "pw") ' a name with a hyphen, whole in the notify list
             erin.Email_Send = True
             erin.Email_Address = "erin@office.test"
             erin.Email_Level = CType(4, ALERT_LEVEL)
             srv.Remote.AddUser(erin)
             srv.Remote.AddErrorsMap(New ERRORMAP_INFO With {.Name = "disk", .Description = "", .Category = CAT_CODE.Application,
-                .ErrorCode = ERROR_CODE.e_Severe, .NotifyList = "U-erin"})
+                .ErrorCode = ERROR_CODE.e_Severe, .NotifyList = "U-erin-lee"})
             Dim alert As New FILE_ALERT_MSG With {.Category = CAT_CODE.Application, .ErrorCode = ERROR_CODE.e_Severe, .Str1 = "host1", .Str2 = "disk full", .Msg = "98%"}
-            srv.Remote.SendFileAlertMsg(srv.Remote.LoadDataBase("erin", "pw"), alert)
+            srv.Remote.SendFileAlertMsg(srv.Remote.LoadDataBase("erin-lee", "pw"), alert)
             Dim mail As String = smtp.NextMail()
             Assert.Contains("RCPT TO:<erin@office.test>", mail)
             Assert.Contains("Subject: host1 / disk full", mail)
             ' An application sends it over the socket as ALERTClass does.
-            Dim app As New Session(srv, "erin", "pw")
+            Dim app As New Session(srv, "erin-lee", "pw")
             alert.Str2 = "disk gone"
             app.Sock.SendData(alert)
             Assert.Contains("Subject: host1 / disk gone", smtp.NextMail())

@@ -785,7 +785,7 @@ Public Class DispatchThreadClass
                 Exit Sub
             Else
                 s = u
-                sr = s.Split(CChar("-"))
+                sr = s.Split(New Char() {"-"c}, 2) ' the name after the first hyphen, whole
                 msg.ToName = sr(1)
                 If sr(0) = "G" Then
                     If ga Is Nothing Then
@@ -810,7 +810,7 @@ Public Class DispatchThreadClass
         'if it exists in the database into which it will be retured
         For Each u In sa
             s = u
-            sr = s.Split(CChar("-"))
+            sr = s.Split(New Char() {"-"c}, 2) ' the name after the first hyphen, whole
             If sr(0) = "U" Then
                 If Not us.Contains(sr(1)) Then us.Add(sr(1))
             End If

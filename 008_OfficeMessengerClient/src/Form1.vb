@@ -63,9 +63,10 @@ Public Class Form1
 
         MyOptions = MyPrivate.Load(Application.ProductName & ".Config")
 
-        ' A saved top of 0 or less counts as no saved layout. In that case the window keeps
-        ' the designer size and the list sorts ascending with a fresh comparer.
-        If (MyOptions.DesktopLoc.Y > 0) Then
+        ' A saved size of 0 counts as no saved layout, and so does a window closed minimized,
+        ' whose bounds lie off the screen. In that case the window keeps the designer size and
+        ' the list sorts ascending with a fresh comparer.
+        If (MyOptions.DesktopLoc.Width > 0 And MyOptions.Mode <> FormWindowState.Minimized) Then
             Me.SetDesktopBounds( _
                 MyOptions.DesktopLoc.X, _
                 MyOptions.DesktopLoc.Y, _
@@ -213,10 +214,9 @@ Public Class Form1
             Dim UserString As String = CType(obj, String)
             If Not UserString Is Nothing Then
                 Dim FoundFlag As Boolean = False
-                ' Entries are "U-name" or "G-name". Only the part between the first and second
-                ' hyphen is used, so "U-ann-lee" yields "ann", and an entry with no hyphen
-                ' makes utmp(1) throw.
-                Dim utmp() As String = UserString.Split("-"c)
+                ' Entries are "U-name" or "G-name". The name is all after the first hyphen, so
+                ' "U-ann-lee" yields "ann-lee", and an entry with no hyphen makes utmp(1) throw.
+                Dim utmp() As String = UserString.Split(New Char() {"-"c}, 2)
 
                 If (utmp(0) = "U") Then
                     UTYPE = USER_TYPE.IS_USER
