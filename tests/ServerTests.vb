@@ -250,7 +250,7 @@ Public Class ServerTests
 
     <Fact>
     Public Sub RemotingOnAPortInUseLetsTheStartGoOn()
-        Dim busy As New TcpListener(IPAddress.Any, 0)
+        Dim busy As New TcpListener(IPAddress.Loopback, 0)
         busy.Start()
         Dim start As Task = Task.Run(Sub() Call New EVRELIO.AlertServerClass.RemottingThreadClass(CType(busy.LocalEndpoint, IPEndPoint).Port).StopIt())
         Assert.True(start.Wait(10000), "the start hangs")
