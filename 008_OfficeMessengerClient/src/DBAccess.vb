@@ -101,7 +101,7 @@ Public Class DBAccess
         Dim ser As MemoryStream
         Dim formatter As BinaryFormatter
         Dim bret As Integer
-        Dim buf(5000) As Byte
+        Dim buf() As Byte
 
         ser = New MemoryStream()
         Try
