@@ -64,7 +64,7 @@ Public Class ClientIntfTests
 
     Private Sub ReadIt(ByRef dir As Byte, ByRef obj As Object)
         Dim msg As ALERT_MSG = obj
-        If msg.Msg_Type = HDR_TP.RES_SSIN_STAT Then m_Tab.UpdateSessionInfo(msg)
+        If msg.Msg_Type = HDR_TP.SESSION_TP Then m_Tab.UpdateSessionInfo(msg)
     End Sub
 
     Private Function Db() As AlertDBRemote
@@ -528,7 +528,7 @@ Public Class ClientIntfTests
                                         If TypeOf msg.DataObj Is String Then lines.Add(msg.DataObj)
                                     End Sub
         monitor.TurnTracingON()
-        Assert.True(PumpUntil(Function() lines.Exists(Function(l) l = String.Format("Tracing {0}", HDR_VAR.VAR_DISPATCH_TRACE))))
+        Assert.True(PumpUntil(Function() lines.Exists(Function(l) l = String.Format("Tracing {0}", HDR_VAR.ON_VAR))))
         monitor.TurnTracingOFF()
         Assert.True(PumpUntil(Function() lines.Exists(Function(l) l = String.Format("Tracing {0}", HDR_VAR.OFF_VAR))))
     End Sub
@@ -544,7 +544,7 @@ Public Class ClientIntfTests
         Assert.Equal(RETURN_CODE.InvalidPassword, CType(r.Connect("127.0.0.1", "erin", "wrong"), RETURN_CODE))
         Assert.False(r.m_DataBaseOK)
         Assert.Equal(RETURN_CODE.InvalidUser, CType(r.Connect("127.0.0.1", "nobody", "x"), RETURN_CODE))
-        Assert.Equal(RETURN_CODE.SUCCESS, CType(r.Connect("127.0.0.1", "erin", "right"), RETURN_CODE))
+        Assert.Equal(RETURN_CODE.OK, CType(r.Connect("127.0.0.1", "erin", "right"), RETURN_CODE))
         r.Stopit()
     End Sub
 

@@ -34,7 +34,7 @@ Public Class DataBaseTests
         Return New GROUP_INFO With {.Index = index, .Name = name, .Description = "the " & name}
     End Function
 
-    <Theory, InlineData(DBFILETYPE.MSACCESS), InlineData(DBFILETYPE.SQL)>
+    <Theory, InlineData(DBFILETYPE.ACCESSDATAFILE), InlineData(DBFILETYPE.SQLTYPE)>
     Public Sub LogInChecksNameAndPasswordAndReleaseFreesTheSlot(type As DBFILETYPE)
         Dim db As AlertDBRemote = Fresh(type)
         Assert.Equal(1, db.AddUser(User("ann", "secret")))
@@ -45,13 +45,13 @@ Public Class DataBaseTests
         Dim slot As Integer = db.LoadDataBase("ann", "secret")
         Assert.True(slot >= 0)
         Assert.NotNull(AlertDBRemote.g_Remotes(slot))
-        Assert.Equal(RETURN_CODE.RC_Failed_Wrong_Password, db.LoadDataBase("ann", "secreT"))
-        Assert.Equal(RETURN_CODE.RC_Failed_No_Name_in_DB, db.LoadDataBase("nobody", "secret"))
-        Assert.Equal(RETURN_CODE.RC_Failed_Password_Change_Needed, db.LoadDataBase("eve", "eve"))
+        Assert.Equal(RETURN_CODE.InvalidPassword, db.LoadDataBase("ann", "secreT"))
+        Assert.Equal(RETURN_CODE.InvalidUser, db.LoadDataBase("nobody", "secret"))
+        Assert.Equal(RETURN_CODE.MustChangePassword, db.LoadDataBase("eve", "eve"))
         ' The built-in accounts need their own password, and an application may not pose as the monitor.
-        Assert.Equal(RETURN_CODE.RC_Failed_No_Name_in_DB, db.LoadDataBase("Dispatch", "guess"))
-        Assert.Equal(RETURN_CODE.RC_Failed_No_Name_in_DB, db.LoadDataBase("SERVICEMONITOR", "guess"))
-        Assert.Equal(RETURN_CODE.RC_Failed_No_Name_in_DB, db.LoadDataBase("APPLICATION", "SERVICEMONITOR"))
+        Assert.Equal(RETURN_CODE.InvalidUser, db.LoadDataBase("Dispatch", "guess"))
+        Assert.Equal(RETURN_CODE.InvalidUser, db.LoadDataBase("SERVICEMONITOR", "guess"))
+        Assert.Equal(RETURN_CODE.InvalidUser, db.LoadDataBase("APPLICATION", "SERVICEMONITOR"))
         ' The messenger and the user manager send the name upper-cased; names compare without case.
         Dim upper As Integer = db.LoadDataBase("ANN", "secret")
         Assert.True(upper >= 0)
@@ -60,14 +60,14 @@ Public Class DataBaseTests
         Assert.Null(AlertDBRemote.g_Remotes(slot))
     End Sub
 
-    <Theory, InlineData(DBFILETYPE.MSACCESS), InlineData(DBFILETYPE.SQL)>
+    <Theory, InlineData(DBFILETYPE.ACCESSDATAFILE), InlineData(DBFILETYPE.SQLTYPE)>
     Public Sub MissingDatabaseFileFailsTheLogIn(type As DBFILETYPE)
         Dim db As AlertDBRemote = Fresh(type)
         File.Delete(m_File)
-        Assert.Equal(RETURN_CODE.RC_Failed, db.LoadDataBase("Dispatch", "Dispatch"))
+        Assert.Equal(RETURN_CODE.Failed, db.LoadDataBase("Dispatch", "Dispatch"))
     End Sub
 
-    <Theory, InlineData(DBFILETYPE.MSACCESS), InlineData(DBFILETYPE.SQL)>
+    <Theory, InlineData(DBFILETYPE.ACCESSDATAFILE), InlineData(DBFILETYPE.SQLTYPE)>
     Public Sub UsersAreAddedRenamedListedAndDeleted(type As DBFILETYPE)
         Dim db As AlertDBRemote = Fresh(type)
         Assert.Equal(1, db.AddUser(User("ann", "a")))
@@ -76,12 +76,12 @@ Public Class DataBaseTests
         Assert.Equal(1, db.AddGroup(Group(3, "ops")))
 
         Dim anna As USER_INFO = User("anna", "a2")
-        anna.Email_Level = ALERT_LEVEL.WarnLEvel
+        anna.Email_Level = ALERT_LEVEL.WarnLevel
         Assert.Equal(1, db.ModUser("ann", anna))
         Assert.Null(db.GetUser("ann"))
         Dim got As USER_INFO = db.GetUser("anna")
         Assert.Equal("Fanna", got.FirstName)
-        Assert.Equal(ALERT_LEVEL.WarnLEvel, got.Email_Level)
+        Assert.Equal(ALERT_LEVEL.WarnLevel, got.Email_Level)
         Assert.True(got.Popup_Send)
         Assert.Equal(New Byte() {Asc("a"), Asc("2"), 0, 0, 0, 0, 0, 0, 0, 0}, got.Password.Take(10).ToArray())
 
@@ -92,7 +92,7 @@ Public Class DataBaseTests
         Assert.Single(db.GetAllUsers())
     End Sub
 
-    <Theory, InlineData(DBFILETYPE.MSACCESS), InlineData(DBFILETYPE.SQL)>
+    <Theory, InlineData(DBFILETYPE.ACCESSDATAFILE), InlineData(DBFILETYPE.SQLTYPE)>
     Public Sub GroupsHoldTheirMembersAndDeletingOneLeavesNoMemberBits(type As DBFILETYPE)
         Dim db As AlertDBRemote = Fresh(type)
         Assert.Equal(1, db.AddGroup(Group(3, "ops")))
@@ -102,7 +102,7 @@ Public Class DataBaseTests
         db.AddUser(User("bob", "b", 4))
         db.AddUser(User("cy", "c"))
         ' The Access variant allows a user row without Groups.
-        If type = DBFILETYPE.MSACCESS Then Process.Start("sqlite3", """" & m_File & """ ""UPDATE UsersTbl SET Groups = NULL WHERE Name = 'cy'""").WaitForExit()
+        If type = DBFILETYPE.ACCESSDATAFILE Then Process.Start("sqlite3", """" & m_File & """ ""UPDATE UsersTbl SET Groups = NULL WHERE Name = 'cy'""").WaitForExit()
 
         Assert.Equal(1, db.ModGroup(New GROUP_INFO With {.Index = 3, .Name = "operations", .Description = "night shift"}))
         Assert.Equal("night shift", db.GetGroup("operations").Description)
@@ -121,7 +121,7 @@ Public Class DataBaseTests
         Assert.Equal({"dev", "qa"}, db.GetAllGroups().Select(Function(g) g.Name).OrderBy(Function(n) n))
     End Sub
 
-    <Theory, InlineData(DBFILETYPE.MSACCESS), InlineData(DBFILETYPE.SQL)>
+    <Theory, InlineData(DBFILETYPE.ACCESSDATAFILE), InlineData(DBFILETYPE.SQLTYPE)>
     Public Sub ErrorMapsAreKeptAndLookedUpByCategoryAndCode(type As DBFILETYPE)
         Dim db As AlertDBRemote = Fresh(type)
         Assert.Equal(1, db.AddErrorsMap(New ERRORMAP_INFO With {.Name = "disk", .Description = "", .Category = 1, .ErrorCode = 5, .NotifyList = "U-ann,G-ops"}))
@@ -137,7 +137,7 @@ Public Class DataBaseTests
         Assert.Equal({"app", "disks"}, db.GetAllErrorsMaps().Select(Function(m) m.Name))
     End Sub
 
-    <Theory, InlineData(DBFILETYPE.MSACCESS), InlineData(DBFILETYPE.SQL)>
+    <Theory, InlineData(DBFILETYPE.ACCESSDATAFILE), InlineData(DBFILETYPE.SQLTYPE)>
     Public Sub OptionRowsAreFoundByIndexOrTypeAndListedByCategory(type As DBFILETYPE)
         Dim db As AlertDBRemote = Fresh(type)
         Assert.Equal(1, db.AddOption(New OPTION_INFO("CategoryType", "Disk", "1", "")))
@@ -152,7 +152,7 @@ Public Class DataBaseTests
         Assert.Equal({"Network"}, db.GetAllOptions("CategoryType").Select(Function(o) o.Type))
     End Sub
 
-    <Theory, InlineData(DBFILETYPE.MSACCESS), InlineData(DBFILETYPE.SQL)>
+    <Theory, InlineData(DBFILETYPE.ACCESSDATAFILE), InlineData(DBFILETYPE.SQLTYPE)>
     Public Sub AlertMessagesAreStoredUpdatedDeletedAndCleanedUp(type As DBFILETYPE)
         Dim db As AlertDBRemote = Fresh(type)
         Dim hello As New ALERT_MSG With {.Sequence = 111, .ToName = "ann", .DataObj = "hello"}

@@ -135,7 +135,7 @@ Public Class MessengerTests
                                      End SyncLock
                                  End Sub
         Assert.True(c.Connect(user, password, "localhost", m_Server.ListenPort))
-        Assert.True(PumpUntil(Function() Find(received, Function(m) m.Msg_Var = HDR_VAR.ResponseSession) IsNot Nothing))
+        Assert.True(PumpUntil(Function() Find(received, Function(m) m.Msg_Var = HDR_VAR.ACK_VAR) IsNot Nothing))
         Return c
     End Function
 
@@ -284,11 +284,11 @@ Public Class MessengerTests
         Rows(f)(0).Selected = True
         CallPrivate(f, "ListCtl_Click", f, EventArgs.Empty)
         Assert.False(Rows(f)(0).Font.Bold)
-        Assert.True(PumpUntil(Function() ServerCount("ANN", STATUS_DB.ACKNOWLEDGED) = 1))
+        Assert.True(PumpUntil(Function() ServerCount("ANN", STATUS_DB.MSG_READ) = 1))
 
         CallPrivate(f, "DeleteSelectedMessages")
         Assert.Empty(Rows(f))
-        Assert.True(PumpUntil(Function() ServerCount("ANN", STATUS_DB.ACKNOWLEDGED) = 0))
+        Assert.True(PumpUntil(Function() ServerCount("ANN", STATUS_DB.MSG_READ) = 0))
         Dim db As New DBAccess
         db.SetDataBaseName("ANN", "AlertPopup.mdb")
         Assert.Null(db.GetAllMessages())
@@ -339,7 +339,7 @@ Public Class MessengerTests
         db.SetDataBaseName("ANN", "AlertPopup.mdb")
         ' message 1 is longer than 5000 bytes and is stored whole
         For i = 0 To 2
-            Dim msg As New ALERT_MSG With {.FromName = If(i = 2, "CARL", "BOB"), .Src_ID = HDR_ID.USER, .DataObj = "text " & i & New String("x"c, If(i = 1, 6000, 0)), .Str2 = "subject " & i, .iTime = Now.ToString}
+            Dim msg As New ALERT_MSG With {.FromName = If(i = 2, "CARL", "BOB"), .Src_ID = HDR_ID.IS_SOCKET, .DataObj = "text " & i & New String("x"c, If(i = 1, 6000, 0)), .Str2 = "subject " & i, .iTime = Now.ToString}
             db.AddMsg(New ALERT_MSG_DB With {.Obj = msg, .Status = "READ", .MIndex = i, .FromName = msg.FromName, .MDate = Now, .FromID = msg.Src_ID})
         Next
         Dim f As Form1 = LogIn("ANN", "annpw")

@@ -16,7 +16,7 @@ Public Class ServerTests
         Using srv As New TestServer()
             Assert.Equal(srv.ListenPort, srv.Remote.GetOptions().ListenPort)
             Dim s As New Session(srv, srv.UserName, srv.Password)
-            Assert.NotNull(s.WaitFor(Function(m) m.Msg_Var = HDR_VAR.VAR_ACK))
+            Assert.NotNull(s.WaitFor(Function(m) m.Msg_Var = HDR_VAR.ACK_VAR))
             srv.StopIt()
             Assert.False(Listening(srv.ListenPort))
             Assert.False(Listening(srv.RemotePort))
@@ -28,16 +28,16 @@ Public Class ServerTests
         Using srv As New TestServer()
             srv.Remote.AddUser(TestServer.NewUser("ann", "annpw"))
             Dim a As New Session(srv, srv.UserName, srv.Password)
-            Dim ack As ALERT_MSG = a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.VAR_ACK)
-            Assert.Equal(HDR_VAR.VAR_USER_CONNECT, ack.OMsg_Var)
+            Dim ack As ALERT_MSG = a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.ACK_VAR)
+            Assert.Equal(HDR_VAR.CONNECT_VAR, ack.OMsg_Var)
             Assert.Equal(ack.Src_1, a.Sock.m_SessionID)
-            Assert.Contains("U-ann", CType(a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.VAR_CONNECTED_USERS).DataObj, ArrayList).ToArray())
-            Dim online = CType(a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.VAR_CONNECTED_SERVERS).DataObj, UserSessionInfo())
+            Assert.Contains("U-ann", CType(a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.USERLIST_VAR).DataObj, ArrayList).ToArray())
+            Dim online = CType(a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.ALLUSERLIST_VAR).DataObj, UserSessionInfo())
             Assert.Contains(online, Function(u) u IsNot Nothing AndAlso u.Name = srv.UserName)
             Dim b As New Session(srv, "ann", "annpw")
-            Assert.Equal("ann", CType(a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.VAR_USER_CONNECT).DataObj, UserSessionInfo).Name)
+            Assert.Equal("ann", CType(a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.CONNECT_VAR).DataObj, UserSessionInfo).Name)
             b.Sock.DisConnect()
-            Assert.Equal("ann", CType(a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.VAR_USER_DISCONNECT).DataObj, UserSessionInfo).Name)
+            Assert.Equal("ann", CType(a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.DISCONNECT_VAR).DataObj, UserSessionInfo).Name)
         End Using
     End Sub
 
@@ -48,19 +48,19 @@ Public Class ServerTests
             quiet.Popup_Send = False
             srv.Remote.AddUser(quiet)
             Dim a As New Session(srv, srv.UserName, srv.Password)
-            a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.VAR_ACK)
-            Dim sessions = {(srv.UserName, "wrong", USTATUS.US_BAD_PASSWORD), ("nobody", "pw", USTATUS.US_UNKNOWN), ("quiet", "pw", USTATUS.US_USER_DISABLED)}.
+            a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.ACK_VAR)
+            Dim sessions = {(srv.UserName, "wrong", USTATUS.InvalidPassword), ("nobody", "pw", USTATUS.InvalidUser), ("quiet", "pw", USTATUS.RemoteNotEnabled)}.
                 Select(Function(r) (New Session(srv, r.Item1, r.Item2), r.Item3)).ToList()
             For Each refused In sessions
-                Dim nak As ALERT_MSG = refused.Item1.WaitFor(Function(m) m.OMsg_Var = HDR_VAR.VAR_USER_CONNECT)
-                Assert.Equal(HDR_VAR.VAR_NAK, nak.Msg_Var)
+                Dim nak As ALERT_MSG = refused.Item1.WaitFor(Function(m) m.OMsg_Var = HDR_VAR.CONNECT_VAR)
+                Assert.Equal(HDR_VAR.NAK_VAR, nak.Msg_Var)
                 Assert.Equal(CInt(refused.Item2), nak.Parm1)
             Next
             ' A refused session is not kept under the name: its end is announced to no one.
             Dim b As New Session(srv, srv.UserName, srv.Password)
-            Assert.Equal(HDR_VAR.VAR_USER_CONNECT, a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.VAR_USER_CONNECT OrElse m.Msg_Var = HDR_VAR.VAR_USER_DISCONNECT).Msg_Var)
-            Assert.Equal(RETURN_CODE.RC_Failed_Wrong_Password, srv.Remote.LoadDataBase(srv.UserName, "wrong"))
-            Assert.Equal(RETURN_CODE.RC_Failed_No_Name_in_DB, srv.Remote.LoadDataBase("nobody", "pw"))
+            Assert.Equal(HDR_VAR.CONNECT_VAR, a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.CONNECT_VAR OrElse m.Msg_Var = HDR_VAR.DISCONNECT_VAR).Msg_Var)
+            Assert.Equal(RETURN_CODE.InvalidPassword, srv.Remote.LoadDataBase(srv.UserName, "wrong"))
+            Assert.Equal(RETURN_CODE.InvalidUser, srv.Remote.LoadDataBase("nobody", "pw"))
         End Using
     End Sub
 
@@ -73,13 +73,13 @@ Public Class ServerTests
             srv.Remote.AddUser(ann)
             Dim a As New Session(srv, srv.UserName, srv.Password)
             Dim b As New Session(srv, "ann", "annpw")
-            a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.VAR_ACK)
-            b.WaitFor(Function(m) m.Msg_Var = HDR_VAR.VAR_ACK)
+            a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.ACK_VAR)
+            b.WaitFor(Function(m) m.Msg_Var = HDR_VAR.ACK_VAR)
             a.Sock.SendPopupMsg(a.Sock.m_SessionID, "ann", "Lunch", "at noon", 0)
-            Dim popup As ALERT_MSG = b.WaitFor(Function(m) m.Msg_Var = HDR_VAR.VAR_POPUP_MESSAGE)
+            Dim popup As ALERT_MSG = b.WaitFor(Function(m) m.Msg_Var = HDR_VAR.POPUPMSG_VAR)
             Assert.Equal({"at noon", "Lunch", srv.UserName}, {popup.DataObj, popup.Str2, popup.FromName})
             a.Sock.SendGroupMsg(a.Sock.m_SessionID, "ops", "Ops", "deploy", 0)
-            Assert.Equal("deploy", b.WaitFor(Function(m) m.Msg_Var = HDR_VAR.VAR_POPUP_MESSAGE).DataObj)
+            Assert.Equal("deploy", b.WaitFor(Function(m) m.Msg_Var = HDR_VAR.POPUPMSG_VAR).DataObj)
             ' Some 7 KB serialized: past the old 5001-byte send buffer and 5121-byte read buffer, within the 4-digit header.
             Dim drill As String = "fire drill" & New String("!"c, 7000)
             srv.Remote.SendPopupMsg(srv.Remote.LoadDataBase(srv.UserName, srv.Password), "BROADCAST", "All", drill, 0)
@@ -93,19 +93,19 @@ Public Class ServerTests
         Using srv As New TestServer()
             srv.Remote.AddUser(TestServer.NewUser("bob", "bobpw"))
             Dim a As New Session(srv, srv.UserName, srv.Password)
-            a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.VAR_ACK)
+            a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.ACK_VAR)
             a.Sock.SendPopupMsg(a.Sock.m_SessionID, "bob", "Note", "call me", 0)
             WaitUntil(Function() srv.Remote.GetAlertMessages(STATUS_DB.MSG_NEW, "bob") IsNot Nothing)
             Dim b As New Session(srv, "bob", "bobpw")
-            b.WaitFor(Function(m) m.Msg_Var = HDR_VAR.VAR_ACK)
-            b.Sock.SendMessage(HDR_TP.SETUP, HDR_VAR.SETUP_AFTER_CONNECT)
-            Dim replay As ALERT_MSG = b.WaitFor(Function(m) m.Msg_Var = HDR_VAR.VAR_POPUP_MESSAGE)
+            b.WaitFor(Function(m) m.Msg_Var = HDR_VAR.ACK_VAR)
+            b.Sock.SendMessage(HDR_TP.SESSION_TP, HDR_VAR.MESSAGE_SYNC_VAR)
+            Dim replay As ALERT_MSG = b.WaitFor(Function(m) m.Msg_Var = HDR_VAR.POPUPMSG_VAR)
             Assert.Equal("call me", replay.DataObj)
             WaitUntil(Function() srv.Remote.GetAlertMessages(STATUS_DB.MSG_SENT, "bob") IsNot Nothing)
             Assert.Null(srv.Remote.GetAlertMessages(STATUS_DB.MSG_NEW, "bob"))
-            b.Sock.SendMessage(HDR_TP.SETUP, HDR_VAR.UPDATE_POPUP_STATUS, replay.Sequence, STATUS_DB.ACKNOWLEDGED)
+            b.Sock.SendMessage(HDR_TP.SESSION_TP, HDR_VAR.MESSAGE_UPDATE_STATUS_VAR, replay.Sequence, STATUS_DB.MSG_READ)
             WaitUntil(Function() srv.Remote.GetAlertMessages(STATUS_DB.MSG_READ, "bob") IsNot Nothing)
-            b.Sock.SendMessage(HDR_TP.SETUP, HDR_VAR.UPDATE_POPUP_STATUS, replay.Sequence, STATUS_DB.DELETED)
+            b.Sock.SendMessage(HDR_TP.SESSION_TP, HDR_VAR.MESSAGE_UPDATE_STATUS_VAR, replay.Sequence, STATUS_DB.MSG_DELETED)
             WaitUntil(Function() srv.Remote.GetAlertMessages(STATUS_DB.MSG_READ, "bob") Is Nothing)
             ' The default configuration (DatabaseFakeDelete) only marks the message deleted.
             Assert.Single(srv.Remote.GetAlertMessages(STATUS_DB.MSG_DELETED, "bob"))
@@ -134,17 +134,17 @@ Public Class ServerTests
             srv.Remote.AddUser(dana)
             srv.Remote.AddUser(carl)
             Dim a As New Session(srv, srv.UserName, srv.Password)
-            a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.VAR_ACK)
+            a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.ACK_VAR)
             Dim inx As Integer = srv.Remote.LoadDataBase(srv.UserName, srv.Password)
             ' A listed name that no user has is passed over.
             srv.Remote.SendSystemAlertMsg(inx, New SYSTEM_ALERT_MSG With {.ToUser = "G-ops,U-nobody,U-" & srv.UserName & ",U-carl",
-                .ErrorCode = ERROR_CODE.e_Severe, .Subject = "Disk full", .Msg = "C: is full", .Ack_Req = ACK_CODE.ACK_WANTED})
-            Assert.Equal("Disk full", CType(a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.VAR_ALERT_SYSTEM).DataObj, SYSTEM_ALERT_MSG).Subject)
+                .ErrorCode = ERROR_CODE.e_Severe, .Subject = "Disk full", .Msg = "C: is full", .Ack_Req = ACK_CODE.Required})
+            Assert.Equal("Disk full", CType(a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.SYSTEMALERTMSG_VAR).DataObj, SYSTEM_ALERT_MSG).Subject)
             ' carl's email hours are all off and dana takes only info alerts: the text to carl is the first mail.
             Dim mail As String = smtp.NextMail()
             Assert.Contains("RCPT TO:<5550100@sms.office.test>", mail)
             Assert.Contains("Subject: Disk full", mail)
-            Assert.NotNull(Poll(srv.Remote, inx, Function(m) m.Src_ID = HDR_ID.IS_EMAIL AndAlso m.Msg_Var = HDR_VAR.VAR_ACK))
+            Assert.NotNull(Poll(srv.Remote, inx, Function(m) m.Src_ID = HDR_ID.IS_EMAIL AndAlso m.Msg_Var = HDR_VAR.ACK_VAR))
         End Using
     End Sub
 
@@ -177,13 +177,13 @@ Public Class ServerTests
             srv.Remote.AddUser(TestServer.NewUser("ann", "annpw"))
             Dim inx As Integer = srv.Remote.LoadDataBase(srv.UserName, srv.Password)
             srv.Remote.WantAck(inx) = True
-            Assert.NotNull(Poll(srv.Remote, inx, Function(m) m.Msg_Var = HDR_VAR.VAR_ACK AndAlso m.OMsg_Var = HDR_VAR.VAR_USER_CONNECT))
+            Assert.NotNull(Poll(srv.Remote, inx, Function(m) m.Msg_Var = HDR_VAR.ACK_VAR AndAlso m.OMsg_Var = HDR_VAR.CONNECT_VAR))
             Dim other As Integer = srv.Remote.LoadDataBase("ann", "annpw")
-            Assert.Equal("ann", CType(Poll(srv.Remote, inx, Function(m) m.Msg_Var = HDR_VAR.VAR_USER_CONNECT).DataObj, UserSessionInfo).Name)
+            Assert.Equal("ann", CType(Poll(srv.Remote, inx, Function(m) m.Msg_Var = HDR_VAR.CONNECT_VAR).DataObj, UserSessionInfo).Name)
             srv.Remote.AddUser(TestServer.NewUser("fred", "pw"))
-            Assert.Equal("fred", CType(Poll(srv.Remote, inx, Function(m) m.Msg_Var = HDR_VAR.VR_ADD).DataObj, USER_INFO).LogonName)
+            Assert.Equal("fred", CType(Poll(srv.Remote, inx, Function(m) m.Msg_Var = HDR_VAR.ADD_VAR).DataObj, USER_INFO).LogonName)
             srv.Remote.ReleaseDataBase(other)
-            Assert.Equal("ann", CType(Poll(srv.Remote, inx, Function(m) m.Msg_Var = HDR_VAR.VAR_USER_DISCONNECT).DataObj, UserSessionInfo).Name)
+            Assert.Equal("ann", CType(Poll(srv.Remote, inx, Function(m) m.Msg_Var = HDR_VAR.DISCONNECT_VAR).DataObj, UserSessionInfo).Name)
             srv.Remote.ReleaseDataBase(inx)
             Assert.Equal(0, srv.Remote.GetQueCount(inx))
         End Using
@@ -197,9 +197,9 @@ Public Class ServerTests
             Assert.NotNull(Poll(srv.Remote, monitor, Function(m) TypeOf m.DataObj Is String AndAlso CStr(m.DataObj).StartsWith("Tracing")))
             ' The listener logs the new connection, and tracing stays on.
             Dim a As New Session(srv, srv.UserName, srv.Password)
-            a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.VAR_ACK)
+            a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.ACK_VAR)
             a.Sock.SendPopupMsg(a.Sock.m_SessionID, srv.UserName, "Trace", "first", 0)
-            Assert.NotNull(Poll(srv.Remote, monitor, Function(m) m.Msg_Var = HDR_VAR.VAR_POPUP_MESSAGE AndAlso "first".Equals(m.DataObj)))
+            Assert.NotNull(Poll(srv.Remote, monitor, Function(m) m.Msg_Var = HDR_VAR.POPUPMSG_VAR AndAlso "first".Equals(m.DataObj)))
             srv.Remote.TurnTracing(HDR_VAR.OFF_VAR)
             a.Sock.SendPopupMsg(a.Sock.m_SessionID, srv.UserName, "Trace", "second", 0)
             a.WaitFor(Function(m) "second".Equals(m.DataObj))
@@ -229,7 +229,7 @@ Public Class ServerTests
             ' The same options again leave the listener open.
             srv.Remote.SetOptions(options)
             Dim a As New Session(srv, srv.UserName, srv.Password, options.ListenPort)
-            Assert.NotNull(a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.VAR_ACK))
+            Assert.NotNull(a.WaitFor(Function(m) m.Msg_Var = HDR_VAR.ACK_VAR))
             Dim user As USER_INFO = srv.Remote.GetUser(srv.UserName)
             user.Email_Send = True
             user.Email_Address = "tester@office.test"

@@ -16,7 +16,7 @@ Public Class SettingsTests
         s.ListenPort = 19007
         s.SMTPServer = "localhost"
         s.SMTPSecure = True
-        s.DatabaseType = DBFILETYPE.SQL
+        s.DatabaseType = DBFILETYPE.SQLTYPE
         s.DatabaseName = "Alert"
         s.DatabaseCleanupDay = 7
         s.save(name)
@@ -25,7 +25,7 @@ Public Class SettingsTests
             Assert.Equal(19007, MyOptions.Settings.ListenPort)
             Assert.Equal("localhost", MyOptions.Settings.SMTPServer)
             Assert.True(MyOptions.Settings.SMTPSecure)
-            Assert.Equal(DBFILETYPE.SQL, MyOptions.Settings.DatabaseType)
+            Assert.Equal(DBFILETYPE.SQLTYPE, MyOptions.Settings.DatabaseType)
             Assert.Equal("Alert", MyOptions.Settings.DatabaseName)
             Assert.Equal(7, MyOptions.Settings.DatabaseCleanupDay)
         Finally

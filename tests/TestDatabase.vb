@@ -7,7 +7,7 @@ Public Module TestDatabase
     ''' <summary>Makes a fresh database of the given variant in folder and points MyOptions at it: "AlertDB.MDB"
     ''' for MSACCESS, or the catalog "AlertDB" (named by its full path) for SQL. Returns the file's path.</summary>
     Public Function MakeDatabase(folder As String, type As DBFILETYPE) As String
-        Dim access As Boolean = type = DBFILETYPE.MSACCESS
+        Dim access As Boolean = type = DBFILETYPE.ACCESSDATAFILE
         Dim dbFile As String = Path.Combine(folder, If(access, "AlertDB.MDB", "AlertDB"))
         Dim schema As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "002_EVRELIODataBase", If(access, "AlertDB.sql", "AlertDB_SQL.sql"))
         Directory.CreateDirectory(folder)

@@ -38,7 +38,7 @@ Public Class TestServer
 
     Public Sub New(smtpPort As Integer)
         Me.SmtpPort = smtpPort
-        MakeDatabase(Folder, DBFILETYPE.MSACCESS)
+        MakeDatabase(Folder, DBFILETYPE.ACCESSDATAFILE)
         Dim config As New MySettings()
         config.load(ConfigName)
         config.ListenPort = ListenPort

@@ -337,7 +337,7 @@ Public Class Form1
             Select Case alr.Msg_Type
                 ' m_UserTab is created together with m_DebugList, so it exists whenever this point
                 ' is reached.
-                Case EVRELIO.Strucks.Strucks.HDR_TP.USER
+                Case EVRELIO.Strucks.Strucks.HDR_TP.SESSION_TP
                     '  This section does the code to handle Clients requesting further
                     ' info about client
                     Me.m_UserTab.UpdateSessionInfo(alr)
@@ -361,7 +361,7 @@ Public Class Form1
                                 sysMsg = CType(alr.DataObj, EVRELIO.Strucks.Strucks.FILE_ALERT_MSG)
                                 PopupMsg(sysMsg.Str1, sysMsg.Msg)
                             End If
-                        Case EVRELIO.Strucks.Strucks.HDR_VAR.LOG
+                        Case EVRELIO.Strucks.Strucks.HDR_VAR.WRITETOLOG_VAR
                             ' If this is a log message then output it to the log tab
                             If alr.DataObj.GetType Is GetType(String) Then
                                 Me.LogText.AppendText(CType(alr.DataObj, String) & vbNewLine)

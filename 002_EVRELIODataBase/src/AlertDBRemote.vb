@@ -84,7 +84,7 @@ Imports EVRELIO.Strucks
             Dim sa As DBRemoteAccess = CType(DbConn, DBRemoteAccess)
             mRet = sa.AddUser(user)
         End If
-        If mRet <> -1 Then UpdateServerTable(user.LogonName, Strucks.HDR_VAR.VR_ADD, user)
+        If mRet <> -1 Then UpdateServerTable(user.LogonName, Strucks.HDR_VAR.ADD_VAR, user)
         Return mRet
     End Function
 
@@ -99,7 +99,7 @@ Imports EVRELIO.Strucks
             Dim sa As DBRemoteAccess = CType(DbConn, DBRemoteAccess)
             mRet = sa.ModUser(OldName, user)
         End If
-        UpdateServerTable(user.LogonName, Strucks.HDR_VAR.VR_MODFY, user)
+        UpdateServerTable(user.LogonName, Strucks.HDR_VAR.MOD_VAR, user)
         Return mRet
     End Function
 
@@ -123,7 +123,7 @@ Imports EVRELIO.Strucks
             mRet = sa.DelUser(user)
         End If
 
-        UpdateServerTable(user.LogonName, Strucks.HDR_VAR.VR_DELETE, user)
+        UpdateServerTable(user.LogonName, Strucks.HDR_VAR.DEL_VAR, user)
         Return mRet
     End Function
 
@@ -184,7 +184,7 @@ Imports EVRELIO.Strucks
             Dim sa As DBRemoteAccess = CType(DbConn, DBRemoteAccess)
             mRet = sa.AddGroup(group)
         End If
-        UpdateServerTable(group.Name, Strucks.HDR_VAR.VR_ADD, group)
+        UpdateServerTable(group.Name, Strucks.HDR_VAR.ADD_VAR, group)
         Return mRet
     End Function
     Function ModGroup(ByVal group As Strucks.GROUP_INFO) As Integer
@@ -200,7 +200,7 @@ Imports EVRELIO.Strucks
             Dim sa As DBRemoteAccess = CType(DbConn, DBRemoteAccess)
             mRet = sa.ModGroup(group)
         End If
-        UpdateServerTable(group.Name, Strucks.HDR_VAR.VR_MODFY, group)
+        UpdateServerTable(group.Name, Strucks.HDR_VAR.MOD_VAR, group)
         Return mRet
     End Function
     Function DelGroup(ByVal name As String) As Integer
@@ -225,7 +225,7 @@ Imports EVRELIO.Strucks
         Dim keep() As Byte = Enumerable.Repeat(CByte(255), Strucks.MAX_GROUP + 1).ToArray()
         keep(group.Index) = 0
         If mRet > 0 Then RemoveGroupFromUsers(keep)
-        UpdateServerTable(group.Name, Strucks.HDR_VAR.VR_DELETE, group)
+        UpdateServerTable(group.Name, Strucks.HDR_VAR.DEL_VAR, group)
 
         Return mRet
     End Function
@@ -494,7 +494,7 @@ Imports EVRELIO.Strucks
                     WriteDisconnectVar(index)
 
                     g_Remotes(index) = Nothing
-                    WriteToLog(ALERT_LEVEL.DEBUG, "DB FreeRemoteUser inx=" & index)
+                    WriteToLog(ALERT_LEVEL.TraceLevel, "DB FreeRemoteUser inx=" & index)
                 End If
             End If
         End SyncLock
@@ -537,10 +537,10 @@ Imports EVRELIO.Strucks
     Private Sub WriteToLog(ByVal er As ALERT_LEVEL, ByVal str As String)
         If g_ToDispatchQue IsNot Nothing Then
             Dim s As New ALERT_MSG
-            s.Src_ID = HDR_ID.ID_DB
-            s.Dest_ID = HDR_ID.ID_DISPATCH
-            s.Msg_Type = HDR_TP.NTFCN
-            s.Msg_Var = HDR_VAR.NTF_ALERT
+            s.Src_ID = HDR_ID.IS_REMOTTING
+            s.Dest_ID = HDR_ID.IS_DISPATCH
+            s.Msg_Type = HDR_TP.MESSAGE_TP
+            s.Msg_Var = HDR_VAR.WRITETOLOG_VAR
             s.DataObj = str
             s.Parm1 = er
             s.iTime = Now.ToString
@@ -553,12 +553,12 @@ Imports EVRELIO.Strucks
 
         If g_ToDispatchQue IsNot Nothing Then
             Dim s As New ALERT_MSG
-            s.Src_ID = HDR_ID.ID_DB
+            s.Src_ID = HDR_ID.IS_REMOTTING
             s.Src_1 = inx
-            s.Dest_ID = HDR_ID.ID_DISPATCH
+            s.Dest_ID = HDR_ID.IS_DISPATCH
             s.Dest_1 = 0    'Boardcast to all users
-            s.Msg_Type = HDR_TP.NTFCN
-            s.Msg_Var = HDR_VAR.NTF_SYS_ALERT
+            s.Msg_Type = HDR_TP.MESSAGE_TP
+            s.Msg_Var = HDR_VAR.SYSTEMALERTMSG_VAR
             s.Ack_Req = msg.Ack_Req
             s.DataObj = msg
             s.iTime = Now.ToString
@@ -573,13 +573,13 @@ Imports EVRELIO.Strucks
 
         If g_ToDispatchQue IsNot Nothing Then
             Dim s As New ALERT_MSG
-            s.Src_ID = HDR_ID.ID_DB
+            s.Src_ID = HDR_ID.IS_REMOTTING
             s.Src_1 = inx
-            s.Dest_ID = HDR_ID.ID_DISPATCH
+            s.Dest_ID = HDR_ID.IS_DISPATCH
             s.Dest_1 = 0  'Boardcast to all users
 
-            s.Msg_Type = HDR_TP.NTFCN
-            s.Msg_Var = HDR_VAR.NTF_FILE_ALERT
+            s.Msg_Type = HDR_TP.MESSAGE_TP
+            s.Msg_Var = HDR_VAR.FILEALERTMSG_VAR
 
             s.DataObj = msg
             s.Ack_Req = msg.Ack_Req
@@ -604,12 +604,12 @@ Imports EVRELIO.Strucks
 
         If g_ToDispatchQue IsNot Nothing Then
             Dim s As New ALERT_MSG
-            s.Src_ID = HDR_ID.ID_DB
+            s.Src_ID = HDR_ID.IS_REMOTTING
             s.Src_1 = inx
-            s.Dest_ID = HDR_ID.ID_DISPATCH
+            s.Dest_ID = HDR_ID.IS_DISPATCH
             s.Dest_1 = 0  'Boardcast to all users
-            s.Msg_Type = HDR_TP.NTFCN
-            s.Msg_Var = HDR_VAR.NTF_POPUP
+            s.Msg_Type = HDR_TP.MESSAGE_TP
+            s.Msg_Var = HDR_VAR.POPUPMSG_VAR
             s.Ack_Req = CType(AckReq, ACK_CODE)
             s.ToName = user
             s.DataObj = msg
@@ -664,14 +664,14 @@ Imports EVRELIO.Strucks
                 mindex = 0
                 g_Remotes(mindex) = New RemoteUser
                 g_Remotes(mindex).Que = Queue.Synchronized(New Queue)
-                WriteToLog(ALERT_LEVEL.DEBUG, "DB Allocate AllocateRemoteUser inx=" & mindex)
+                WriteToLog(ALERT_LEVEL.TraceLevel, "DB Allocate AllocateRemoteUser inx=" & mindex)
 
             Else
                 For mindex = 0 To g_Remotes.Length - 1
                     If g_Remotes(mindex) Is Nothing Then
                         g_Remotes(mindex) = New RemoteUser
                         g_Remotes(mindex).Que = Queue.Synchronized(New Queue)
-                        WriteToLog(ALERT_LEVEL.DEBUG, "DB Reuse AllocateRemoteUser inx=" & mindex)
+                        WriteToLog(ALERT_LEVEL.TraceLevel, "DB Reuse AllocateRemoteUser inx=" & mindex)
 
                         Exit For
                     End If
@@ -680,7 +680,7 @@ Imports EVRELIO.Strucks
                     ReDim Preserve g_Remotes(mindex)
                     g_Remotes(mindex) = New RemoteUser
                     g_Remotes(mindex).Que = Queue.Synchronized(New Queue)
-                    WriteToLog(ALERT_LEVEL.DEBUG, "DB Expand AllocateRemoteUser inx=" & mindex)
+                    WriteToLog(ALERT_LEVEL.TraceLevel, "DB Expand AllocateRemoteUser inx=" & mindex)
 
                 End If
             End If
@@ -703,10 +703,10 @@ Imports EVRELIO.Strucks
 
     Private Sub WriteConnectVar(ByVal user As String, ByVal pass As String, ByRef index As Integer)
         Dim s As New ALERT_MSG
-        s.Dest_ID = HDR_ID.ID_DISPATCH
-        s.Src_ID = HDR_ID.ID_DB
-        s.Msg_Type = HDR_TP.STATS
-        s.Msg_Var = HDR_VAR.VR_CONNECT
+        s.Dest_ID = HDR_ID.IS_DISPATCH
+        s.Src_ID = HDR_ID.IS_REMOTTING
+        s.Msg_Type = HDR_TP.SESSION_TP
+        s.Msg_Var = HDR_VAR.CONNECT_VAR
         s.Src_1 = index 'Connection Index
         s.ToName = user
         s.DataObj = pass
@@ -717,10 +717,10 @@ Imports EVRELIO.Strucks
 
     Private Sub WriteDisconnectVar(ByRef index As Integer)
         Dim s As New ALERT_MSG
-        s.Dest_ID = HDR_ID.ID_DISPATCH
-        s.Src_ID = HDR_ID.ID_DB
-        s.Msg_Type = HDR_TP.STATS
-        s.Msg_Var = HDR_VAR.VR_DISCONNECT
+        s.Dest_ID = HDR_ID.IS_DISPATCH
+        s.Src_ID = HDR_ID.IS_REMOTTING
+        s.Msg_Type = HDR_TP.SESSION_TP
+        s.Msg_Var = HDR_VAR.DISCONNECT_VAR
         s.Src_1 = index
         s.iTime = Now.ToString
         g_ToDispatchQue.Enqueue(s)
@@ -730,9 +730,9 @@ Imports EVRELIO.Strucks
     Public Sub TurnTracing(ByVal mode As HDR_VAR)
         If g_ToDispatchQue IsNot Nothing Then
             Dim s As New ALERT_MSG
-            s.Src_ID = HDR_ID.ID_DB
-            s.Dest_ID = HDR_ID.ID_DISPATCH
-            s.Msg_Type = HDR_TP.LOG
+            s.Src_ID = HDR_ID.IS_REMOTTING
+            s.Dest_ID = HDR_ID.IS_DISPATCH
+            s.Msg_Type = HDR_TP.TRACING_TP
             s.Msg_Var = mode
             s.iTime = Now.ToString
             g_ToDispatchQue.Enqueue(s)
@@ -743,7 +743,7 @@ Imports EVRELIO.Strucks
     Public Function LoadDataBase(ByVal uname As String, ByVal upass As String) As RETURN_CODE
         Dim index As Integer
         index = RegisterRemoteUser(uname, upass)
-        If CheckDataBase() = RETURN_CODE.RC_SUCCESS Then
+        If CheckDataBase() = RETURN_CODE.OK Then
 
             ' The built-in accounts need their own password: "Dispatch" for the dispatcher, the
             ' MonitorPassword setting (empty by default) for the service monitor. An application
@@ -771,18 +771,18 @@ Imports EVRELIO.Strucks
             Dim user As USER_INFO
             user = GetUser(uname)
             If user Is Nothing Then
-                Return FreeFailedLogin(index, RETURN_CODE.RC_Failed_No_Name_in_DB)
+                Return FreeFailedLogin(index, RETURN_CODE.InvalidUser)
             End If
             Dim b() As Byte
             b = System.Text.Encoding.UTF8.GetBytes(upass)
             ReDim Preserve b(9)
             For i = 0 To 9
-                If (b(i) <> user.Password(i)) Then Return FreeFailedLogin(index, RETURN_CODE.RC_Failed_Wrong_Password)
+                If (b(i) <> user.Password(i)) Then Return FreeFailedLogin(index, RETURN_CODE.InvalidPassword)
             Next
 
             If (user.ChangePassword = True) Then
                 If (upass.ToUpper = uname.ToUpper) Then
-                    Return FreeFailedLogin(index, RETURN_CODE.RC_Failed_Password_Change_Needed)
+                    Return FreeFailedLogin(index, RETURN_CODE.MustChangePassword)
                 Else
                     WriteConnectVar(uname, upass, index)
                     Return index
@@ -793,7 +793,7 @@ Imports EVRELIO.Strucks
             End If
 
         Else
-            Return FreeFailedLogin(index, RETURN_CODE.RC_Failed)
+            Return FreeFailedLogin(index, RETURN_CODE.Failed)
         End If
     End Function
 
@@ -806,7 +806,7 @@ Imports EVRELIO.Strucks
     End Function
 
     Public Function CheckDataBase() As RETURN_CODE
-        Dim dt As DBFILETYPE = DBFILETYPE.SQL
+        Dim dt As DBFILETYPE = DBFILETYPE.SQLTYPE
         Dim file As String = MyOptions.Settings.DatabaseName
         Try
             Dim str As String
@@ -818,41 +818,41 @@ Imports EVRELIO.Strucks
             arr = file.Split(CStr("."))
             If arr.Length > 1 Then
                 If arr(arr.Length - 1).ToUpper = "MDF" Then
-                    dt = DBFILETYPE.MSSQL
+                    dt = DBFILETYPE.SQLDATAFILE
                 End If
                 If arr(arr.Length - 1).ToUpper = "MDB" Then
-                    dt = DBFILETYPE.MSACCESS
+                    dt = DBFILETYPE.ACCESSDATAFILE
                 End If
             End If
 
             If dt <> MyOptions.Settings.DatabaseType Then
-                WriteToLog(ALERT_LEVEL.ERR, "  LoadDataBase Exception: Wrong Database Type defined")
+                WriteToLog(ALERT_LEVEL.ErrorLevel, "  LoadDataBase Exception: Wrong Database Type defined")
                 str = String.Format("Database Type is {0} and {1} defined", dt.ToString, CType(MyOptions.Settings.DatabaseType, DBFILETYPE).ToString)
-                WriteToLog(ALERT_LEVEL.ERR, str)
-                Return RETURN_CODE.RC_Failed
+                WriteToLog(ALERT_LEVEL.ErrorLevel, str)
+                Return RETURN_CODE.Failed
             Else
                 Select Case CType(MyOptions.Settings.DatabaseType, DBFILETYPE)
-                    Case DBFILETYPE.SQL
+                    Case DBFILETYPE.SQLTYPE
                         str2 = String.Format(";persist security info=False;initial catalog={0}", MyOptions.Settings.DatabaseName)
                         DbConn = New DBRemoteSQL
                         DbConn.ConnectionString = String.Format("integrated security=SSPI;data source={0}{1}", MyOptions.Settings.DatabaseAddress, str2)
-                    Case DBFILETYPE.MSSQL
+                    Case DBFILETYPE.SQLDATAFILE
                         Dim f = New FileInfo(file)
                         If Not f.Exists Then
                             g_exceptionmessage = "DB File " & file & "Does not Exist"
-                            WriteToLog(ALERT_LEVEL.ERR, (g_exceptionmessage))
-                            Return RETURN_CODE.RC_Failed
+                            WriteToLog(ALERT_LEVEL.ErrorLevel, (g_exceptionmessage))
+                            Return RETURN_CODE.Failed
                         End If
                         str2 = String.Format(";User Instance=True;AttachDbFilename={0}", file)
                         DbConn = New DBRemoteSQL
                         DbConn.ConnectionString = String.Format("integrated security=SSPI;data source={0}{1}", MyOptions.Settings.DatabaseAddress, str2)
 
-                    Case DBFILETYPE.MSACCESS
+                    Case DBFILETYPE.ACCESSDATAFILE
                         Dim f = New FileInfo(file)
                         If Not f.Exists Then
                             g_exceptionmessage = "DB File " & file & "Does not Exist"
-                            WriteToLog(ALERT_LEVEL.ERR, g_exceptionmessage)
-                            Return RETURN_CODE.RC_Failed
+                            WriteToLog(ALERT_LEVEL.ErrorLevel, g_exceptionmessage)
+                            Return RETURN_CODE.Failed
                         End If
                         DbConn = New DBRemoteAccess
                         DbConn.ConnectionString = String.Format("Provider=Microsoft.Jet.OLEDB.4.0;Data Source={0}", file)
@@ -868,11 +868,11 @@ Imports EVRELIO.Strucks
                 WriteToLog(-1, "  Data Base Connection = " & logConn)
                 DbConn.Open()
                 DbConn.Close()
-                Return RETURN_CODE.RC_SUCCESS
+                Return RETURN_CODE.OK
             End If
         Catch ex As Exception
-            WriteToLog(ALERT_LEVEL.ERR, "  LoadDataBase Exception: " + ex.Message.ToString)
-            Return RETURN_CODE.RC_Failed
+            WriteToLog(ALERT_LEVEL.ErrorLevel, "  LoadDataBase Exception: " + ex.Message.ToString)
+            Return RETURN_CODE.Failed
         End Try
     End Function
 
@@ -884,10 +884,10 @@ Imports EVRELIO.Strucks
     Public Function SetOptions(ByRef opt As Strucks.SYSTEM_OPTIONS) As Boolean
         Dim s As New Strucks.ALERT_MSG
         If g_ToDispatchQue IsNot Nothing Then
-            s.Src_ID = HDR_ID.ID_DB
-            s.Dest_ID = HDR_ID.ID_DISPATCH
-            s.Msg_Type = HDR_TP.DELTA
-            s.Msg_Var = HDR_VAR.VR_MODFY
+            s.Src_ID = HDR_ID.IS_REMOTTING
+            s.Dest_ID = HDR_ID.IS_DISPATCH
+            s.Msg_Type = HDR_TP.OPTIONS_TP
+            s.Msg_Var = HDR_VAR.MOD_VAR
             s.DataObj = opt
             s.iTime = Now.ToString
             g_ToDispatchQue.Enqueue(s)
@@ -999,9 +999,9 @@ Imports EVRELIO.Strucks
     Public Function UpdateServerTable(ByRef name As String, ByRef var As HDR_VAR, ByRef obj As Object) As Boolean
         Dim s As New ALERT_MSG
         If g_ToDispatchQue IsNot Nothing Then
-            s.Src_ID = HDR_ID.ID_DB
-            s.Dest_ID = HDR_ID.ID_DISPATCH
-            s.Msg_Type = HDR_TP.STATS
+            s.Src_ID = HDR_ID.IS_REMOTTING
+            s.Dest_ID = HDR_ID.IS_DISPATCH
+            s.Msg_Type = HDR_TP.SESSION_TP
             s.Msg_Var = var
             s.DataObj = obj
             s.FromName = name

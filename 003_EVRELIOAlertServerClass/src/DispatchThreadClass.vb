@@ -46,7 +46,7 @@ Public Class DispatchThreadClass
             m_Thread.Start()
 
         Catch ex As Exception
-            WriteToLog(ALERT_LEVEL.L_ERROR, ex.ToString)
+            WriteToLog(ALERT_LEVEL.ErrorLevel, ex.ToString)
         End Try
         m_Start.WaitOne()
         WriteToLog(CType(-1, ALERT_LEVEL), "Dispatch Started all Threads")
@@ -56,10 +56,10 @@ Public Class DispatchThreadClass
         Dim cmd As New ALERT_MSG
 
         If m_Run = False Then
-            cmd.Src_ID = HDR_ID.ID_DISPATCH
-            cmd.Dest_ID = HDR_ID.ID_DISPATCH 'ID_SERVICEMONITOR - Continue to write to WriteToLog() in Service Monitor
-            cmd.Msg_Type = HDR_TP.DATA
-            cmd.Msg_Var = HDR_VAR.VAR_SYSTEM_EVENT
+            cmd.Src_ID = HDR_ID.IS_DISPATCH
+            cmd.Dest_ID = HDR_ID.IS_DISPATCH 'ID_SERVICEMONITOR - Continue to write to WriteToLog() in Service Monitor
+            cmd.Msg_Type = HDR_TP.MESSAGE_TP
+            cmd.Msg_Var = HDR_VAR.WRITETOLOG_VAR
             cmd.Parm1 = CInt(errorlevel)
             cmd.DataObj = str
 
@@ -88,11 +88,11 @@ Public Class DispatchThreadClass
                         toMonitor.Dest_1 = g_Users(i).From_Index
                         toMonitor.Src_1 = g_Users(i).Index
                         Select Case toMonitor.Dest_ID
-                            Case HDR_ID.ID_REMOTE_DB
+                            Case HDR_ID.IS_REMOTTING
                                 Me.RemoteDB.SendMessage(toMonitor)
-                            Case HDR_ID.ID_APP_EMAIL
+                            Case HDR_ID.IS_EMAIL
                                 EmailMethodThread.MessageQue(toMonitor)
-                            Case HDR_ID.ID_APP_SERVER
+                            Case HDR_ID.IS_SOCKET
                                 ListenMethodThread.MessageQue(toMonitor)
                         End Select
                     End If
@@ -183,7 +183,7 @@ Public Class DispatchThreadClass
                                 Dim index As Integer = FindUserInfoIndex(c_Message)
                                 If index > -1 Then c_Message.FromName = g_Users(index).Name
 
-                                If Me.m_Tracing = HDR_VAR.VAR_DISPATCH_TRACE Then BroadcastToServiceMonitor(c_Message)
+                                If Me.m_Tracing = HDR_VAR.ON_VAR Then BroadcastToServiceMonitor(c_Message)
                                 RouteMessage(c_Message)
 
                             End If
@@ -209,7 +209,7 @@ Public Class DispatchThreadClass
                                     Dim index As Integer = FindUserInfoIndex(c_Message)
                                     If index > -1 Then c_Message.FromName = g_Users(index).Name
 
-                                    If Me.m_Tracing = HDR_VAR.VAR_DISPATCH_TRACE Then BroadcastToServiceMonitor(c_Message)
+                                    If Me.m_Tracing = HDR_VAR.ON_VAR Then BroadcastToServiceMonitor(c_Message)
                                     RouteMessage(c_Message)
                                 End If
                             End If
@@ -227,7 +227,7 @@ Public Class DispatchThreadClass
                                     b_Action = True
                                     c_Message = CType(Me.EmailMethodThread.OutQue.Dequeue, ALERT_MSG)
                                     c_Message.Dir = 1
-                                    If m_Tracing = HDR_VAR.VAR_DISPATCH_TRACE Then BroadcastToServiceMonitor(c_Message)
+                                    If m_Tracing = HDR_VAR.ON_VAR Then BroadcastToServiceMonitor(c_Message)
                                     RouteMessage(c_Message)
                                 End If
                             End If
@@ -244,7 +244,7 @@ Public Class DispatchThreadClass
                                     b_Action = True
                                     c_Message = CType(Me.HouseCleaningThread.OutQue.Dequeue, ALERT_MSG)
                                     c_Message.Dir = 1
-                                    If Me.m_Tracing = HDR_VAR.VAR_DISPATCH_TRACE Then BroadcastToServiceMonitor(c_Message)
+                                    If Me.m_Tracing = HDR_VAR.ON_VAR Then BroadcastToServiceMonitor(c_Message)
                                     RouteMessage(c_Message)
                                 End If
                             End If
@@ -304,18 +304,18 @@ Public Class DispatchThreadClass
     'Send a message back out the Email interface
     Private Sub SendToEmail(ByRef msg As ALERT_MSG)
         msg.Dir = 1
-        If m_Tracing = HDR_VAR.VAR_DISPATCH_TRACE Then BroadcastToServiceMonitor(msg)
+        If m_Tracing = HDR_VAR.ON_VAR Then BroadcastToServiceMonitor(msg)
         EmailMethodThread.MessageQue(msg)
     End Sub
     'Send a message back out the socket interface
     Private Sub SendToSocket(ByRef msg As ALERT_MSG)
         msg.Dir = 1
-        If m_Tracing = HDR_VAR.VAR_DISPATCH_TRACE Then BroadcastToServiceMonitor(msg)
+        If m_Tracing = HDR_VAR.ON_VAR Then BroadcastToServiceMonitor(msg)
         ListenMethodThread.MessageQue(msg)
     End Sub
     Private Sub SendToRemote(ByRef msg As ALERT_MSG)
         msg.Dir = 1
-        If m_Tracing = HDR_VAR.VAR_DISPATCH_TRACE Then BroadcastToServiceMonitor(msg)
+        If m_Tracing = HDR_VAR.ON_VAR Then BroadcastToServiceMonitor(msg)
         RemoteDB.SendMessage(msg)
     End Sub
 
@@ -324,37 +324,37 @@ Public Class DispatchThreadClass
     'Routes a Message to it's approprite Location
     Private Sub RouteMessage(ByRef msg As ALERT_MSG)
         'Lets Look for EASY Messages First
-        If msg.Msg_Type = HDR_TP.SYSTEM Then
+        If msg.Msg_Type = HDR_TP.TRACING_TP Then
             m_Tracing = msg.Msg_Var
-            WriteToLog(ALERT_LEVEL.L_INFO, String.Format("Tracing {0}", m_Tracing))
+            WriteToLog(ALERT_LEVEL.GeneralLevel, String.Format("Tracing {0}", m_Tracing))
             BroadcastMessage(msg)
             Exit Sub
         End If
         'Route the Messages to There Appropriate Locations
         Select Case msg.Dest_ID
-            Case HDR_ID.ID_REMOTE_DB
+            Case HDR_ID.IS_REMOTTING
                 SendToRemote(msg)
-            Case HDR_ID.ID_APP_EMAIL
+            Case HDR_ID.IS_EMAIL
                 SendToEmail(msg)
-            Case HDR_ID.ID_APP_SERVER
+            Case HDR_ID.IS_SOCKET
                 SendToSocket(msg)
-            Case HDR_ID.ID_DISPATCH
+            Case HDR_ID.IS_DISPATCH
                 Select Case msg.Msg_Type
-                    Case HDR_TP.IS_SYSTEM
+                    Case HDR_TP.OPTIONS_TP
                         Process_IS_System(msg) 'Local changes to the Dispatch Options a Handled here
 
-                    Case HDR_TP.USER_S
+                    Case HDR_TP.SESSION_TP
                         Process_Session_TP(msg)
 
-                    Case HDR_TP.DATA
+                    Case HDR_TP.MESSAGE_TP
                         Select Case msg.Msg_Var
-                            Case HDR_VAR.VAR_ALERT_FILE
+                            Case HDR_VAR.FILEALERTMSG_VAR
                                 ProcessFileAlertMessage(msg)
 
-                            Case HDR_VAR.VAR_ALERT_SYSTEM
+                            Case HDR_VAR.SYSTEMALERTMSG_VAR
                                 ProcessSystemAlertMessage(msg)
 
-                            Case HDR_VAR.VAR_POPUP_MESSAGE
+                            Case HDR_VAR.POPUPMSG_VAR
                                 Select Case msg.Parm1
                                     Case 0
                                         ProcessPopupMessage(msg)
@@ -363,10 +363,10 @@ Public Class DispatchThreadClass
                                         ProcessGroupPopupMessage(msg)
                                 End Select
 
-                            Case HDR_VAR.VAR_TEXT_MESSAGE
+                            Case HDR_VAR.WRITETOLOG_VAR
                                 ProcessLogMessage(msg)
 
-                            Case HDR_VAR.VAR_ACK
+                            Case HDR_VAR.ACK_VAR
                                 ProcessAckMessage(msg)
                         End Select
                 End Select
@@ -389,7 +389,7 @@ Public Class DispatchThreadClass
             Next
         Else
             'Could not Find Group
-            msg.Msg_Var = HDR_VAR.VAR_NAK
+            msg.Msg_Var = HDR_VAR.NAK_VAR
             msg.DataObj = "Group " & msg.ToName & " Not Found"
         End If
 
@@ -439,7 +439,7 @@ Public Class DispatchThreadClass
 
         'First copy the Message
         ALERT_MSG.Copy(omsg, msg)
-        If m_Tracing = HDR_VAR.VAR_DISPATCH_TRACE Then WriteToLog(ALERT_LEVEL.L_INFO, String.Format("Dispatch Trace: ProcessPopupMessage"))
+        If m_Tracing = HDR_VAR.ON_VAR Then WriteToLog(ALERT_LEVEL.GeneralLevel, String.Format("Dispatch Trace: ProcessPopupMessage"))
 
         'Next write the Message to the DB
         Dim rec As New ALERT_MESSAGE_DB
@@ -450,7 +450,7 @@ Public Class DispatchThreadClass
         If Not g_Users Is Nothing Then
             For index = 0 To g_Users.Length - 1
                 If Not g_Users(index) Is Nothing Then
-                    If g_Users(index).From_ID = HDR_ID.ID_APP_SERVER Then 'Only Send popups to Users
+                    If g_Users(index).From_ID = HDR_ID.IS_SOCKET Then 'Only Send popups to Users
                         If g_Users(index).Name = msg.ToName Or msg.ToName = "BROADCAST" Then
                             msg.Dest_ID = g_Users(index).From_ID
                             msg.Dest_1 = g_Users(index).From_Index
@@ -476,22 +476,22 @@ Public Class DispatchThreadClass
         Dim b_Error As Boolean = False
 
 
-        If m_Tracing = HDR_VAR.VAR_DISPATCH_TRACE Then WriteToLog(ALERT_LEVEL.L_INFO, String.Format("Dispatch Trace: ProcessStringMessage"))
+        If m_Tracing = HDR_VAR.ON_VAR Then WriteToLog(ALERT_LEVEL.GeneralLevel, String.Format("Dispatch Trace: ProcessStringMessage"))
 
         Try
             Dim b_Complete As Boolean = True
 
             SendToList(msg.ToName, msg, Nothing)
 
-            If b_Complete Then msg.Msg_Var = HDR_VAR.VAR_ACK
+            If b_Complete Then msg.Msg_Var = HDR_VAR.ACK_VAR
         Catch ex As Exception
-            msg.Msg_Var = HDR_VAR.VAR_NAK
+            msg.Msg_Var = HDR_VAR.NAK_VAR
             b_Error = True
         End Try
 
         If b_Error Then
 
-            msg.Src_ID = HDR_ID.ID_DISPATCH
+            msg.Src_ID = HDR_ID.IS_DISPATCH
             msg.Dest_ID = msg.OSrc_ID
             msg.Dest_1 = msg.Src_1
             RouteMessage(msg)
@@ -511,10 +511,10 @@ Public Class DispatchThreadClass
         'Need to Process the Error and get the target User of Users to send it to
         'Add them to the distasse and that will auto send it off to them when they are found
         'Disconnect them as they will be known at connect time by the task based system
-        'Upon error Return a Msg_Var = HDR_VAR.VAR_NAK and place a Text in the msg_Info that says whats the problem
+        'Upon error Return a Msg_Var = HDR_VAR.NAK_VAR and place a Text in the msg_Info that says whats the problem
         'Need a cooresponding GetIFound in the datamanger that returns the ID of the object based on the name
 
-        If m_Tracing = HDR_VAR.VAR_DISPATCH_TRACE Then WriteToLog(ALERT_LEVEL.L_INFO, String.Format("Dispatch Trace: ProcessSystemAlertMessage {0} {1} {2}", alerts.Category, alerts.ErrorCode, alerts.ToUser))
+        If m_Tracing = HDR_VAR.ON_VAR Then WriteToLog(ALERT_LEVEL.GeneralLevel, String.Format("Dispatch Trace: ProcessSystemAlertMessage {0} {1} {2}", alerts.Category, alerts.ErrorCode, alerts.ToUser))
 
         'Find the Users to Send it Also Prepare for the Broadcast
 
@@ -522,12 +522,12 @@ Public Class DispatchThreadClass
             Dim b_Complete As Boolean = True
             SendToList(alerts.ToUser, msg, alerts.ErrorCode)
             If b_Complete Then
-                msg.Msg_Var = HDR_VAR.VAR_ACK
+                msg.Msg_Var = HDR_VAR.ACK_VAR
                 alerts.Msg = "Message Sent OK"
                 msg.DataObj = alerts
             End If
         Catch ex As Exception
-            msg.Msg_Var = HDR_VAR.VAR_NAK
+            msg.Msg_Var = HDR_VAR.NAK_VAR
             alerts.Msg = String.Format("ProcessSystemAlertMessage Exception {0}", ex.Message)
             msg.DataObj = alerts
             b_Error = True
@@ -535,7 +535,7 @@ Public Class DispatchThreadClass
 
         If b_Error Then
 
-            msg.Src_ID = HDR_ID.ID_DISPATCH
+            msg.Src_ID = HDR_ID.IS_DISPATCH
             msg.Dest_ID = msg.OSrc_ID
             msg.Dest_1 = msg.Src_1
             RouteMessage(msg)
@@ -566,11 +566,11 @@ Public Class DispatchThreadClass
                 Dim msg_o As ALERT_MSG
 
                 msg.DataObj = marray
-                msg.Msg_Var = HDR_VAR.VAR_ACK
+                msg.Msg_Var = HDR_VAR.ACK_VAR
 
                 For Each omsg In marray
                     msg_o = CType(omsg.Message, ALERT_MSG)
-                    msg_o.Src_ID = HDR_ID.ID_DISPATCH
+                    msg_o.Src_ID = HDR_ID.IS_DISPATCH
                     msg_o.Dest_ID = msg.OSrc_ID
                     msg_o.Dest_1 = msg.Src_1
                     msg_o.Sequence = CType(omsg.MSequence, Long)
@@ -579,7 +579,7 @@ Public Class DispatchThreadClass
 
                 Next
             Else
-                msg.Msg_Var = HDR_VAR.VAR_NAK
+                msg.Msg_Var = HDR_VAR.NAK_VAR
                 msg.DataObj = Nothing
             End If
         End If
@@ -608,7 +608,7 @@ Public Class DispatchThreadClass
                             SendToList(nfo.NotifyList, msg, file_info.ErrorCode)
                         Else
                             b_Error = True
-                            msg.Msg_Var = HDR_VAR.VAR_NAK
+                            msg.Msg_Var = HDR_VAR.NAK_VAR
                             file_info.Msg = "ErrorMap contained no Users or Groups"
                             msg.DataObj = file_info
                         End If
@@ -616,13 +616,13 @@ Public Class DispatchThreadClass
                     Next
                 Else
                     b_Error = True
-                    msg.Msg_Var = HDR_VAR.VAR_NAK
+                    msg.Msg_Var = HDR_VAR.NAK_VAR
                     file_info.Msg = String.Format("No ErrorMap defined for Category {0}", file_info.Category)
                     msg.DataObj = file_info
                 End If
             End If
         Catch ex As Exception
-            msg.Msg_Var = HDR_VAR.VAR_NAK
+            msg.Msg_Var = HDR_VAR.NAK_VAR
             file_info.Msg = "Exception File" & ex.Message
             msg.DataObj = file_info
             b_Error = True
@@ -630,7 +630,7 @@ Public Class DispatchThreadClass
 
         If b_Error Then
 
-            msg.Src_ID = HDR_ID.ID_DISPATCH
+            msg.Src_ID = HDR_ID.IS_DISPATCH
             msg.Dest_ID = msg.OSrc_ID
             msg.Dest_1 = msg.Src_1
             RouteMessage(msg)
@@ -645,7 +645,7 @@ Public Class DispatchThreadClass
     Public Sub Process_IS_System(ByRef msg As ALERT_MSG)
         Dim metho As String = String.Empty
         Select Case msg.Msg_Var
-            Case HDR_VAR.VAR_OPTIONS
+            Case HDR_VAR.MOD_VAR
                 Dim options As SYSTEM_OPTIONS = CType(msg.DataObj, SYSTEM_OPTIONS)
                 'Update all the information that is applicable
 
@@ -780,7 +780,7 @@ Public Class DispatchThreadClass
 
         For Each u In sa
             If u = "" Then
-                msg.Msg_Var = HDR_VAR.VAR_NAK
+                msg.Msg_Var = HDR_VAR.NAK_VAR
                 msg.DataObj = " Not Found"
                 Exit Sub
             Else
@@ -825,7 +825,7 @@ Public Class DispatchThreadClass
             Next
 
         Else
-            msg.Msg_Var = HDR_VAR.VAR_NAK
+            msg.Msg_Var = HDR_VAR.NAK_VAR
             msg.DataObj = "Group " & msg.ToName & " Not Found"
         End If
 
@@ -847,11 +847,11 @@ Public Class DispatchThreadClass
         If usr.Popup_Send Then
             Dim b_msg As Boolean = False
             Select Case ErrorCode
-                Case ERROR_CODE.EC_CRITICAL
+                Case ERROR_CODE.e_Severe
                     If (usr.Popup_Level And 4) <> 0 Then b_msg = True
-                Case ERROR_CODE.EC_WARNING
+                Case ERROR_CODE.e_Warning
                     If (usr.Popup_Level And 2) <> 0 Then b_msg = True
-                Case ERROR_CODE.EC_INFO
+                Case ERROR_CODE.e_Info
                     If (usr.Popup_Level And 1) <> 0 Then b_msg = True
             End Select
             If b_msg Then
@@ -874,11 +874,11 @@ Public Class DispatchThreadClass
         If usr.Email_Send Then
             Dim b_msg As Boolean = False
             Select Case ErrorCode
-                Case ERROR_CODE.EC_CRITICAL
+                Case ERROR_CODE.e_Severe
                     If (usr.Email_Level And 4) <> 0 Then b_msg = True
-                Case ERROR_CODE.EC_WARNING
+                Case ERROR_CODE.e_Warning
                     If (usr.Email_Level And 2) <> 0 Then b_msg = True
-                Case ERROR_CODE.EC_INFO
+                Case ERROR_CODE.e_Info
                     If (usr.Email_Level And 1) <> 0 Then b_msg = True
                 Case Else
                     b_msg = True
@@ -902,11 +902,11 @@ Public Class DispatchThreadClass
         If usr.Text_Send Then
             Dim b_msg As Boolean = False
             Select Case ErrorCode
-                Case ERROR_CODE.EC_CRITICAL
+                Case ERROR_CODE.e_Severe
                     If (usr.Text_Level And 4) <> 0 Then b_msg = True
-                Case ERROR_CODE.EC_WARNING
+                Case ERROR_CODE.e_Warning
                     If (usr.Text_Level And 2) <> 0 Then b_msg = True
-                Case ERROR_CODE.EC_INFO
+                Case ERROR_CODE.e_Info
                     If (usr.Text_Level And 1) <> 0 Then b_msg = True
             End Select
             If b_msg Then
@@ -932,16 +932,16 @@ Public Class DispatchThreadClass
 
     Private Sub Process_Session_TP(ByVal msg As ALERT_MSG)
         Select Case msg.Msg_Var
-            Case HDR_VAR.VAR_SERVER_CONNECTED
+            Case HDR_VAR.ADD_VAR
                 BroadcastUserTableMsg(msg)
 
-            Case HDR_VAR.VAR_SERVER_DISCONNECTED
+            Case HDR_VAR.DEL_VAR
                 BroadcastUserTableMsg(msg)
 
-            Case HDR_VAR.VAR_MODIFIED
+            Case HDR_VAR.MOD_VAR
                 BroadcastUserTableMsg(msg)
 
-            Case HDR_VAR.VAR_UPDATE_ALERT
+            Case HDR_VAR.MESSAGE_UPDATE_STATUS_VAR
                 Select Case msg.Parm1
                     Case 4 'File is delted
                         'ISSUE what happens if this message is updated wih a delete on the Dispath does the dispatch Keep
@@ -952,34 +952,34 @@ Public Class DispatchThreadClass
                         Me.RemoteDB.UpdateAlertMessage(msg, CType(msg.Parm1, STATUS_DB), msg.FromName)
                 End Select
 
-            Case HDR_VAR.VAR_POP_SYNC
+            Case HDR_VAR.MESSAGE_SYNC_VAR
                 Me.ProcessDBPopupSync(msg)
 
-            Case HDR_VAR.VAR_USER_CONNECT
+            Case HDR_VAR.CONNECT_VAR
                 'No reason to check anything Server does all that
                 Dim index2 As Integer = ConnectUser(msg)
                 Dim reply As New ALERT_MSG
-                If g_Users(index2).Status = USTATUS.US_CONNECTED Then
+                If g_Users(index2).Status = USTATUS.Connected Then
                     'Changed 022106 to send acks Just single targetd messages back instead of Broadcats to relitive
                     reply.OMsg_Type = msg.Msg_Type
                     reply.OMsg_Var = msg.Msg_Var
 
-                    reply.Msg_Type = HDR_TP.USER_S
-                    reply.Msg_Var = HDR_VAR.VAR_ACK
+                    reply.Msg_Type = HDR_TP.SESSION_TP
+                    reply.Msg_Var = HDR_VAR.ACK_VAR
                     reply.Dest_ID = msg.Src_ID
                     reply.Dest_1 = msg.Src_1
-                    reply.Src_ID = HDR_ID.ID_DISPATCH
+                    reply.Src_ID = HDR_ID.IS_DISPATCH
                     reply.Src_1 = index2
                     RouteMessage(reply)
 
                     Dim broad1 As New ALERT_MSG
                     broad1.OMsg_Type = CType(0, HDR_TP)
                     broad1.OMsg_Var = CType(0, HDR_VAR)
-                    broad1.Msg_Type = HDR_TP.USER_S
-                    broad1.Msg_Var = HDR_VAR.VAR_CONNECTED_USERS
+                    broad1.Msg_Type = HDR_TP.SESSION_TP
+                    broad1.Msg_Var = HDR_VAR.USERLIST_VAR
                     broad1.Dest_ID = msg.Src_ID
                     broad1.Dest_1 = msg.Src_1
-                    broad1.Src_ID = HDR_ID.ID_DISPATCH
+                    broad1.Src_ID = HDR_ID.IS_DISPATCH
                     broad1.Src_1 = index2
                     'Load it up with the User List
                     broad1.DataObj = Me.RemoteDB.GetUserList
@@ -988,16 +988,16 @@ Public Class DispatchThreadClass
                     Dim broad As New ALERT_MSG
                     broad.OMsg_Type = CType(0, HDR_TP)
                     broad.OMsg_Var = CType(0, HDR_VAR)
-                    broad.Msg_Type = HDR_TP.USER_S
-                    broad.Msg_Var = HDR_VAR.VAR_CONNECTED_SERVERS
+                    broad.Msg_Type = HDR_TP.SESSION_TP
+                    broad.Msg_Var = HDR_VAR.ALLUSERLIST_VAR
                     broad.Dest_ID = msg.Src_ID
                     broad.Dest_1 = msg.Src_1
-                    broad.Src_ID = HDR_ID.ID_DISPATCH
+                    broad.Src_ID = HDR_ID.IS_DISPATCH
                     broad.Src_1 = index2
                     'Load it up with the Active Servers
                     broad.DataObj = g_Users
                     RouteMessage(broad)
-                    BroadcastToUsers(g_Users(index2), HDR_VAR.VAR_USER_CONNECT)
+                    BroadcastToUsers(g_Users(index2), HDR_VAR.CONNECT_VAR)
 
 
                 Else
@@ -1005,29 +1005,29 @@ Public Class DispatchThreadClass
                     reply.OMsg_Type = msg.Msg_Type
                     reply.OMsg_Var = msg.Msg_Var
 
-                    reply.Msg_Type = HDR_TP.USER_S
-                    reply.Msg_Var = HDR_VAR.VAR_NAK
+                    reply.Msg_Type = HDR_TP.SESSION_TP
+                    reply.Msg_Var = HDR_VAR.NAK_VAR
                     reply.Dest_ID = msg.Src_ID
                     reply.Dest_1 = msg.Src_1
-                    reply.Src_ID = HDR_ID.ID_DISPATCH
+                    reply.Src_ID = HDR_ID.IS_DISPATCH
                     reply.Src_1 = index2
                     reply.Parm1 = CInt(g_Users(index2).Status)
                     RouteMessage(reply)
                     g_Users(index2) = Nothing ' a refused session is not kept under the user's name
                 End If
 
-            Case HDR_VAR.VAR_USER_DISCONNECT
+            Case HDR_VAR.DISCONNECT_VAR
                 DisconnectUser(msg)
 
-            Case HDR_VAR.VAR_CONNECTED_SERVERS
+            Case HDR_VAR.ALLUSERLIST_VAR
                 Dim broad As New ALERT_MSG
                 broad.OMsg_Type = CType(0, HDR_TP)
                 broad.OMsg_Var = CType(0, HDR_VAR)
-                broad.Msg_Type = HDR_TP.USER_S
-                broad.Msg_Var = HDR_VAR.VAR_CONNECTED_SERVERS
+                broad.Msg_Type = HDR_TP.SESSION_TP
+                broad.Msg_Var = HDR_VAR.ALLUSERLIST_VAR
                 broad.Dest_ID = msg.Src_ID
                 broad.Dest_1 = msg.Src_1
-                broad.Src_ID = HDR_ID.ID_DISPATCH
+                broad.Src_ID = HDR_ID.IS_DISPATCH
                 broad.Src_1 = msg.Dest_1
                 'Load it up with the Active Servers
                 broad.DataObj = g_Users
@@ -1050,11 +1050,11 @@ Public Class DispatchThreadClass
                     toMonitor.Dest_1 = g_Users(i).From_Index
                     toMonitor.Src_1 = g_Users(i).Index
                     Select Case toMonitor.Dest_ID
-                        Case HDR_ID.ID_REMOTE_DB
+                        Case HDR_ID.IS_REMOTTING
                             Me.RemoteDB.SendMessage(toMonitor)
-                        Case HDR_ID.ID_APP_EMAIL
+                        Case HDR_ID.IS_EMAIL
                             EmailMethodThread.MessageQue(toMonitor)
-                        Case HDR_ID.ID_APP_SERVER
+                        Case HDR_ID.IS_SOCKET
                             ListenMethodThread.MessageQue(toMonitor)
                     End Select
                 End If
@@ -1095,17 +1095,17 @@ Public Class DispatchThreadClass
         g_Users(index).Name = msg.ToName
         g_Users(index).m_Recv = 0 ' Good to Adjust the Recv Counts.. Should Probably INC in Due Time
         g_Users(index).m_Sent = 0 ' Good to Adjust the Recv Counts.. Should Probably INC in Due Time
-        g_Users(index).Status = USTATUS.US_CONNECTED
+        g_Users(index).Status = USTATUS.Connected
         'is the item trying to Connect do to a Server activation or application
-        If msg.Src_ID = HDR_ID.ID_APP_SERVER Then
+        If msg.Src_ID = HDR_ID.IS_SOCKET Then
             'App Server we need to send down the user Password to justify the user
             'can Use this Server
             uinfo = RemoteDB.GetUser(msg.ToName)
 
             If uinfo Is Nothing Then
-                g_Users(index).Status = USTATUS.US_UNKNOWN
+                g_Users(index).Status = USTATUS.InvalidUser
             ElseIf uinfo.Popup_Send = False Then
-                g_Users(index).Status = USTATUS.US_USER_DISABLED
+                g_Users(index).Status = USTATUS.RemoteNotEnabled
             Else
                 'Compare Passwords withthe Statement Below (True Statament)
                 Dim pb() As Byte
@@ -1115,7 +1115,7 @@ Public Class DispatchThreadClass
                 ReDim Preserve pb(9)
                 For idx = 0 To 9
                     If pb(idx) <> uinfo.Password(idx) Then
-                        g_Users(index).Status = USTATUS.US_BAD_PASSWORD
+                        g_Users(index).Status = USTATUS.InvalidPassword
                         Exit For
 
                     End If
@@ -1135,8 +1135,8 @@ Public Class DispatchThreadClass
             WriteToLog(CType(1, ALERT_LEVEL), String.Format("Could not Disconnect {0} {1}", msg.Src_ID, msg.Src_1))
         Else
             If Not g_Users(index) Is Nothing Then
-                g_Users(index).Status = USTATUS.US_DISCONNECTED
-                BroadcastToUsers(g_Users(index), HDR_VAR.VAR_USER_DISCONNECT)
+                g_Users(index).Status = USTATUS.Disconnected
+                BroadcastToUsers(g_Users(index), HDR_VAR.DISCONNECT_VAR)
                 g_Users(index) = Nothing
                 WriteToLog(CType(2, ALERT_LEVEL), String.Format("Disconnected {0} {1} on {2}", msg.Src_ID, msg.Src_1, index))
             End If
@@ -1165,8 +1165,8 @@ Public Class DispatchThreadClass
         Dim index As Integer
         Dim Bmsg As New ALERT_MSG
 
-        Bmsg.Src_ID = HDR_ID.ID_DISPATCH
-        Bmsg.Msg_Type = HDR_TP.USER_S
+        Bmsg.Src_ID = HDR_ID.IS_DISPATCH
+        Bmsg.Msg_Type = HDR_TP.SESSION_TP
         Bmsg.Msg_Var = msg_var
 
         For index = 0 To g_Users.Length - 1

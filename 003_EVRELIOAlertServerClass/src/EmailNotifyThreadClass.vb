@@ -41,13 +41,13 @@ Public Class EmailNotifyThreadClass
             ' A non-zero result only logs a warning. Sends then fail until a SYSTEM_OPTIONS
             ' message rebuilds the client.
             If emailsvr(MyOptions.Settings.SMTPServer, MyOptions.Settings.SMTPPort, MyOptions.Settings.SMTPUsername, MyOptions.Settings.SMTPPassword) <> 0 Then
-                WriteToLog(ALERT_LEVEL.Warning, "Error")
+                WriteToLog(ALERT_LEVEL.WarnLevel, "Error")
             End If
 
             m_Thread = New Thread(AddressOf EmailThr)
             m_Thread.Start()
         Catch ex As Exception
-            WriteToLog(ALERT_LEVEL.Warning, ex.ToString)
+            WriteToLog(ALERT_LEVEL.WarnLevel, ex.ToString)
         End Try
         m_Start.WaitOne()
     End Sub
@@ -58,10 +58,10 @@ Public Class EmailNotifyThreadClass
       Dim msg As New ALERT_MSG
 
       If m_Run = False Then
-         msg.Src_ID = HDR_ID.EVRELIO_EMAIL
-         msg.Dest_ID = HDR_ID.LOG_SERVER
-         msg.Msg_Type = HDR_TP.ALERT_ERROR
-         msg.Msg_Var = HDR_VAR.ALERT_LOG
+         msg.Src_ID = HDR_ID.IS_EMAIL
+         msg.Dest_ID = HDR_ID.IS_DISPATCH
+         msg.Msg_Type = HDR_TP.MESSAGE_TP
+         msg.Msg_Var = HDR_VAR.WRITETOLOG_VAR
          msg.DataObj = str
          msg.Parm1 = errorlevel
 
@@ -132,14 +132,14 @@ Public Class EmailNotifyThreadClass
                     Dim msg As ALERT_MSG
                     msg = InMsgQue.Dequeue
                     ' Sets the trace level that the Process methods check. Nothing is replied.
-                    If msg.Msg_Type = HDR_TP.ALERT_TRACING Then
+                    If msg.Msg_Type = HDR_TP.TRACING_TP Then
                         m_Tracing = msg.Msg_Var
                     Else
                         ' Rebuilds the SmtpClient from the current settings. Payload types not
                         ' listed here are dropped with no reply.
                         If (TypeOf msg.DataObj Is SYSTEM_OPTIONS) Then
                             If emailsvr(MyOptions.Settings.SMTPServer, MyOptions.Settings.SMTPPort, MyOptions.Settings.SMTPUsername, MyOptions.Settings.SMTPPassword) <> 0 Then
-                                WriteToLog(ALERT_LEVEL.Warning, "Error " & ErrorMsg)
+                                WriteToLog(ALERT_LEVEL.WarnLevel, "Error " & ErrorMsg)
                             End If
                         ElseIf (msg.DataObj.GetType Is GetType(FILE_ALERT_MSG)) Then
                             ProcessFileEmailMsg(msg)
@@ -157,7 +157,7 @@ Public Class EmailNotifyThreadClass
         Catch ex As Exception
             ' Any exception ends the loop. Control still reaches ExitAndClose, so StopIt does not
             ' hang.
-            WriteToLog(ALERT_LEVEL.Warning, "Exception " + ex.ToString)
+            WriteToLog(ALERT_LEVEL.WarnLevel, "Exception " + ex.ToString)
         Finally
         End Try
 
@@ -173,31 +173,31 @@ ExitAndClose:
         Dim f_msg As FILE_ALERT_MSG
 
         f_msg = CType(msg.DataObj, FILE_ALERT_MSG)
-        If m_Tracing = HDR_VAR.ALERT_NOTIFY_TRACE Then
-            WriteToLog(ALERT_LEVEL.Info, String.Format("Email Trace: File {0} {1} ", f_msg.Category, f_msg.ErrorCode))
+        If m_Tracing = HDR_VAR.ON_VAR Then
+            WriteToLog(ALERT_LEVEL.GeneralLevel, String.Format("Email Trace: File {0} {1} ", f_msg.Category, f_msg.ErrorCode))
         End If
         If emailmsg(msg.Str1, "", f_msg.Str1 + " / " + f_msg.Str2, f_msg.Msg) = True Then
-            msg.Msg_Var = HDR_VAR.ALERT_OK
+            msg.Msg_Var = HDR_VAR.ACK_VAR
         Else
-            msg.Msg_Var = HDR_VAR.ALERT_ERROR
-            f_msg.Status = STATUS_VAR.ALERT_ERROR
+            msg.Msg_Var = HDR_VAR.NAK_VAR
+            f_msg.Status = STATUS_VAR.NAK_VAR
             ' On failure the payload's text becomes the error text. DataObj is reassigned so the
             ' reply carries it.
             f_msg.Msg = ErrorMsg
             msg.DataObj = f_msg
-            WriteToLog(ALERT_LEVEL.Error, ErrorMsg)
+            WriteToLog(ALERT_LEVEL.ErrorLevel, ErrorMsg)
         End If
-        msg.Src_ID = HDR_ID.EVRELIO_EMAIL
+        msg.Src_ID = HDR_ID.IS_EMAIL
         ' Nak_Only replies only on failure and ACK_WANTED always replies. Other codes send nothing
         ' back.
         Select Case msg.Ack_Req
-            Case ACK_CODE.Nak_Only   '' OK is not required
+            Case ACK_CODE.ErrorOnly   '' OK is not required
 
-                If (msg.Msg_Var = HDR_VAR.ALERT_ERROR) Then
+                If (msg.Msg_Var = HDR_VAR.NAK_VAR) Then
                     ReplyMessage(msg)
                 End If
 
-            Case ACK_CODE.ACK_WANTED
+            Case ACK_CODE.Required
 
                 ReplyMessage(msg)
 
@@ -213,28 +213,28 @@ ExitAndClose:
         Dim f_msg As SYSTEM_ALERT_MSG
 
         f_msg = CType(msg.DataObj, SYSTEM_ALERT_MSG)
-        If m_Tracing = HDR_VAR.ALERT_NOTIFY_TRACE Then
-            WriteToLog(ALERT_LEVEL.Info, String.Format("Email Trace: System {0} {1} {2}", f_msg.Category, f_msg.ErrorCode, f_msg.ToUser))
+        If m_Tracing = HDR_VAR.ON_VAR Then
+            WriteToLog(ALERT_LEVEL.GeneralLevel, String.Format("Email Trace: System {0} {1} {2}", f_msg.Category, f_msg.ErrorCode, f_msg.ToUser))
         End If
         If emailmsg(msg.Str1, "", f_msg.Subject, f_msg.Msg) = True Then
-            msg.Msg_Var = HDR_VAR.ALERT_OK
+            msg.Msg_Var = HDR_VAR.ACK_VAR
         Else
-            msg.Msg_Var = HDR_VAR.ALERT_ERROR
-            f_msg.Status = STATUS_VAR.ALERT_ERROR
+            msg.Msg_Var = HDR_VAR.NAK_VAR
+            f_msg.Status = STATUS_VAR.NAK_VAR
             f_msg.Msg = ErrorMsg
             msg.DataObj = f_msg
-            WriteToLog(ALERT_LEVEL.Error, ErrorMsg)
+            WriteToLog(ALERT_LEVEL.ErrorLevel, ErrorMsg)
         End If
         Select Case msg.Ack_Req
-            Case ACK_CODE.Nak_Only   '' OK is not required
+            Case ACK_CODE.ErrorOnly   '' OK is not required
 
-                If (msg.Msg_Var = HDR_VAR.ALERT_ERROR) Then
-                    msg.Src_ID = HDR_ID.EVRELIO_EMAIL
+                If (msg.Msg_Var = HDR_VAR.NAK_VAR) Then
+                    msg.Src_ID = HDR_ID.IS_EMAIL
                     ReplyMessage(msg)
                 End If
 
-            Case ACK_CODE.ACK_WANTED
-                msg.Src_ID = HDR_ID.EVRELIO_EMAIL
+            Case ACK_CODE.Required
+                msg.Src_ID = HDR_ID.IS_EMAIL
                 ReplyMessage(msg)
 
             Case Else
@@ -250,27 +250,27 @@ ExitAndClose:
         Dim ms As String
 
         ms = CStr(msg.DataObj)
-        If m_Tracing = HDR_VAR.ALERT_NOTIFY_TRACE Then
-            WriteToLog(ALERT_LEVEL.Info, String.Format("Email Trace: String {0}", ms))
+        If m_Tracing = HDR_VAR.ON_VAR Then
+            WriteToLog(ALERT_LEVEL.GeneralLevel, String.Format("Email Trace: String {0}", ms))
         End If
         If emailmsg(msg.Str1, "", msg.Str2, ms) = True Then
-            msg.Msg_Var = HDR_VAR.ALERT_OK
+            msg.Msg_Var = HDR_VAR.ACK_VAR
         Else
-            msg.Msg_Var = HDR_VAR.ALERT_ERROR
+            msg.Msg_Var = HDR_VAR.NAK_VAR
             ms = ErrorMsg
             msg.DataObj = ms
-            WriteToLog(ALERT_LEVEL.Error, ErrorMsg)
+            WriteToLog(ALERT_LEVEL.ErrorLevel, ErrorMsg)
         End If
         Select Case msg.Ack_Req
-            Case ACK_CODE.Nak_Only   '' OK is not required
+            Case ACK_CODE.ErrorOnly   '' OK is not required
 
-                If (msg.Msg_Var = HDR_VAR.ALERT_ERROR) Then
-                    msg.Src_ID = HDR_ID.EVRELIO_EMAIL
+                If (msg.Msg_Var = HDR_VAR.NAK_VAR) Then
+                    msg.Src_ID = HDR_ID.IS_EMAIL
                     ReplyMessage(msg)
                 End If
 
-            Case ACK_CODE.ACK_WANTED
-                msg.Src_ID = HDR_ID.EVRELIO_EMAIL
+            Case ACK_CODE.Required
+                msg.Src_ID = HDR_ID.IS_EMAIL
                 ReplyMessage(msg)
 
             Case Else
@@ -303,7 +303,7 @@ ExitAndClose:
 
         If found = False Then
             ErrorMsg = "SMTP Service must be installed on this machine."
-            WriteToLog(ALERT_LEVEL.Warning, ErrorMsg)
+            WriteToLog(ALERT_LEVEL.WarnLevel, ErrorMsg)
             Return (True)
         End If
 

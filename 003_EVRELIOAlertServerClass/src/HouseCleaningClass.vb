@@ -34,7 +34,7 @@ Public Class HouseCleaningClass
          m_Thread = New Thread(AddressOf HouseThr)
          m_Thread.Start()
       Catch ex As Exception
-            WriteToLog(ALERT_LEVEL.Warning, ex.ToString)
+            WriteToLog(ALERT_LEVEL.WarnLevel, ex.ToString)
         End Try
       m_Start.WaitOne()
     End Sub
@@ -43,10 +43,10 @@ Public Class HouseCleaningClass
         Dim msg As New ALERT_MSG
 
         If m_Run = False Then
-            msg.Src_ID = HDR_ID.LOG_SERVER
-            msg.Dest_ID = HDR_ID.LOG_SERVER
-            msg.Msg_Type = HDR_TP.ALERT_ERROR
-            msg.Msg_Var = HDR_VAR.ALERT_LOG
+            msg.Src_ID = HDR_ID.IS_DISPATCH
+            msg.Dest_ID = HDR_ID.IS_DISPATCH
+            msg.Msg_Type = HDR_TP.MESSAGE_TP
+            msg.Msg_Var = HDR_VAR.WRITETOLOG_VAR
             msg.DataObj = str
             msg.Parm1 = errorlevel
 
@@ -106,7 +106,7 @@ Public Class HouseCleaningClass
             Do While m_Run = False
                 If InMsgQue.Count > 0 Then
                     msg = InMsgQue.Dequeue
-                    If msg.Msg_Type = HDR_TP.ALERT_TRACING Then
+                    If msg.Msg_Type = HDR_TP.TRACING_TP Then
                         m_Tracing = msg.Msg_Var
                     Else
                         If (msg.DataObj.GetType Is GetType(SYSTEM_OPTIONS)) Then
@@ -142,7 +142,7 @@ Public Class HouseCleaningClass
             Loop
         Catch ex As Exception
             ' A database exception also ends the worker. m_Kill is still set afterwards.
-            WriteToLog(ALERT_LEVEL.Warning, "Exception " + ex.ToString)
+            WriteToLog(ALERT_LEVEL.WarnLevel, "Exception " + ex.ToString)
         Finally
         End Try
 ExitAndClose:

@@ -66,10 +66,10 @@ Public Class ListenThreadClass
     Private Sub WriteToLog(ByVal errorlevel As ALERT_LEVEL, ByVal str As String)
         Dim amLog As ALERT_MSG = New ALERT_MSG
         If m_Run = False Then
-            amLog.Src_ID = HDR_ID.LISTEN_THREAD
-            amLog.Dest_ID = HDR_ID.REMOTING_THREAD
-            amLog.Msg_Type = HDR_TP.ALERT_ERROR
-            amLog.Msg_Var = HDR_VAR.ALERT_LOG
+            amLog.Src_ID = HDR_ID.IS_SOCKET
+            amLog.Dest_ID = HDR_ID.IS_DISPATCH
+            amLog.Msg_Type = HDR_TP.MESSAGE_TP
+            amLog.Msg_Var = HDR_VAR.WRITETOLOG_VAR
             'format data to ship
             amLog.DataObj = str
             amLog.Parm1 = errorlevel
@@ -82,10 +82,10 @@ Public Class ListenThreadClass
 
     Private Sub WriteConnectVar(ByVal user As String, ByVal pass As String, ByRef index As Integer)
         Dim alertMsg As New ALERT_MSG
-        alertMsg.Dest_ID = HDR_ID.REMOTING_THREAD
-        alertMsg.Src_ID = HDR_ID.LISTEN_THREAD
-        alertMsg.Msg_Type = HDR_TP.DBASE_LOGIN
-        alertMsg.Msg_Var = HDR_VAR.CLIENT_INDEX
+        alertMsg.Dest_ID = HDR_ID.IS_DISPATCH
+        alertMsg.Src_ID = HDR_ID.IS_SOCKET
+        alertMsg.Msg_Type = HDR_TP.SESSION_TP
+        alertMsg.Msg_Var = HDR_VAR.CONNECT_VAR
         alertMsg.Src_1 = index
         alertMsg.ToName = user
         alertMsg.DataObj = pass
@@ -95,10 +95,10 @@ Public Class ListenThreadClass
     End Sub
     Private Sub WriteDisconnectVar(ByRef index As Integer)
         Dim alertMsg As New ALERT_MSG
-        alertMsg.Dest_ID = HDR_ID.REMOTING_THREAD
-        alertMsg.Src_ID = HDR_ID.LISTEN_THREAD
-        alertMsg.Msg_Type = HDR_TP.DBASE_LOGIN
-        alertMsg.Msg_Var = HDR_VAR.CLINET_DISCONNECT
+        alertMsg.Dest_ID = HDR_ID.IS_DISPATCH
+        alertMsg.Src_ID = HDR_ID.IS_SOCKET
+        alertMsg.Msg_Type = HDR_TP.SESSION_TP
+        alertMsg.Msg_Var = HDR_VAR.DISCONNECT_VAR
         alertMsg.Src_1 = index
         m_ToDispatch.Enqueue(alertMsg)
         'send to remoting thread
@@ -135,7 +135,7 @@ Public Class ListenThreadClass
             ListenSocket = setupServerSocket(m_PortNum)
 
             If ListenSocket Is Nothing Then
-                WriteToLog(ALERT_LEVEL.ERROR_EXIT, "Error Allocating Listen Socket")
+                WriteToLog(ALERT_LEVEL.ErrorLevel, "Error Allocating Listen Socket")
             End If
 
             'flag to init thread
@@ -190,23 +190,23 @@ Public Class ListenThreadClass
                             'unload job and process
                             alert = InMsgQue.Dequeue
 
-                            If (alert.Msg_Type = HDR_TP.TRACING_LEVEL) Then
+                            If (alert.Msg_Type = HDR_TP.TRACING_TP) Then
                                 m_Tracing = alert.Msg_Var
-                            ElseIf (alert.Msg_Type = HDR_TP.SYSTEM_OPTIONS) Then
+                            ElseIf (alert.Msg_Type = HDR_TP.OPTIONS_TP) Then
 
-                                If (alert.Msg_Var = HDR_VAR.SYSTEM_OPTIONS) Then
+                                If (alert.Msg_Var = HDR_VAR.MOD_VAR) Then
                                     If (TypeOf alert.DataObj Is SYSTEM_OPTIONS) Then
                                         'get srcuct
                                         sysoption = alert.DataObj
 
                                         'change remote port
                                         If (sysoption.ListenPort <> m_PortNum) Then
-                                            WriteToLog(ALERT_LEVEL.ERROR_MSG, "Closing Old Port = " & m_PortNum)
+                                            WriteToLog(ALERT_LEVEL.ErrorLevel, "Closing Old Port = " & m_PortNum)
                                             'clos socket
                                             If ListenSocket IsNot Nothing Then ListenSocket.Close()
                                             'drop object
                                             ListenSocket = Nothing
-                                            WriteToLog(ALERT_LEVEL.ERROR_MSG, "Opening New Port = " & sysoption.ListenPort)
+                                            WriteToLog(ALERT_LEVEL.ErrorLevel, "Opening New Port = " & sysoption.ListenPort)
                                             'set new port
                                             m_PortNum = sysoption.ListenPort
                                             'start up again
@@ -225,7 +225,7 @@ Public Class ListenThreadClass
                         End If
                     End If
                 Catch e As System.Exception
-                    WriteToLog(ALERT_LEVEL.ERROR_EXIT, e.ToString)
+                    WriteToLog(ALERT_LEVEL.ErrorLevel, e.ToString)
                 End Try
             End While
             If ListenSocket IsNot Nothing Then ListenSocket.Close()
@@ -235,7 +235,7 @@ Public Class ListenThreadClass
                 End If
             Next
         Catch e As System.Exception
-            If (m_Run = False) Then WriteToLog(ALERT_LEVEL.ERROR_EXIT, e.ToString)
+            If (m_Run = False) Then WriteToLog(ALERT_LEVEL.ErrorLevel, e.ToString)
         End Try
         'flag to close threads
         m_Kill.Set()
@@ -294,7 +294,7 @@ Public Class ListenThreadClass
             Sock.Send(hdr, 4, SocketFlags.None)
             Sock.Send(bufOut, l, SocketFlags.None)
         Catch sse As SerializationException
-            WriteToLog(ALERT_LEVEL.ERROR_EXIT, "WriteAlertMsg:Failed to serialize. Reason: " & sse.Message)
+            WriteToLog(ALERT_LEVEL.ErrorLevel, "WriteAlertMsg:Failed to serialize. Reason: " & sse.Message)
 
         Finally
         End Try
@@ -329,7 +329,7 @@ Public Class ListenThreadClass
                             SessionSockets(i).index = i
                             SessionSockets(i).socket = sock.Accept()
                         End If
-                        WriteToLog(ALERT_LEVEL.WARNING, "Client Connection")
+                        WriteToLog(ALERT_LEVEL.WarnLevel, "Client Connection")
 
                     Catch e As ObjectDisposedException
 
@@ -341,7 +341,7 @@ Public Class ListenThreadClass
                 End If
             Next
         Catch e As System.Exception
-            WriteToLog(ALERT_LEVEL.ERROR_EXIT, e.ToString)
+            WriteToLog(ALERT_LEVEL.ErrorLevel, e.ToString)
         End Try
 
         Return (retval)
@@ -405,7 +405,7 @@ Public Class ListenThreadClass
     Private Sub DisconnectSession(ByRef se As SessionInfo)
         'if not already
         If Not SessionSockets(se.index) Is Nothing Then
-            WriteToLog(ALERT_LEVEL.GENERAL_MSG, "Socket Closed(" & se.index & ")")
+            WriteToLog(ALERT_LEVEL.GeneralLevel, "Socket Closed(" & se.index & ")")
             SessionSockets(se.index).socket.Close()
             SessionSockets(se.index) = Nothing
             WriteDisconnectVar(se.index)
@@ -425,12 +425,12 @@ Public Class ListenThreadClass
             'translate stream to object
             msg = CType(bin.Deserialize(ms), ALERT_MSG)
         Catch se As SerializationException
-            WriteToLog(ALERT_LEVEL.ERROR_EXIT, "ProcessReceivedMsg: Failed to serialize. Reason: " & se.Message)
+            WriteToLog(ALERT_LEVEL.ErrorLevel, "ProcessReceivedMsg: Failed to serialize. Reason: " & se.Message)
             Exit Sub
         Finally
         End Try
 
-        msg.Src_ID = HDR_ID.LISTEN_THREAD
+        msg.Src_ID = HDR_ID.IS_SOCKET
         msg.Src_1 = sender.index
         'enqueue selctthread msg
         m_ToDispatch.Enqueue(msg)

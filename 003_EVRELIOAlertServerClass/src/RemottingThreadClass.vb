@@ -50,7 +50,7 @@ Public Class RemottingThreadClass
             m_Thread = New Thread(AddressOf RemotingThr)
             m_Thread.Start()
         Catch e As System.Exception
-            WriteToLog(ALERT_LEVEL.ERROR_EXIT, e.ToString)
+            WriteToLog(ALERT_LEVEL.ErrorLevel, e.ToString)
         End Try
 
         'wait untill threads are up
@@ -60,10 +60,10 @@ Public Class RemottingThreadClass
     Private Sub WriteToLog(ByVal errorlevel As ALERT_LEVEL, ByVal str As String)
         Dim amLog As ALERT_MSG = New ALERT_MSG
         If m_Run = False Then
-            amLog.Src_ID = HDR_ID.REMOTING_CLASS
-            amLog.Dest_ID = HDR_ID.REMOTING_THREAD
-            amLog.Msg_Type = HDR_TP.ALERT_ERROR
-            amLog.Msg_Var = HDR_VAR.ALERT_LOG
+            amLog.Src_ID = HDR_ID.IS_REMOTTING
+            amLog.Dest_ID = HDR_ID.IS_DISPATCH
+            amLog.Msg_Type = HDR_TP.MESSAGE_TP
+            amLog.Msg_Var = HDR_VAR.WRITETOLOG_VAR
             'format data to ship
             amLog.DataObj = str
             amLog.Parm1 = errorlevel
@@ -106,21 +106,21 @@ Public Class RemottingThreadClass
                         'unload job and process
                         Dim at As ALERT_MSG = InMsgQue.Dequeue
                         Select Case at.Msg_Type
-                            Case HDR_TP.SYSTEM_OPTIONS
+                            Case HDR_TP.OPTIONS_TP
                                 'get new port num
-                                If at.Msg_Var = HDR_VAR.SYSTEM_OPTIONS Then
+                                If at.Msg_Var = HDR_VAR.MOD_VAR Then
                                     If (at.DataObj.GetType Is GetType(SYSTEM_OPTIONS)) Then
                                         'get srcuct
                                         Dim alertOption As SYSTEM_OPTIONS = at.DataObj
 
                                         'change remote port
                                         If (alertOption.RemotePort <> m_RemotePort) Then
-                                            WriteToLog(ALERT_LEVEL.WARNING, "Closing Old Port = " & m_RemotePort)
+                                            WriteToLog(ALERT_LEVEL.WarnLevel, "Closing Old Port = " & m_RemotePort)
                                             'close
                                             ChannelServices.UnregisterChannel(serverChannel)
                                             'drop object
                                             serverChannel = Nothing
-                                            WriteToLog(ALERT_LEVEL.WARNING, "Opening New Port = " & alertOption.RemotePort)
+                                            WriteToLog(ALERT_LEVEL.WarnLevel, "Opening New Port = " & alertOption.RemotePort)
                                             'set new port
                                             m_RemotePort = alertOption.RemotePort
                                             'start up again
@@ -131,7 +131,7 @@ Public Class RemottingThreadClass
                                         End If
                                     End If
                                 End If
-                            Case HDR_TP.TRACING_LEVEL
+                            Case HDR_TP.TRACING_TP
                                 'tracing level for all objects
                                 m_Tracing = at.Msg_Var
                         End Select
@@ -144,7 +144,7 @@ Public Class RemottingThreadClass
                 End If
             End While
         Catch e As System.Exception
-            WriteToLog(ALERT_LEVEL.ERROR_EXIT, "Exception" & e.ToString)
+            WriteToLog(ALERT_LEVEL.ErrorLevel, "Exception" & e.ToString)
             'a port in use: the constructor is still released
             m_Start.Set()
         Finally

@@ -148,11 +148,11 @@ Public Class NetSocketClass
 
    If Not vi Is Nothing Then msg.Str1 = vi.FileVersion
    If Not v2 Is Nothing Then msg.Str2 = v2.FileVersion
-   msg.Src_ID = HDR_ID.SessionID
-   msg.Dest_ID = HDR_ID.Connect_ID
+   msg.Src_ID = HDR_ID.IS_SOCKET
+   msg.Dest_ID = HDR_ID.IS_DISPATCH
    msg.Src_1 = m_SessionID
-   msg.Msg_Type = HDR_TP.Request
-   msg.Msg_Var = HDR_VAR.RequestSession
+   msg.Msg_Type = HDR_TP.SESSION_TP
+   msg.Msg_Var = HDR_VAR.CONNECT_VAR
    msg.Sequence = 0
    msg.Parm1 = eDataBase.NoDB
    msg.ToName = name
@@ -173,8 +173,8 @@ Public Class NetSocketClass
   If Not MySock Is Nothing Then
    Dim msg As New ALERT_MSG
 
-   msg.Src_ID = HDR_ID.SessionID
-   msg.Dest_ID = HDR_ID.Connect_ID
+   msg.Src_ID = HDR_ID.IS_SOCKET
+   msg.Dest_ID = HDR_ID.IS_DISPATCH
    msg.Src_1 = m_SessionID
    msg.Msg_Type = MsgType
    msg.Msg_Var = MsgVar
@@ -193,13 +193,13 @@ Public Class NetSocketClass
 
   If Not MySock Is Nothing Then
    Dim msg As New ALERT_MSG
-   msg.Src_ID = HDR_ID.SessionID
+   msg.Src_ID = HDR_ID.IS_SOCKET
    msg.Src_1 = m_SessionID
-   msg.Msg_Type = HDR_TP.Data
-   msg.Msg_Var = HDR_VAR.DataBase
+   msg.Msg_Type = HDR_TP.MESSAGE_TP
+   msg.Msg_Var = HDR_VAR.FILEALERTMSG_VAR
    ' the dispatcher handles system alerts under their own name
-   If TypeOf DataObj Is SYSTEM_ALERT_MSG Then msg.Msg_Var = HDR_VAR.AlertSystemMsgVar
-   msg.Dest_ID = HDR_ID.Connect_ID
+   If TypeOf DataObj Is SYSTEM_ALERT_MSG Then msg.Msg_Var = HDR_VAR.SYSTEMALERTMSG_VAR
+   msg.Dest_ID = HDR_ID.IS_DISPATCH
    m_SeqNumber += 1
    msg.Sequence = m_SeqNumber
    msg.iTime = Now.ToString
@@ -238,12 +238,12 @@ Public Class NetSocketClass
 
   If Not MySock Is Nothing Then
    Dim alertMsg As New ALERT_MSG
-   alertMsg.Src_ID = HDR_ID.SessionID
+   alertMsg.Src_ID = HDR_ID.IS_SOCKET
    alertMsg.Src_1 = inx
    alertMsg.Dest_ID = Dst_ID
    alertMsg.Dest_1 = Dst_1
-   alertMsg.Msg_Type = HDR_TP.Data
-   alertMsg.Msg_Var = HDR_VAR.PopupMsg
+   alertMsg.Msg_Type = HDR_TP.MESSAGE_TP
+   alertMsg.Msg_Var = HDR_VAR.POPUPMSG_VAR
    alertMsg.Ack_Req = AckReq
    alertMsg.ToName = [user]
    alertMsg.Parm1 = Parm1
@@ -260,11 +260,11 @@ Public Class NetSocketClass
  Public Sub SendData(ByVal data As String)
   If Not MySock Is Nothing Then
    Dim msg As New ALERT_MSG
-   msg.Src_ID = HDR_ID.SessionID
+   msg.Src_ID = HDR_ID.IS_SOCKET
    msg.Src_1 = m_SessionID
-   msg.Msg_Type = HDR_TP.Data
-   msg.Msg_Var = HDR_VAR.Message
-   msg.Dest_ID = HDR_ID.Connect_ID
+   msg.Msg_Type = HDR_TP.MESSAGE_TP
+   msg.Msg_Var = HDR_VAR.WRITETOLOG_VAR
+   msg.Dest_ID = HDR_ID.IS_DISPATCH
    m_SeqNumber += 1
    msg.Sequence = m_SeqNumber
    msg.DataObj = data
@@ -378,14 +378,14 @@ Public Class NetSocketClass
  Public Sub ProcessAlertMsg(ByRef msg As ALERT_MSG)
 
   Select Case msg.Msg_Var
-   Case HDR_VAR.ResponseSession
+   Case HDR_VAR.ACK_VAR
     Select Case msg.OMsg_Var
-     Case HDR_VAR.RequestSession
+     Case HDR_VAR.CONNECT_VAR
       m_SessionID = msg.Src_1
     End Select
-   Case HDR_VAR.[Exit]
+   Case HDR_VAR.NAK_VAR
     Select Case msg.OMsg_Var
-     Case HDR_VAR.RequestSession
+     Case HDR_VAR.CONNECT_VAR
       MySock.Close()
       MySock = Nothing
       m_Status = eSocketStatus.SocketClosed

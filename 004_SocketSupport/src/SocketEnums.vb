@@ -11,7 +11,7 @@ End Enum
 
 Public Enum eDestination
     ' the dispatcher routes a client's popup by its Dest_ID
-    SessionID = HDR_ID.ID_DISPATCH
+    SessionID = HDR_ID.IS_DISPATCH
 End Enum
 
 Public Enum eUserMsg

@@ -58,15 +58,15 @@ Public Class AlertRemoteClass
                 m_DBIndex = rc
                 m_DataBaseOK = True
                 m_LastError = "Connected"
-                Return RETURN_CODE.SUCCESS
-            Case RETURN_CODE.RC_Failed
+                Return RETURN_CODE.OK
+            Case RETURN_CODE.Failed
                 m_LastError = "Database not available " & DBObj.GetErrorMsg()
-                Return RETURN_CODE.SUCCESS
-            Case RETURN_CODE.RC_Failed_No_Name_in_DB
+                Return RETURN_CODE.OK
+            Case RETURN_CODE.InvalidUser
                 m_LastError = "User " & user & " not found"
-            Case RETURN_CODE.RC_Failed_Wrong_Password
+            Case RETURN_CODE.InvalidPassword
                 m_LastError = "Wrong password"
-            Case RETURN_CODE.RC_Failed_Password_Change_Needed
+            Case RETURN_CODE.MustChangePassword
                 m_LastError = "Password change needed"
         End Select
         Return rc
@@ -106,7 +106,7 @@ Public Class AlertRemoteClass
     End Property
 
     Public Sub TurnTracingON()
-        DBObj.TurnTracing(HDR_VAR.VAR_DISPATCH_TRACE)
+        DBObj.TurnTracing(HDR_VAR.ON_VAR)
     End Sub
 
     Public Sub TurnTracingOFF()

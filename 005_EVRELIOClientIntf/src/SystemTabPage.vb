@@ -40,10 +40,10 @@ Public Class SystemTabPage
                 ComboBox3.Items.Add(opt.Type)
             Next
         Else
-            opt = New OPTION_INFO("CategoryType", "General", CAT_CODE.CAT_GENERAL, "General Message Type")
+            opt = New OPTION_INFO("CategoryType", "General", CAT_CODE.General, "General Message Type")
             ComboBox3.Items.Add(opt.Type)
             DBObj.AddOption(opt)
-            opt1 = New OPTION_INFO("CategoryType", "Application", CAT_CODE.CAT_APPLICATION, "Application MessageType")
+            opt1 = New OPTION_INFO("CategoryType", "Application", CAT_CODE.Application, "Application MessageType")
             ComboBox3.Items.Add(opt1.Type)
             DBObj.AddOption(opt1)
         End If
@@ -62,13 +62,13 @@ Public Class SystemTabPage
                 ComboBox4.Items.Add(opt.Type)
             Next
         Else
-            opt1 = New OPTION_INFO("ErrorType", "Severe", ERROR_CODE.ERROR_SEVERE, "Error code Errors")
+            opt1 = New OPTION_INFO("ErrorType", "Severe", ERROR_CODE.e_Severe, "Error code Errors")
             ComboBox4.Items.Add(opt1.Type)
             DBObj.AddOption(opt1)
-            opt = New OPTION_INFO("ErrorType", "Warning", ERROR_CODE.ERROR_WARNING, "Error code Warning")
+            opt = New OPTION_INFO("ErrorType", "Warning", ERROR_CODE.e_Warning, "Error code Warning")
             ComboBox4.Items.Add(opt.Type)
             DBObj.AddOption(opt)
-            opt2 = New OPTION_INFO("ErrorType", "Info", ERROR_CODE.ERROR_INFO, "Error code Information")
+            opt2 = New OPTION_INFO("ErrorType", "Info", ERROR_CODE.e_Info, "Error code Information")
             ComboBox4.Items.Add(opt2.Type)
             DBObj.AddOption(opt2)
         End If

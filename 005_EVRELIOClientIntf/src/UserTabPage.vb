@@ -62,25 +62,25 @@ Public Class UserTabPage
             userSInfo.Name = user.LogonName
             ' Server is required. UpdateTreeUser searches for an existing node only for Server,
             ' and DelTreeUser removes only for Server.
-            userSInfo.From_ID = HDR_ID.Server
+            userSInfo.From_ID = HDR_ID.IS_SOCKET
             ' Changed falls into the Case Else of UpdateTreeUser, so an existing node gets image
             ' 10.
             userSInfo.Status = USTATUS.Changed
             Select Case msg.Msg_Var
-                Case HDR_VAR.Add
+                Case HDR_VAR.ADD_VAR
                     UpdateTreeUser(userSInfo)
-                Case HDR_VAR.Del
+                Case HDR_VAR.DEL_VAR
                     DelTreeUser(userSInfo)
-                Case HDR_VAR.Change
+                Case HDR_VAR.MOD_VAR
             End Select
         ElseIf msg.DataObj.GetType Is GetType(GROUP_INFO) Then
             Dim group As GROUP_INFO = msg.DataObj
             Select Case msg.Msg_Var
-                Case HDR_VAR.Add
+                Case HDR_VAR.ADD_VAR
                     UpdateTreeGroup(group.Name)
-                Case HDR_VAR.Del
+                Case HDR_VAR.DEL_VAR
                     DelTreeGroup(group.Name)
-                Case HDR_VAR.Change
+                Case HDR_VAR.MOD_VAR
             End Select
         ElseIf msg.DataObj.GetType Is GetType(ERRORMAP_INFO) Then
             Dim errormap As ERRORMAP_INFO = msg.DataObj
@@ -104,25 +104,25 @@ Public Class UserTabPage
     Public Sub UpdateSessionInfoObj(ByRef msg As ALERT_MSG)
 
         Select Case msg.Msg_Type
-            Case HDR_TP.Session
+            Case HDR_TP.SESSION_TP
                 Select Case msg.Msg_Var
-                    Case HDR_VAR.Logon
-                    Case HDR_VAR.Add
+                    Case HDR_VAR.ACK_VAR
+                    Case HDR_VAR.ADD_VAR
                         UpdateTReeInfo(msg)
-                    Case HDR_VAR.Del
+                    Case HDR_VAR.DEL_VAR
                         UpdateTReeInfo(msg)
-                    Case HDR_VAR.Change
+                    Case HDR_VAR.MOD_VAR
                         UpdateTReeInfo(msg)
-                    Case HDR_VAR.Info
+                    Case HDR_VAR.CONNECT_VAR
                         Dim uInfo As UserSessionInfo = msg.DataObj
                         UpdateTreeUser(uInfo)
-                    Case HDR_VAR.Update
+                    Case HDR_VAR.DISCONNECT_VAR
                         Dim uInfo As UserSessionInfo = msg.DataObj
                         UpdateTreeUser(uInfo)
-                    Case HDR_VAR.InfoList
+                    Case HDR_VAR.ALLUSERLIST_VAR
                         Dim user() As UserSessionInfo = msg.DataObj
                         PopulateUserTree(user)
-                    Case HDR_VAR.UpdateList
+                    Case HDR_VAR.USERLIST_VAR
                 End Select
             Case HDR_TP.DBase
         End Select
@@ -142,8 +142,8 @@ Public Class UserTabPage
     ''' </summary>
     Public Sub DelTreeUser(ByRef uInfo As UserSessionInfo)
         Dim hTree As TreeNode() = Nothing
-        If uInfo.From_ID = HDR_ID.Service Then Return
-        If uInfo.From_ID = HDR_ID.Server Then
+        If uInfo.From_ID = HDR_ID.IS_REMOTTING Then Return
+        If uInfo.From_ID = HDR_ID.IS_SOCKET Then
             For i As Integer = 0 To hTreeUser.Nodes.Count - 1
                 If hTreeUser.Nodes(i).Text = uInfo.Name Then
                     hTreeUser.Nodes.Remove(hTreeUser.Nodes(i))
@@ -163,16 +163,16 @@ Public Class UserTabPage
         Dim exist As Boolean = False
         Dim hTree As TreeNode
         Dim hTree2 As TreeNode() = Nothing
-        If uInfo.From_ID = HDR_ID.Service Then Return
+        If uInfo.From_ID = HDR_ID.IS_REMOTTING Then Return
 
-        If uInfo.From_ID = HDR_ID.Server Then
+        If uInfo.From_ID = HDR_ID.IS_SOCKET Then
             For i As Integer = 0 To hTreeUser.Nodes.Count - 1
                 If hTreeUser.Nodes(i).Text = uInfo.Name Then
                     Select Case uInfo.Status
-                        Case EVRELIO.Strucks.Strucks.USTATUS.Closed
+                        Case EVRELIO.Strucks.Strucks.USTATUS.Disconnected
                             hTreeUser.Nodes(i).ImageIndex = 9
                             hTreeUser.Nodes(i).SelectedImageIndex = 9
-                        Case EVRELIO.Strucks.Strucks.USTATUS.Logged
+                        Case EVRELIO.Strucks.Strucks.USTATUS.Connected
                             hTreeUser.Nodes(i).ImageIndex = 8
                             hTreeUser.Nodes(i).SelectedImageIndex = 8
                         Case Else
@@ -369,7 +369,7 @@ Public Class UserTabPage
                     Dim u As New UserSessionInfo
                     ' With From_ID Server, a name that is already in the tree only has its icon
                     ' updated, so no second node is added.
-                    u.From_ID = HDR_ID.Server
+                    u.From_ID = HDR_ID.IS_SOCKET
                     u.Name = newUser.LogonName
                     u.Status = USTATUS.ChangedAdd
                     UpdateTreeUser(u)

@@ -316,28 +316,6 @@ Public Module Strucks
         IS_SOCKET = 3       ' socket service
         IS_DISPATCH = 4     ' dispatch
         IS_REMOTTING = 5
-        ' aliases: same value as the member on the right of "="
-        ID_APP_EMAIL = IS_EMAIL
-        EVRELIO_EMAIL = IS_EMAIL
-        ID_GMAIL = IS_EMAIL
-        ID_APP_SERVER = IS_SOCKET
-        LISTEN_THREAD = IS_SOCKET
-        ID_SOCKET = IS_SOCKET
-        USER = IS_SOCKET
-        Server = IS_SOCKET
-        SessionID = IS_SOCKET
-        ID_DISPATCH = IS_DISPATCH
-        ID_GDISPATCH = IS_DISPATCH
-        REMOTING_THREAD = IS_DISPATCH
-        LOG_SERVER = IS_DISPATCH
-        Connect_ID = IS_DISPATCH
-        SYSTEM = IS_DISPATCH
-        ID_REMOTE_DB = IS_REMOTTING
-        ID_DB = IS_REMOTTING
-        REMOTING_CLASS = IS_REMOTTING
-        ID_GREMOTING = IS_REMOTTING
-        APPLICATION = IS_REMOTTING
-        Service = IS_REMOTTING
     End Enum
 
     <Serializable()> _
@@ -346,30 +324,8 @@ Public Module Strucks
         SESSION_TP = 2
         TRACING_TP = 3
         OPTIONS_TP = 4
-        ' aliases: same value as the member on the right of "="
-        DATA = MESSAGE_TP
-        NTFCN = MESSAGE_TP
-        POPUP_MSG = MESSAGE_TP
-        ALERT_ERROR = MESSAGE_TP
-        USER_S = SESSION_TP
-        STATS = SESSION_TP
-        DBASE_LOGIN = SESSION_TP
-        Request = SESSION_TP
-        SETUP = SESSION_TP
-        Session = SESSION_TP
-        USER = SESSION_TP
-        RES_SSIN_STAT = SESSION_TP
-        TP_SESSION = SESSION_TP
-        SYSTEM = TRACING_TP
-        LOG = TRACING_TP
-        TRACING_LEVEL = TRACING_TP
-        ALERT_TRACING = TRACING_TP
-        IS_SYSTEM = OPTIONS_TP
-        DELTA = OPTIONS_TP
-        SYSTEM_OPTIONS = OPTIONS_TP
-        ' new members with their own values
-        TP_NONE = 0    ' unset type (Service1 Case TP_NONE; CType(0, HDR_TP))
-        DBase = 5    ' UserTabPage arm only; must differ from SESSION_TP
+        TP_NONE = 0    ' unset type
+        DBase = 5
     End Enum
     <Serializable()> _
     Public Enum HDR_VAR As Integer
@@ -391,81 +347,9 @@ Public Module Strucks
         MESSAGE_UPDATE_STATUS_VAR = 18
         ON_VAR = 69
         OFF_VAR = 96
-        ' aliases: same value as the member on the right of "="
-        VAR_TEXT_MESSAGE = WRITETOLOG_VAR
-        VAR_SYSTEM_EVENT = WRITETOLOG_VAR
-        NTF_ALERT = WRITETOLOG_VAR
-        ALERT_LOG = WRITETOLOG_VAR
-        LOG = WRITETOLOG_VAR
-        ALERT_LEVEL = WRITETOLOG_VAR
-        Message = WRITETOLOG_VAR
-        VR_ADD = ADD_VAR
-        VAR_SERVER_CONNECTED = ADD_VAR
-        Add = ADD_VAR
-        LOGIN = ADD_VAR
-        GROUP_ADD = ADD_VAR
-        VR_MODFY = MOD_VAR
-        VAR_MODIFIED = MOD_VAR
-        VAR_OPTIONS = MOD_VAR
-        SYSTEM_OPTIONS = MOD_VAR
-        Change = MOD_VAR
-        ADD_USER_TO_GROUP = MOD_VAR
-        GROUP = MOD_VAR
-        VR_DELETE = DEL_VAR
-        VAR_SERVER_DISCONNECTED = DEL_VAR
-        Del = DEL_VAR
-        LOGOFF = DEL_VAR
-        GROUP_DEL = DEL_VAR
-        ERROR_MAP = DEL_VAR
-        VAR_ACK = ACK_VAR
-        ALERT_OK = ACK_VAR
-        ResponseSession = ACK_VAR
-        STATUS = ACK_VAR
-        AckVar = ACK_VAR
-        Logon = ACK_VAR
-        VAR_NAK = NAK_VAR
-        ALERT_ERROR = NAK_VAR
-        [Exit] = NAK_VAR
-        LOGIN_RESPOND = NAK_VAR
-        VR_CONNECT = CONNECT_VAR
-        VAR_USER_CONNECT = CONNECT_VAR
-        CLIENT_INDEX = CONNECT_VAR
-        RequestSession = CONNECT_VAR
-        CONNECTED_TO_SERVER = CONNECT_VAR
-        USER_CONNECTED = CONNECT_VAR
-        ConnectVar = CONNECT_VAR
-        Info = CONNECT_VAR
-        VR_DISCONNECT = DISCONNECT_VAR
-        VAR_USER_DISCONNECT = DISCONNECT_VAR
-        CLINET_DISCONNECT = DISCONNECT_VAR
-        USER_DIS_CONNECTED = DISCONNECT_VAR
-        Update = DISCONNECT_VAR
-        VAR_ALERT_FILE = FILEALERTMSG_VAR
-        NTF_FILE_ALERT = FILEALERTMSG_VAR
-        AlertFileMsgVar = FILEALERTMSG_VAR
-        DataBase = FILEALERTMSG_VAR
-        VAR_CONNECTED_USERS = USERLIST_VAR
-        SETUP_LISTS_GROUP = USERLIST_VAR
-        UpdateList = USERLIST_VAR
-        VAR_CONNECTED_SERVERS = ALLUSERLIST_VAR
-        INIT_USER_LIST = ALLUSERLIST_VAR
-        InfoList = ALLUSERLIST_VAR
-        VAR_ALERT_SYSTEM = SYSTEMALERTMSG_VAR
-        NTF_SYS_ALERT = SYSTEMALERTMSG_VAR
-        AlertSystemMsgVar = SYSTEMALERTMSG_VAR
-        VAR_POPUP_MESSAGE = POPUPMSG_VAR
-        NTF_POPUP = POPUPMSG_VAR
-        PopupMsg = POPUPMSG_VAR
-        VAR_POP_SYNC = MESSAGE_SYNC_VAR
-        SETUP_AFTER_CONNECT = MESSAGE_SYNC_VAR
-        VAR_UPDATE_ALERT = MESSAGE_UPDATE_STATUS_VAR
-        UPDATE_POPUP_STATUS = MESSAGE_UPDATE_STATUS_VAR
-        VAR_DISPATCH_TRACE = ON_VAR
-        ALERT_NOTIFY_TRACE = ON_VAR
-        ' new members with their own values
-        NONE = 0    ' unset var (Service1 Case NONE; CType(0, HDR_VAR))
-        ALERT = 19    ' 001 Form1 popup arm; no sender in these parts
-        GETTING_IMMEDIATE_ATTENTION = 20    ' 008 Form1 arms; no sender in these parts
+        NONE = 0    ' unset var
+        ALERT = 19
+        GETTING_IMMEDIATE_ATTENTION = 20
         KEEP_ALIVE = 21
         FORCED_DISCONNECT = 22
     End Enum
@@ -669,9 +553,6 @@ Public Module Strucks
     Public Enum CAT_CODE
         General = 0
         Application
-        ' aliases: same value as the member on the right of "="
-        CAT_GENERAL = General
-        CAT_APPLICATION = Application
     End Enum
     <Serializable()> _
     Public Enum RETURN_CODE
@@ -680,15 +561,6 @@ Public Module Strucks
         InvalidUser = -2
         InvalidPassword = -3
         MustChangePassword = -4
-        ' aliases: same value as the member on the right of "="
-        RC_SUCCESS = OK
-        SUCCESS = OK
-        RC_Failed = Failed
-        RC_Failed_No_Name_in_DB = InvalidUser
-        RC_Failed_Wrong_Password = InvalidPassword
-        RC_Failed_Password_Change_Needed = MustChangePassword
-        CHANGE_PASSWORD = MustChangePassword
-        ' new members with their own values
         ERROR_NOT_SUPPORTED = -5    ' negative, so it can never be taken for a LoadDataBase index
     End Enum
 
@@ -722,8 +594,6 @@ Public Module Strucks
         NAK_VAR = 6
         CONNECT_VAR = 7
         DISCONNECT_VAR = 8
-        ' aliases: same value as the member on the right of "="
-        ALERT_ERROR = NAK_VAR
     End Enum
 
     <Serializable()> _
@@ -731,30 +601,15 @@ Public Module Strucks
         NotRequired
         Required
         ErrorOnly
-        ' aliases: same value as the member on the right of "="
-        ACK_WANTED = Required
-        Nak_Only = ErrorOnly
     End Enum
 
     <Serializable()> _
     Public Enum ALERT_LEVEL
         ErrorLevel
-        WarnLEvel
+        WarnLevel
         GeneralLevel
         TraceLevel
-        ' aliases: same value as the member on the right of "="
-        ERR = ErrorLevel
-        [Error] = ErrorLevel
-        L_ERROR = ErrorLevel
-        ERROR_EXIT = ErrorLevel
-        ERROR_MSG = ErrorLevel
-        WARNING = WarnLEvel
-        GENERAL_MSG = GeneralLevel
-        Info = GeneralLevel
-        L_INFO = GeneralLevel
-        DEBUG = TraceLevel
-        ' new members with their own values
-        INFORMATION = -1    ' the level written as -1 / CType(-1, ALERT_LEVEL); Service1 logs 0 and -1
+        INFORMATION = -1
     End Enum
 
     <Serializable()> _
@@ -762,13 +617,6 @@ Public Module Strucks
         e_Info = 0 ' just info
         e_Warning ' minor error
         e_Severe ' major error
-        ' aliases: same value as the member on the right of "="
-        EC_INFO = e_Info
-        ERROR_INFO = e_Info
-        EC_WARNING = e_Warning
-        ERROR_WARNING = e_Warning
-        EC_CRITICAL = e_Severe
-        ERROR_SEVERE = e_Severe
     End Enum
 
 
@@ -778,10 +626,6 @@ Public Module Strucks
         SQLDATAFILE
         SQLTYPE
         MSSQLTYPE
-        ' aliases: same value as the member on the right of "="
-        MSACCESS = ACCESSDATAFILE
-        MSSQL = SQLDATAFILE
-        SQL = SQLTYPE
     End Enum
 
     <Serializable()> _
@@ -791,9 +635,6 @@ Public Module Strucks
         MSG_READ
         MSG_RESPONDED
         MSG_DELETED
-        ' aliases: same value as the member on the right of "="
-        ACKNOWLEDGED = MSG_READ
-        DELETED = MSG_DELETED
     End Enum
 
 
@@ -805,18 +646,7 @@ Public Module Strucks
         InvalidPassword
         RemoteNotEnabled
         UpdateApplication
-        ' aliases: same value as the member on the right of "="
-        US_CONNECTED = Connected
-        Logged = Connected
-        ON_LINE = Connected
-        US_DISCONNECTED = Disconnected
-        Closed = Disconnected
-        OFF_LINE = Disconnected
-        US_UNKNOWN = InvalidUser
-        US_BAD_PASSWORD = InvalidPassword
-        US_USER_DISABLED = RemoteNotEnabled
-        ' new members with their own values
-        Changed = 6    ' local UserTabPage / Form1 states; must differ from Connected(0)/Disconnected(1)
+        Changed = 6    ' states kept by the admin tree only
         ChangedAdd = 7
         IN_USE = 8
     End Enum

@@ -103,7 +103,7 @@ Public Class Form1
             result = m_Remote.Connect(MyOptions.g_Address, MyOptions.g_Username, MyOptions.g_Password)
             ' If the password change is cancelled or the user is not found, result stays
             ' CHANGE_PASSWORD and no user tab is built.
-            If result = Strucks.RETURN_CODE.CHANGE_PASSWORD Then
+            If result = Strucks.RETURN_CODE.MustChangePassword Then
                 Dim l As ChangePasswordDlg = New ChangePasswordDlg(MyOptions.g_Username)
                 If l.ShowDialog = Windows.Forms.DialogResult.OK Then
                     p36 = m_Remote.DBObj.GetUser(MyOptions.g_Username)
@@ -116,7 +116,7 @@ Public Class Form1
                         m_Remote.m_DBIndex = m_Remote.DBObj.LoadDataBase(MyOptions.g_Username, l.Password)
                         If m_Remote.m_DBIndex > 0 Then
                             MyOptions.g_Password = l.Password
-                            result = Strucks.RETURN_CODE.SUCCESS
+                            result = Strucks.RETURN_CODE.OK
                             m_Remote.m_DataBaseOK = True
                             m_Remote.m_LastError = "Password Changed"
 
@@ -127,7 +127,7 @@ Public Class Form1
                 End If
 
             End If
-            If result = Strucks.RETURN_CODE.SUCCESS Then
+            If result = Strucks.RETURN_CODE.OK Then
                 If m_Remote.m_DataBaseOK Then
                     m_UserTab = New UserTabPage(m_Remote.m_DBIndex, m_Remote.DBObj)
                     m_UserTab.Dock = DockStyle.Fill
@@ -153,7 +153,7 @@ Public Class Form1
     Sub ReadIt(ByRef dir As Byte, ByRef obj As Object)
         Dim p0 As Strucks.ALERT_MSG
         p0 = obj
-        If p0.Msg_Type = Strucks.HDR_TP.RES_SSIN_STAT Then
+        If p0.Msg_Type = Strucks.HDR_TP.SESSION_TP Then
             m_UserTab.UpdateSessionInfo(p0)
             Return
         End If

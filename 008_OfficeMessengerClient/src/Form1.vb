@@ -247,7 +247,7 @@ Public Class Form1
                 If (FoundFlag = False) AndAlso (utmp(1) <> Cli.m_UserName) Then
                     Dim uInfo As New UserInfo
                     uInfo.Name = utmp(1)
-                    uInfo.Status = USTATUS.OFF_LINE
+                    uInfo.Status = USTATUS.Disconnected
                     uInfo.Type = UTYPE
                     AddTreeUser(uInfo)
                 End If
@@ -265,7 +265,7 @@ Public Class Form1
         For Each uinfo In user
             If Not uinfo Is Nothing Then
                 Dim FoundFlag As Boolean = False
-                If (uinfo.From_ID = HDR_ID.USER) Then
+                If (uinfo.From_ID = HDR_ID.IS_SOCKET) Then
                     For X = 0 To g_UserNode.Nodes.Count - 1
                         If (g_UserNode.Nodes.Item(X).Text = uinfo.Name) Then
                             g_UserNode.Nodes.Item(X).ImageIndex = 3
@@ -274,7 +274,7 @@ Public Class Form1
                             Exit For
                         End If
                     Next
-                ElseIf (uinfo.From_ID = HDR_ID.APPLICATION) Then
+                ElseIf (uinfo.From_ID = HDR_ID.IS_REMOTTING) Then
                     ' With the Applications root hidden, application sessions count as found,
                     ' so nothing is added for them.
                     If g_AppNode Is Nothing Then
@@ -298,7 +298,7 @@ Public Class Form1
                         Dim uInfo2 As New UserInfo
                         uInfo2.Name = uinfo.Name
                         uInfo2.Status = uinfo.Status
-                        If uinfo.From_ID = HDR_ID.USER Then
+                        If uinfo.From_ID = HDR_ID.IS_SOCKET Then
                             uInfo2.Type = USER_TYPE.IS_USER
                         Else
                             uInfo2.Type = USER_TYPE.IS_APPLICATION
@@ -311,7 +311,7 @@ Public Class Form1
         TreeView1.ExpandAll()
         ' The server is told setup is done only after the initial list has been placed in the
         ' tree.
-        Cli.SendMessage(HDR_TP.SETUP, HDR_VAR.SETUP_AFTER_CONNECT)
+        Cli.SendMessage(HDR_TP.SESSION_TP, HDR_VAR.MESSAGE_SYNC_VAR)
     End Sub
 
     ''' <summary>
@@ -326,7 +326,7 @@ Public Class Form1
         Newnode.ImageIndex = 2
         Newnode.SelectedImageIndex = 2
 
-        If uInfo.Status = USTATUS.ON_LINE Then
+        If uInfo.Status = USTATUS.Connected Then
             Newnode.ImageIndex = 3
             Newnode.SelectedImageIndex = 3
         ElseIf uInfo.Status = USTATUS.IN_USE Then
@@ -351,7 +351,7 @@ Public Class Form1
     Public Sub DelTreeUser(ByRef uInfo As UserSessionInfo)
         Dim FoundNodes() As TreeNode = Nothing
         Dim X As Integer
-        If (uInfo.From_ID = HDR_ID.USER) Then
+        If (uInfo.From_ID = HDR_ID.IS_SOCKET) Then
             For X = 0 To g_UserNode.Nodes.Count - 1
                 If (g_UserNode.Nodes.Item(X).Text = uInfo.Name) Then
                     ' Exit For is needed after Remove because the loop bound was fixed at the
@@ -361,7 +361,7 @@ Public Class Form1
                     Exit For
                 End If
             Next
-        ElseIf (uInfo.From_ID = HDR_ID.APPLICATION) Then
+        ElseIf (uInfo.From_ID = HDR_ID.IS_REMOTTING) Then
             If g_AppNode IsNot Nothing Then
                 For X = 0 To g_AppNode.Nodes.Count - 1
                     If (g_AppNode.Nodes.Item(X).Text = uInfo.Name) Then
@@ -377,7 +377,7 @@ Public Class Form1
     Public Sub DisconnectTreeUser(ByRef uInfo As UserSessionInfo)
         Dim FoundNodes() As TreeNode = Nothing
         Dim X As Integer
-        If (uInfo.From_ID = HDR_ID.USER) Then
+        If (uInfo.From_ID = HDR_ID.IS_SOCKET) Then
 
             ' There is no Exit For, so every node with this name is marked. The node is kept
             ' with image 4, the image also used for IN_USE.
@@ -387,7 +387,7 @@ Public Class Form1
                     g_UserNode.Nodes.Item(X).SelectedImageIndex = 4
                 End If
             Next
-        ElseIf (uInfo.From_ID = HDR_ID.APPLICATION) Then
+        ElseIf (uInfo.From_ID = HDR_ID.IS_REMOTTING) Then
 
             If g_AppNode IsNot Nothing Then
                 For X = 0 To g_AppNode.Nodes.Count - 1
@@ -411,7 +411,7 @@ Public Class Form1
         Dim msg As ALERT_MSG = DBmsg.Obj
         Dim X As Integer
 
-        If (msg.Src_ID = HDR_ID.APPLICATION) Or (msg.Src_ID = HDR_ID.SYSTEM) Then
+        If (msg.Src_ID = HDR_ID.IS_REMOTTING) Or (msg.Src_ID = HDR_ID.IS_DISPATCH) Then
             If g_AppNode Is Nothing Then FoundFlag = True
             If FoundFlag = False Then
                 For X = 0 To g_AppNode.Nodes.Count - 1
@@ -421,7 +421,7 @@ Public Class Form1
                     End If
                 Next
             End If
-        ElseIf (msg.Src_ID = HDR_ID.USER) Then
+        ElseIf (msg.Src_ID = HDR_ID.IS_SOCKET) Then
             For X = 0 To g_UserNode.Nodes.Count - 1
                 If (g_UserNode.Nodes.Item(X).Text = DBmsg.FromName) Then
                     FoundFlag = True
@@ -433,10 +433,10 @@ Public Class Form1
         If (DBmsg.FromName <> MyOptions.g_Username) AndAlso (FoundFlag = False) Then
             Dim uInfo As New UserInfo
             uInfo.Name = DBmsg.FromName
-            uInfo.Status = USTATUS.OFF_LINE
-            If DBmsg.FromID = HDR_ID.USER Then
+            uInfo.Status = USTATUS.Disconnected
+            If DBmsg.FromID = HDR_ID.IS_SOCKET Then
                 uInfo.Type = USER_TYPE.IS_USER
-            ElseIf DBmsg.FromID = HDR_ID.APPLICATION Then
+            ElseIf DBmsg.FromID = HDR_ID.IS_REMOTTING Then
                 uInfo.Type = USER_TYPE.IS_APPLICATION
             End If
             AddTreeUser(uInfo)
@@ -768,18 +768,18 @@ Public Class Form1
     ''' </summary>
     Private Sub DisplayMsgOutput(ByRef msg As EVRELIO.Strucks.Strucks.ALERT_MSG, ByRef index As Integer)
         Select Case msg.Msg_Type
-            Case HDR_TP.SETUP
+            Case HDR_TP.SESSION_TP
                 Select Case msg.Msg_Var
 
-                    Case HDR_VAR.LOGIN
+                    Case HDR_VAR.ADD_VAR
                         UpdateTReeInfo(msg)
-                    Case HDR_VAR.GROUP
+                    Case HDR_VAR.MOD_VAR
                         UpdateTReeInfo(msg)
-                    Case HDR_VAR.ERROR_MAP
+                    Case HDR_VAR.DEL_VAR
                         UpdateTReeInfo(msg)
-                    Case HDR_VAR.STATUS
+                    Case HDR_VAR.ACK_VAR
                         Select Case msg.OMsg_Var
-                            Case HDR_VAR.CONNECTED_TO_SERVER
+                            Case HDR_VAR.CONNECT_VAR
 
                                 ToolButtonConnect.ImageIndex = 1
                                 ToolButtonConnect.ToolTipText = "Disconnect from Office Messenger Server"
@@ -794,7 +794,7 @@ Public Class Form1
                                 ToolButtonReply.Visible = True
 
                         End Select
-                    Case HDR_VAR.LOGIN_RESPOND
+                    Case HDR_VAR.NAK_VAR
                         Dim errstr As String = ""
                         ' Parm1 carries the logon result. A code outside 0 to 4 shows an empty
                         ' message.
@@ -819,13 +819,13 @@ Public Class Form1
                         ToolButtonConnect.Enabled = True
                         Me.Cursor = Cursors.Default
 
-                    Case HDR_VAR.USER_CONNECTED
+                    Case HDR_VAR.CONNECT_VAR
                         Dim Found As Boolean = False
                         Dim X As Integer
 
                         Dim user As Strucks.UserSessionInfo = CType(msg.DataObj, Strucks.UserSessionInfo)
 
-                        If (user.From_ID = HDR_ID.USER) Then
+                        If (user.From_ID = HDR_ID.IS_SOCKET) Then
                             For X = 0 To g_UserNode.Nodes.Count - 1
                                 If (g_UserNode.Nodes.Item(X).Text = user.Name) Then
                                     g_UserNode.Nodes.Item(X).ImageIndex = 3
@@ -834,7 +834,7 @@ Public Class Form1
                                     Exit For
                                 End If
                             Next
-                        ElseIf (user.From_ID = HDR_ID.APPLICATION) Then
+                        ElseIf (user.From_ID = HDR_ID.IS_REMOTTING) Then
                             If (g_AppNode Is Nothing) Then
                                 ' With the Applications root hidden, a connecting application
                                 ' is ignored and the rest of this handler is skipped.
@@ -857,8 +857,8 @@ Public Class Form1
                             Else
                                 Dim uinfo As New UserInfo
                                 uinfo.Name = user.Name
-                                uinfo.Status = USTATUS.OFF_LINE
-                                If user.From_ID = HDR_ID.USER Then
+                                uinfo.Status = USTATUS.Disconnected
+                                If user.From_ID = HDR_ID.IS_SOCKET Then
                                     uinfo.Type = USER_TYPE.IS_USER
                                 Else
                                     uinfo.Type = USER_TYPE.IS_APPLICATION
@@ -868,18 +868,18 @@ Public Class Form1
                             End If
                         End If
 
-                    Case HDR_VAR.USER_DIS_CONNECTED
+                    Case HDR_VAR.DISCONNECT_VAR
 
                         Dim user As Strucks.UserSessionInfo = CType(msg.DataObj, Strucks.UserSessionInfo)
                         DisconnectTreeUser(user)
 
-                    Case HDR_VAR.INIT_USER_LIST
+                    Case HDR_VAR.ALLUSERLIST_VAR
                         Dim uinfo As Strucks.UserSessionInfo()
                         uinfo = CType(msg.DataObj, Strucks.UserSessionInfo())
 
                         PopulateUserTree(uinfo)
 
-                    Case HDR_VAR.SETUP_LISTS_GROUP
+                    Case HDR_VAR.USERLIST_VAR
                         Dim uInfo As ArrayList
                         uInfo = CType(msg.DataObj, System.Collections.ArrayList)
 
@@ -892,7 +892,7 @@ Public Class Form1
                     Case HDR_VAR.KEEP_ALIVE
                     Case HDR_VAR.FORCED_DISCONNECT
                 End Select
-            Case HDR_TP.POPUP_MSG
+            Case HDR_TP.MESSAGE_TP
                 WriteMsgToWindow(msg)
         End Select
     End Sub
@@ -917,29 +917,29 @@ Public Class Form1
             uInfo = CType(msg.DataObj, EVRELIO.Strucks.Strucks.USER_INFO)
             Dim uSess As New EVRELIO.Strucks.Strucks.UserSessionInfo
             uSess.Name = uInfo.LogonName
-            uSess.From_ID = EVRELIO.Strucks.Strucks.HDR_ID.USER
+            uSess.From_ID = EVRELIO.Strucks.Strucks.HDR_ID.IS_SOCKET
             ' The session is built as off line; UpdateTreeUser switches an existing node to
             ' the online image instead.
-            uSess.Status = EVRELIO.Strucks.Strucks.USTATUS.OFF_LINE
+            uSess.Status = EVRELIO.Strucks.Strucks.USTATUS.Disconnected
             Select Case msg.Msg_Var
-                Case HDR_VAR.LOGIN
+                Case HDR_VAR.ADD_VAR
                     UpdateTreeUser(uSess)
 
-                Case HDR_VAR.LOGOFF
+                Case HDR_VAR.DEL_VAR
                     DelTreeUser(uSess)
 
-                Case HDR_VAR.ADD_USER_TO_GROUP
+                Case HDR_VAR.MOD_VAR
             End Select
 
         ElseIf (msg.DataObj.GetType() Is GetType(EVRELIO.Strucks.Strucks.GROUP_INFO)) Then
             Dim uInfo As EVRELIO.Strucks.Strucks.GROUP_INFO
             uInfo = CType(msg.DataObj, EVRELIO.Strucks.Strucks.GROUP_INFO)
             Select Case msg.Msg_Var
-                Case HDR_VAR.GROUP_ADD
+                Case HDR_VAR.ADD_VAR
                     UpdateTreeGroup(uInfo.Name)
-                Case HDR_VAR.GROUP_DEL
+                Case HDR_VAR.DEL_VAR
                     DelTreeGroup(uInfo.Name)
-                Case HDR_VAR.ADD_USER_TO_GROUP
+                Case HDR_VAR.MOD_VAR
             End Select
 
         ElseIf (msg.DataObj.GetType() Is GetType(EVRELIO.Strucks.Strucks.ERRORMAP_INFO)) Then
@@ -951,7 +951,7 @@ Public Class Form1
 
     End Sub
     ''' <summary>
-    ''' Marks a known user online (image 3) or adds a missing one as off line. Only HDR_ID.USER
+    ''' Marks a known user online (image 3) or adds a missing one as off line. Only HDR_ID.IS_SOCKET
     ''' entries are searched.
     ''' </summary>
     Public Sub UpdateTreeUser(ByRef uInfo As EVRELIO.Strucks.Strucks.UserSessionInfo)
@@ -960,7 +960,7 @@ Public Class Form1
         Dim FoundNodes() As TreeNode = Nothing
         FoundFlag = False
         Dim X As Integer
-        If (uInfo.From_ID = HDR_ID.USER) Then
+        If (uInfo.From_ID = HDR_ID.IS_SOCKET) Then
 
             For X = 0 To g_UserNode.Nodes.Count - 1
                 If (g_UserNode.Nodes.Item(X).Text = uInfo.Name) Then
@@ -977,8 +977,8 @@ Public Class Form1
             Else
                 Dim uInfo2 As New UserInfo
                 uInfo2.Name = uInfo.Name
-                uInfo2.Status = USTATUS.OFF_LINE
-                If uInfo.From_ID = HDR_ID.USER Then
+                uInfo2.Status = USTATUS.Disconnected
+                If uInfo.From_ID = HDR_ID.IS_SOCKET Then
                     uInfo2.Type = USER_TYPE.IS_USER
                 Else
                     uInfo2.Type = USER_TYPE.IS_APPLICATION
@@ -1099,7 +1099,7 @@ Public Class Form1
         If (Cli.m_Status <> eSocketStatus.SocketClosed) Then
             lv.Font = New Font(Me.ListCtl.Font, FontStyle.Regular)
             If DB_Items.Status = "NEW" Then
-                Cli.SendMessage(HDR_TP.SETUP, HDR_VAR.UPDATE_POPUP_STATUS, Items.Sequence, STATUS_DB.ACKNOWLEDGED)
+                Cli.SendMessage(HDR_TP.SESSION_TP, HDR_VAR.MESSAGE_UPDATE_STATUS_VAR, Items.Sequence, STATUS_DB.MSG_READ)
             End If
             If Not m_DbObj Is Nothing Then
                 m_DbObj.UpdateMsgStatus(DB_Items, "READ")
@@ -1449,7 +1449,7 @@ Public Class Form1
                         m_DbObj.DelMsg(DB_Items)
                     End If
                     Items = DB_Items.Obj
-                    Cli.SendMessage(HDR_TP.SETUP, HDR_VAR.UPDATE_POPUP_STATUS, Items.Sequence, STATUS_DB.DELETED)
+                    Cli.SendMessage(HDR_TP.SESSION_TP, HDR_VAR.MESSAGE_UPDATE_STATUS_VAR, Items.Sequence, STATUS_DB.MSG_DELETED)
                     ListCtl.Items.Remove(item)
                 Next
                 StatusBar1.Text = status
@@ -1699,7 +1699,7 @@ Public Class Form1
             If (Cli.m_Status <> eSocketStatus.SocketClosed) Then
                 item.Font = New Font(Me.ListCtl.Font, FontStyle.Regular)
                 If DB_Items.Status = "NEW" Then
-                    Cli.SendMessage(HDR_TP.SETUP, HDR_VAR.UPDATE_POPUP_STATUS, Items.Sequence, STATUS_DB.ACKNOWLEDGED)
+                    Cli.SendMessage(HDR_TP.SESSION_TP, HDR_VAR.MESSAGE_UPDATE_STATUS_VAR, Items.Sequence, STATUS_DB.MSG_READ)
 
                 End If
                 If Not m_DbObj Is Nothing Then

@@ -127,13 +127,13 @@ Public Class Service1
             If AMsg.Parm1 = 0 Or AMsg.Parm1 = -1 Then
 
                 Select Case AMsg.Src_ID
-                    Case EVRELIO.Strucks.Strucks.HDR_ID.ID_GMAIL
+                    Case EVRELIO.Strucks.Strucks.HDR_ID.IS_EMAIL
                         str = "G_Email"
-                    Case EVRELIO.Strucks.Strucks.HDR_ID.ID_GDISPATCH
+                    Case EVRELIO.Strucks.Strucks.HDR_ID.IS_DISPATCH
                         str = "G_Dispatch "
-                    Case EVRELIO.Strucks.Strucks.HDR_ID.ID_GREMOTING
+                    Case EVRELIO.Strucks.Strucks.HDR_ID.IS_REMOTTING
                         str = "g_Remoting "
-                    Case EVRELIO.Strucks.Strucks.HDR_ID.ID_SOCKET
+                    Case EVRELIO.Strucks.Strucks.HDR_ID.IS_SOCKET
                         str = "G_Socket "
 
                     Case Else
@@ -143,7 +143,7 @@ Public Class Service1
                 Select Case AMsg.Msg_Type
                     Case EVRELIO.Strucks.Strucks.HDR_TP.TP_NONE
                         s1 = ""
-                    Case EVRELIO.Strucks.Strucks.HDR_TP.TP_SESSION
+                    Case EVRELIO.Strucks.Strucks.HDR_TP.SESSION_TP
                         s1 = "SessionTP "
                     Case Else
                         ' Unmapped values fall back to the enum's ToString, with no trailing
@@ -153,14 +153,14 @@ Public Class Service1
                 Select Case AMsg.Msg_Var
                     Case EVRELIO.Strucks.Strucks.HDR_VAR.NONE
                         s2 = ""
-                    Case EVRELIO.Strucks.Strucks.HDR_VAR.AckVar
+                    Case EVRELIO.Strucks.Strucks.HDR_VAR.ACK_VAR
                         s2 = "AckVar "
 
-                    Case EVRELIO.Strucks.Strucks.HDR_VAR.ConnectVar
+                    Case EVRELIO.Strucks.Strucks.HDR_VAR.CONNECT_VAR
                         s2 = "ConnectVar "
-                    Case EVRELIO.Strucks.Strucks.HDR_VAR.AlertFileMsgVar
+                    Case EVRELIO.Strucks.Strucks.HDR_VAR.FILEALERTMSG_VAR
                         s2 = "AlertFileMsgVar "
-                    Case EVRELIO.Strucks.Strucks.HDR_VAR.AlertSystemMsgVar
+                    Case EVRELIO.Strucks.Strucks.HDR_VAR.SYSTEMALERTMSG_VAR
                         s2 = "AlertSystemMsgVar "
 
                     Case Else
