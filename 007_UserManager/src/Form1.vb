@@ -90,7 +90,7 @@ Public Class Form1
     End Sub
     Sub EstablishConnection()
         Dim result As Strucks.RETURN_CODE
-        Dim p36 As Strucks.USER_INFO
+        Dim user As Strucks.USER_INFO
         ' Any earlier connection is stopped first so that only one remote is ever running.
         If Not m_Remote Is Nothing Then
             m_Remote.Stopit()
@@ -104,18 +104,18 @@ Public Class Form1
             ' If the password change is cancelled or the user is not found, result stays
             ' CHANGE_PASSWORD and no user tab is built.
             If result = Strucks.RETURN_CODE.MustChangePassword Then
-                Dim l As ChangePasswordDlg = New ChangePasswordDlg(MyOptions.g_Username)
-                If l.ShowDialog = Windows.Forms.DialogResult.OK Then
-                    p36 = m_Remote.DBObj.GetUser(MyOptions.g_Username)
-                    If Not p36 Is Nothing Then
-                        p36.ChangePassword = False
-                        p36.Password = System.Text.Encoding.UTF8.GetBytes(l.Password)
-                        m_Remote.DBObj.ModUser(MyOptions.g_Username, p36)
+                Dim dlg As ChangePasswordDlg = New ChangePasswordDlg(MyOptions.g_Username)
+                If dlg.ShowDialog = Windows.Forms.DialogResult.OK Then
+                    user = m_Remote.DBObj.GetUser(MyOptions.g_Username)
+                    If Not user Is Nothing Then
+                        user.ChangePassword = False
+                        user.Password = System.Text.Encoding.UTF8.GetBytes(dlg.Password)
+                        m_Remote.DBObj.ModUser(MyOptions.g_Username, user)
                         ' Reloading with the new password confirms it. An index above zero counts
                         ' as success.
-                        m_Remote.m_DBIndex = m_Remote.DBObj.LoadDataBase(MyOptions.g_Username, l.Password)
+                        m_Remote.m_DBIndex = m_Remote.DBObj.LoadDataBase(MyOptions.g_Username, dlg.Password)
                         If m_Remote.m_DBIndex > 0 Then
-                            MyOptions.g_Password = l.Password
+                            MyOptions.g_Password = dlg.Password
                             result = Strucks.RETURN_CODE.OK
                             m_Remote.m_DataBaseOK = True
                             m_Remote.m_LastError = "Password Changed"
@@ -151,10 +151,10 @@ Public Class Form1
     ''' built.
     ''' </summary>
     Sub ReadIt(ByRef dir As Byte, ByRef obj As Object)
-        Dim p0 As Strucks.ALERT_MSG
-        p0 = obj
-        If p0.Msg_Type = Strucks.HDR_TP.SESSION_TP Then
-            m_UserTab.UpdateSessionInfo(p0)
+        Dim msg As Strucks.ALERT_MSG
+        msg = obj
+        If msg.Msg_Type = Strucks.HDR_TP.SESSION_TP Then
+            m_UserTab.UpdateSessionInfo(msg)
             Return
         End If
     End Sub
