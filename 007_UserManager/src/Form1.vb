@@ -102,7 +102,7 @@ Public Class Form1
         If Not m_Remote Is Nothing Then
             result = m_Remote.Connect(MyOptions.g_Address, MyOptions.g_Username, MyOptions.g_Password)
             ' If the password change is cancelled or the user is not found, result stays
-            ' CHANGE_PASSWORD and no user tab is built.
+            ' MustChangePassword and no user tab is built.
             If result = Strucks.RETURN_CODE.MustChangePassword Then
                 Dim dlg As ChangePasswordDlg = New ChangePasswordDlg(MyOptions.g_Username)
                 If dlg.ShowDialog = Windows.Forms.DialogResult.OK Then
