@@ -21,7 +21,6 @@ Public Class DriverInfoPage
     End Sub
     Public Sub updateInfo(ByVal name As String)
         Dim ver As System.Diagnostics.FileVersionInfo
-        Dim creatdate As Date
         ' A missing file throws here, before any label changes.
         ver = System.Diagnostics.FileVersionInfo.GetVersionInfo(name)
         Label11.Text = ver.CompanyName
@@ -34,10 +33,9 @@ Public Class DriverInfoPage
         Label18.Text = ver.LegalCopyright
         Label19.Text = ver.LegalTrademarks
         Label20.Text = ver.Comments
-        creatdate = System.IO.Directory.GetCreationTime(name)
         ' Label20 ends up holding the creation date, replacing the version comments written just
         ' above.
-        Label20.Text = creatdate.ToString
+        Label20.Text = System.IO.Directory.GetCreationTime(name).ToString
 
     End Sub
 

@@ -189,8 +189,7 @@ Public Class Form1
     Private Sub BtnInstall_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnInstall.Click
         ' The path comes from the current working directory, not the executable's folder. It is
         ' quoted so a path with spaces is read as one command.
-        Dim st As String = Chr(34) + Directory.GetCurrentDirectory + "\DalsaRel.exe" + Chr(34)
-        scMan.FilePath = st
+        scMan.FilePath = Chr(34) + Directory.GetCurrentDirectory + "\DalsaRel.exe" + Chr(34)
         Me.Cursor = Cursors.WaitCursor
         Try
             If Me.BtnInstall.Text = "Install" Then
@@ -272,11 +271,10 @@ Public Class Form1
         If Not scMan Is Nothing Then
             If scMan.IsInstalled Then
                 ' Update the driver info
-                Dim st As String = scMan.FilePath
                 Dim st2 As String
                 ' FilePath is stored quoted, as set at install. Trimming the quote characters
                 ' gives a plain path, e.g. "C:\App\Svc.exe" in quotes becomes C:\App\Svc.exe.
-                st2 = st.Trim(CType(Chr(34), Char))
+                st2 = scMan.FilePath.Trim(CType(Chr(34), Char))
                 st2.Remove(st2.Length - 1, 1)
                 ' If the driver info page does not exist then create if
                 If m_DriverInfo Is Nothing Then
@@ -345,13 +343,11 @@ Public Class Form1
                     Select Case alr.Msg_Var
                         Case EVRELIO.Strucks.Strucks.HDR_VAR.ALERT
                             ' If this is a Popup type message then display the popup message
-                            Dim st As String
                             ' The runtime type of DataObj decides which fields become the title
                             ' and text. An unrecognised type shows nothing. A Nothing DataObj
                             ' throws and is caught below.
                             If alr.DataObj.GetType Is GetType(String) Then
-                                st = CType(alr.DataObj, String)
-                                PopupMsg(alr.Str2, st)
+                                PopupMsg(alr.Str2, CType(alr.DataObj, String))
                             ElseIf alr.DataObj.GetType Is GetType(EVRELIO.Strucks.Strucks.SYSTEM_ALERT_MSG) Then
                                 Dim sysMsg As EVRELIO.Strucks.Strucks.SYSTEM_ALERT_MSG
                                 sysMsg = CType(alr.DataObj, EVRELIO.Strucks.Strucks.SYSTEM_ALERT_MSG)

@@ -168,8 +168,7 @@ Public Class Service1
                 End Select
                 ' Only string payloads reach the log; any other payload type is discarded.
                 If GetType(String) Is AMsg.DataObj.GetType Then
-                    Dim s3 As String = CType(AMsg.DataObj, String)
-                    EventLog.WriteEntry(str + s1 + s2 + s3, EventLogEntryType.Information)
+                    EventLog.WriteEntry(str + s1 + s2 + CType(AMsg.DataObj, String), EventLogEntryType.Information)
 
                 End If
             End If
