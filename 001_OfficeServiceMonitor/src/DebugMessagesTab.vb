@@ -21,7 +21,7 @@ Public Class DebugMessagesTab
             Return
         End If
         m_List.Items.Add(New ListViewItem(New String() {Now.ToLongTimeString, CStr(dir), msg.Msg_Type.ToString, msg.Msg_Var.ToString, _
-            msg.Src_ID.ToString & " " & msg.FromName, msg.Dest_ID.ToString & " " & msg.ToName, CStr(If(msg.DataObj Is Nothing, "", msg.DataObj.ToString))}))
+            msg.Src_ID.ToString & " " & msg.FromName, msg.Dest_ID.ToString & " " & msg.ToName, If(msg.DataObj Is Nothing, "", msg.DataObj.ToString)}))
     End Sub
 
 End Class

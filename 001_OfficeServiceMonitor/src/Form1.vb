@@ -274,7 +274,7 @@ Public Class Form1
                 Dim st2 As String
                 ' FilePath is stored quoted, as set at install. Trimming the quote characters
                 ' gives a plain path, e.g. "C:\App\Svc.exe" in quotes becomes C:\App\Svc.exe.
-                st2 = scMan.FilePath.Trim(CType(Chr(34), Char))
+                st2 = scMan.FilePath.Trim(Chr(34))
                 st2.Remove(st2.Length - 1, 1)
                 ' If the driver info page does not exist then create if
                 If m_DriverInfo Is Nothing Then
@@ -424,7 +424,7 @@ Public Class Form1
                     ' Displays users Software run
                     ' Displays users computer or connection
 
-                    Me.m_UserTab = New EVRELIO.ClientIntf.UserTabPage(CInt(Me.m_Remote.m_DBIndex), Me.m_Remote.DBObj)
+                    Me.m_UserTab = New EVRELIO.ClientIntf.UserTabPage(Me.m_Remote.m_DBIndex, Me.m_Remote.DBObj)
                     Me.m_UserTab.Dock = DockStyle.Fill
                     Me.m_ConnTab = New TabPage("Manager")
                     Me.m_ConnTab.Dock = DockStyle.Fill
@@ -510,7 +510,7 @@ Public Class Form1
                 st1 = Me.m_DriverInfo.g_FileName.Text
                 ' Only a name with exactly one dot is used, e.g. Svc.exe gives Svc.Config. A name
                 ' like my.svc.exe splits into three parts and no dialog opens.
-                st2 = st1.Split(CType(".", Char))
+                st2 = st1.Split("."c)
                 ' Only open the config file if the file name can be split
                 If st2.Length = 2 Then
                     Config = st2(0) + ".Config"
