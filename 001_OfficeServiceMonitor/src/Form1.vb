@@ -393,7 +393,7 @@ Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' Does nothing while connected. The message handler is attached only when Connect returns 0.
+    ''' Does nothing while connected. The message handler is attached only when Connect returns OK.
     ''' Tabs and buttons are added only when the database is reachable. Otherwise m_Remote is
     ''' cleared so the next status update tries again.
     ''' </summary>
@@ -409,7 +409,7 @@ Public Class Form1
 
             Me.LogText.AppendText(vbNewLine & "Connecting to Service" & vbNewLine)
             ' Connect to the service only
-            If Me.m_Remote.Connect("localhost", "SERVICEMONITOR", config.MonitorPassword) = 0 Then
+            If Me.m_Remote.Connect("localhost", "SERVICEMONITOR", config.MonitorPassword) = EVRELIO.Strucks.Strucks.RETURN_CODE.OK Then
                 Me.LogText.AppendText("Connected to Service" & vbNewLine)
                 Me.m_Remote.WantAck = True
                 AddHandler Me.m_Remote.readmsg, AddressOf Me.RemoteMessageRecv

@@ -124,7 +124,7 @@ Public Class Service1
         While NotifyTh.OutMsgQue.Count > 0
             AMsg = CType(NotifyTh.OutMsgQue.Dequeue, EVRELIO.Strucks.Strucks.ALERT_MSG)
             ' Messages with any other Parm1 are dequeued and dropped without logging.
-            If AMsg.Parm1 = 0 Or AMsg.Parm1 = -1 Then
+            If AMsg.Parm1 = EVRELIO.Strucks.Strucks.ALERT_LEVEL.ErrorLevel Or AMsg.Parm1 = EVRELIO.Strucks.Strucks.ALERT_LEVEL.INFORMATION Then
 
                 Select Case AMsg.Src_ID
                     Case EVRELIO.Strucks.Strucks.HDR_ID.IS_EMAIL
