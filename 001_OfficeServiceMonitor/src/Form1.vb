@@ -63,7 +63,6 @@ Public Class Form1
         ' Timer1 is off while this runs so a tick cannot start a second pass during a slow service
         ' query or connect. Every exit path turns it back on.
         Me.Timer1.Enabled = False
-        ' If the Service is not being monitored Connect to the Service Monitor
         If (scSQLExpress Is Nothing) Then
             scSQLExpress = New SCClass("SQL Server (SQLEXPRESS)")
             If Not (scSQLExpress Is Nothing) Then
@@ -330,8 +329,8 @@ Public Class Form1
             Dim alr As EVRELIO.Strucks.Strucks.ALERT_MSG
             alr = CType(obj, EVRELIO.Strucks.Strucks.ALERT_MSG)
 
-            ' USER messages go to the manager tab; the dispatcher's log lines (DATA) and traced
-            ' messages, which keep their own types, go through the Msg_Var cases below.
+            ' SESSION_TP messages go to the manager tab; the dispatcher's log lines (MESSAGE_TP) and
+            ' traced messages, which keep their own types, go through the Msg_Var cases below.
             Select Case alr.Msg_Type
                 ' m_UserTab is created together with m_DebugList, so it exists whenever this point
                 ' is reached.
@@ -364,7 +363,7 @@ Public Class Form1
                             Else
                                 Me.LogText.AppendText("Log Message Not string type" & vbNewLine)
                             End If
-                        ' Other system variants go to the trace tab with their direction byte.
+                        ' Other variants go to the trace tab with their direction byte.
                         Case Else
                             ' Otherwise output the information to the trace tab
                             Me.m_DebugList.AddMsg(dir, alr)
