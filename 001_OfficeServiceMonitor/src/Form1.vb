@@ -270,21 +270,21 @@ Public Class Form1
         If Not scMan Is Nothing Then
             If scMan.IsInstalled Then
                 ' Update the driver info
-                Dim st2 As String
+                Dim servicePath As String
                 ' FilePath is stored quoted, as set at install. Trimming the quote characters
                 ' gives a plain path, e.g. "C:\App\Svc.exe" in quotes becomes C:\App\Svc.exe.
-                st2 = scMan.FilePath.Trim(Chr(34))
-                st2.Remove(st2.Length - 1, 1)
+                servicePath = scMan.FilePath.Trim(Chr(34))
+                servicePath.Remove(servicePath.Length - 1, 1)
                 ' If the driver info page does not exist then create if
                 If m_DriverInfo Is Nothing Then
-                    m_DriverInfo = New DriverInfoPage(st2)
+                    m_DriverInfo = New DriverInfoPage(servicePath)
                     m_DriverInfo.Dock = DockStyle.Fill
                     Me.m_DriverTab = New TabPage("Service Info")
                     Me.m_DriverTab.Dock = DockStyle.Fill
                     Me.m_DriverTab.Controls.Add(m_DriverInfo)
                     Me.TabControl1.TabPages.Add(m_DriverTab)
                 Else
-                    m_DriverInfo.updateInfo(st2)
+                    m_DriverInfo.updateInfo(servicePath)
                 End If
             ElseIf Not m_DriverInfo Is Nothing Then
                 ' If the driver info page exists because it was previously 
@@ -352,9 +352,9 @@ Public Class Form1
                                 sysMsg = CType(alr.DataObj, EVRELIO.Strucks.Strucks.SYSTEM_ALERT_MSG)
                                 PopupMsg(sysMsg.Subject, sysMsg.Msg)
                             ElseIf alr.DataObj.GetType Is GetType(EVRELIO.Strucks.Strucks.FILE_ALERT_MSG) Then
-                                Dim sysMsg As EVRELIO.Strucks.Strucks.FILE_ALERT_MSG
-                                sysMsg = CType(alr.DataObj, EVRELIO.Strucks.Strucks.FILE_ALERT_MSG)
-                                PopupMsg(sysMsg.Str1, sysMsg.Msg)
+                                Dim fileMsg As EVRELIO.Strucks.Strucks.FILE_ALERT_MSG
+                                fileMsg = CType(alr.DataObj, EVRELIO.Strucks.Strucks.FILE_ALERT_MSG)
+                                PopupMsg(fileMsg.Str1, fileMsg.Msg)
                             End If
                         Case EVRELIO.Strucks.Strucks.HDR_VAR.WRITETOLOG_VAR
                             ' If this is a log message then output it to the log tab
@@ -387,7 +387,7 @@ Public Class Form1
     Dim m_MsgTab As TabPage
     Dim m_TracingTab As TabPage
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnRemote.Click
+    Private Sub BtnRemote_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnRemote.Click
         ConnectToService()
     End Sub
 
@@ -478,7 +478,7 @@ Public Class Form1
         End If
     End Sub
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnTrace.Click
+    Private Sub BtnTrace_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnTrace.Click
         ' Start debugging
         If Not Me.m_Remote Is Nothing Then
             ' If the Service is being debugged
@@ -492,7 +492,7 @@ Public Class Form1
         End If
     End Sub
 
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnOption.Click
+    Private Sub BtnOption_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnOption.Click
         ' Show the options dialog
         Me.Timer1.Enabled = False
         If Not m_Remote Is Nothing Then
@@ -504,15 +504,15 @@ Public Class Form1
         Else
             If Not Me.m_DriverInfo Is Nothing Then
                 ' Get the Driver File name
-                Dim st1, st2() As String
+                Dim fileName, nameParts() As String
                 Dim Config As String
-                st1 = Me.m_DriverInfo.g_FileName.Text
+                fileName = Me.m_DriverInfo.g_FileName.Text
                 ' Only a name with exactly one dot is used, e.g. Svc.exe gives Svc.Config. A name
                 ' like my.svc.exe splits into three parts and no dialog opens.
-                st2 = st1.Split("."c)
+                nameParts = fileName.Split("."c)
                 ' Only open the config file if the file name can be split
-                If st2.Length = 2 Then
-                    Config = st2(0) + ".Config"
+                If nameParts.Length = 2 Then
+                    Config = nameParts(0) + ".Config"
                     Dim dlg As EVRELIO.ClientIntf.Dlg_AlertOptions
                     dlg = New EVRELIO.ClientIntf.Dlg_AlertOptions(Config)
                     dlg.ShowDialog()

@@ -114,9 +114,9 @@ Public Class Service1
 #End Region
     Private Sub RemoteMsg() Handles NotifyTh.MsgEvent
         Dim AMsg As EVRELIO.Strucks.Strucks.ALERT_MSG
-        Dim str As String
-        Dim s1 As String = ""
-        Dim s2 As String = ""
+        Dim srcText As String
+        Dim typeText As String = ""
+        Dim varText As String = ""
 
 
         ' One event may stand for several queued messages, so the whole queue is drained each
@@ -128,47 +128,47 @@ Public Class Service1
 
                 Select Case AMsg.Src_ID
                     Case EVRELIO.Strucks.Strucks.HDR_ID.IS_EMAIL
-                        str = "G_Email"
+                        srcText = "G_Email"
                     Case EVRELIO.Strucks.Strucks.HDR_ID.IS_DISPATCH
-                        str = "G_Dispatch "
+                        srcText = "G_Dispatch "
                     Case EVRELIO.Strucks.Strucks.HDR_ID.IS_REMOTTING
-                        str = "g_Remoting "
+                        srcText = "g_Remoting "
                     Case EVRELIO.Strucks.Strucks.HDR_ID.IS_SOCKET
-                        str = "G_Socket "
+                        srcText = "G_Socket "
 
                     Case Else
-                        str = " G_Main "
+                        srcText = " G_Main "
 
                 End Select
                 Select Case AMsg.Msg_Type
                     Case EVRELIO.Strucks.Strucks.HDR_TP.TP_NONE
-                        s1 = ""
+                        typeText = ""
                     Case EVRELIO.Strucks.Strucks.HDR_TP.SESSION_TP
-                        s1 = "SessionTP "
+                        typeText = "SessionTP "
                     Case Else
                         ' Unmapped values fall back to the enum's ToString, with no trailing
                         ' space.
-                        s1 = AMsg.Msg_Type.ToString
+                        typeText = AMsg.Msg_Type.ToString
                 End Select
                 Select Case AMsg.Msg_Var
                     Case EVRELIO.Strucks.Strucks.HDR_VAR.NONE
-                        s2 = ""
+                        varText = ""
                     Case EVRELIO.Strucks.Strucks.HDR_VAR.ACK_VAR
-                        s2 = "AckVar "
+                        varText = "AckVar "
 
                     Case EVRELIO.Strucks.Strucks.HDR_VAR.CONNECT_VAR
-                        s2 = "ConnectVar "
+                        varText = "ConnectVar "
                     Case EVRELIO.Strucks.Strucks.HDR_VAR.FILEALERTMSG_VAR
-                        s2 = "AlertFileMsgVar "
+                        varText = "AlertFileMsgVar "
                     Case EVRELIO.Strucks.Strucks.HDR_VAR.SYSTEMALERTMSG_VAR
-                        s2 = "AlertSystemMsgVar "
+                        varText = "AlertSystemMsgVar "
 
                     Case Else
-                        s2 = AMsg.Msg_Var.ToString
+                        varText = AMsg.Msg_Var.ToString
                 End Select
                 ' Only string payloads reach the log; any other payload type is discarded.
                 If GetType(String) Is AMsg.DataObj.GetType Then
-                    EventLog.WriteEntry(str + s1 + s2 + CType(AMsg.DataObj, String), EventLogEntryType.Information)
+                    EventLog.WriteEntry(srcText + typeText + varText + CType(AMsg.DataObj, String), EventLogEntryType.Information)
 
                 End If
             End If
