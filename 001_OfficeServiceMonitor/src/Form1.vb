@@ -63,7 +63,6 @@ Public Class Form1
         ' Timer1 is off while this runs so a tick cannot start a second pass during a slow service
         ' query or connect. Every exit path turns it back on.
         Me.Timer1.Enabled = False
-        ' If the Service is not being monitored Connect to the Service Monitor
         If (scSQLExpress Is Nothing) Then
             scSQLExpress = New SCClass("SQL Server (SQLEXPRESS)")
             If Not (scSQLExpress Is Nothing) Then
@@ -189,8 +188,7 @@ Public Class Form1
     Private Sub BtnInstall_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnInstall.Click
         ' The path comes from the current working directory, not the executable's folder. It is
         ' quoted so a path with spaces is read as one command.
-        Dim st As String = Chr(34) + Directory.GetCurrentDirectory + "\DalsaRel.exe" + Chr(34)
-        scMan.FilePath = st
+        scMan.FilePath = Chr(34) + Directory.GetCurrentDirectory + "\DalsaRel.exe" + Chr(34)
         Me.Cursor = Cursors.WaitCursor
         Try
             If Me.BtnInstall.Text = "Install" Then
@@ -272,22 +270,21 @@ Public Class Form1
         If Not scMan Is Nothing Then
             If scMan.IsInstalled Then
                 ' Update the driver info
-                Dim st As String = scMan.FilePath
-                Dim st2 As String
+                Dim servicePath As String
                 ' FilePath is stored quoted, as set at install. Trimming the quote characters
                 ' gives a plain path, e.g. "C:\App\Svc.exe" in quotes becomes C:\App\Svc.exe.
-                st2 = st.Trim(CType(Chr(34), Char))
-                st2.Remove(st2.Length - 1, 1)
+                servicePath = scMan.FilePath.Trim(Chr(34))
+                servicePath.Remove(servicePath.Length - 1, 1)
                 ' If the driver info page does not exist then create if
                 If m_DriverInfo Is Nothing Then
-                    m_DriverInfo = New DriverInfoPage(st2)
+                    m_DriverInfo = New DriverInfoPage(servicePath)
                     m_DriverInfo.Dock = DockStyle.Fill
                     Me.m_DriverTab = New TabPage("Service Info")
                     Me.m_DriverTab.Dock = DockStyle.Fill
                     Me.m_DriverTab.Controls.Add(m_DriverInfo)
                     Me.TabControl1.TabPages.Add(m_DriverTab)
                 Else
-                    m_DriverInfo.updateInfo(st2)
+                    m_DriverInfo.updateInfo(servicePath)
                 End If
             ElseIf Not m_DriverInfo Is Nothing Then
                 ' If the driver info page exists because it was previously 
@@ -332,8 +329,8 @@ Public Class Form1
             Dim alr As EVRELIO.Strucks.Strucks.ALERT_MSG
             alr = CType(obj, EVRELIO.Strucks.Strucks.ALERT_MSG)
 
-            ' USER messages go to the manager tab; the dispatcher's log lines (DATA) and traced
-            ' messages, which keep their own types, go through the Msg_Var cases below.
+            ' SESSION_TP messages go to the manager tab; the dispatcher's log lines (MESSAGE_TP) and
+            ' traced messages, which keep their own types, go through the Msg_Var cases below.
             Select Case alr.Msg_Type
                 ' m_UserTab is created together with m_DebugList, so it exists whenever this point
                 ' is reached.
@@ -345,21 +342,19 @@ Public Class Form1
                     Select Case alr.Msg_Var
                         Case EVRELIO.Strucks.Strucks.HDR_VAR.ALERT
                             ' If this is a Popup type message then display the popup message
-                            Dim st As String
                             ' The runtime type of DataObj decides which fields become the title
                             ' and text. An unrecognised type shows nothing. A Nothing DataObj
                             ' throws and is caught below.
                             If alr.DataObj.GetType Is GetType(String) Then
-                                st = CType(alr.DataObj, String)
-                                PopupMsg(alr.Str2, st)
+                                PopupMsg(alr.Str2, CType(alr.DataObj, String))
                             ElseIf alr.DataObj.GetType Is GetType(EVRELIO.Strucks.Strucks.SYSTEM_ALERT_MSG) Then
                                 Dim sysMsg As EVRELIO.Strucks.Strucks.SYSTEM_ALERT_MSG
                                 sysMsg = CType(alr.DataObj, EVRELIO.Strucks.Strucks.SYSTEM_ALERT_MSG)
                                 PopupMsg(sysMsg.Subject, sysMsg.Msg)
                             ElseIf alr.DataObj.GetType Is GetType(EVRELIO.Strucks.Strucks.FILE_ALERT_MSG) Then
-                                Dim sysMsg As EVRELIO.Strucks.Strucks.FILE_ALERT_MSG
-                                sysMsg = CType(alr.DataObj, EVRELIO.Strucks.Strucks.FILE_ALERT_MSG)
-                                PopupMsg(sysMsg.Str1, sysMsg.Msg)
+                                Dim fileMsg As EVRELIO.Strucks.Strucks.FILE_ALERT_MSG
+                                fileMsg = CType(alr.DataObj, EVRELIO.Strucks.Strucks.FILE_ALERT_MSG)
+                                PopupMsg(fileMsg.Str1, fileMsg.Msg)
                             End If
                         Case EVRELIO.Strucks.Strucks.HDR_VAR.WRITETOLOG_VAR
                             ' If this is a log message then output it to the log tab
@@ -368,7 +363,7 @@ Public Class Form1
                             Else
                                 Me.LogText.AppendText("Log Message Not string type" & vbNewLine)
                             End If
-                        ' Other system variants go to the trace tab with their direction byte.
+                        ' Other variants go to the trace tab with their direction byte.
                         Case Else
                             ' Otherwise output the information to the trace tab
                             Me.m_DebugList.AddMsg(dir, alr)
@@ -392,12 +387,12 @@ Public Class Form1
     Dim m_MsgTab As TabPage
     Dim m_TracingTab As TabPage
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnRemote.Click
+    Private Sub BtnRemote_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnRemote.Click
         ConnectToService()
     End Sub
 
     ''' <summary>
-    ''' Does nothing while connected. The message handler is attached only when Connect returns 0.
+    ''' Does nothing while connected. The message handler is attached only when Connect returns OK.
     ''' Tabs and buttons are added only when the database is reachable. Otherwise m_Remote is
     ''' cleared so the next status update tries again.
     ''' </summary>
@@ -413,7 +408,7 @@ Public Class Form1
 
             Me.LogText.AppendText(vbNewLine & "Connecting to Service" & vbNewLine)
             ' Connect to the service only
-            If Me.m_Remote.Connect("localhost", "SERVICEMONITOR", config.MonitorPassword) = 0 Then
+            If Me.m_Remote.Connect("localhost", "SERVICEMONITOR", config.MonitorPassword) = EVRELIO.Strucks.Strucks.RETURN_CODE.OK Then
                 Me.LogText.AppendText("Connected to Service" & vbNewLine)
                 Me.m_Remote.WantAck = True
                 AddHandler Me.m_Remote.readmsg, AddressOf Me.RemoteMessageRecv
@@ -428,7 +423,7 @@ Public Class Form1
                     ' Displays users Software run
                     ' Displays users computer or connection
 
-                    Me.m_UserTab = New EVRELIO.ClientIntf.UserTabPage(CInt(Me.m_Remote.m_DBIndex), Me.m_Remote.DBObj)
+                    Me.m_UserTab = New EVRELIO.ClientIntf.UserTabPage(Me.m_Remote.m_DBIndex, Me.m_Remote.DBObj)
                     Me.m_UserTab.Dock = DockStyle.Fill
                     Me.m_ConnTab = New TabPage("Manager")
                     Me.m_ConnTab.Dock = DockStyle.Fill
@@ -483,7 +478,7 @@ Public Class Form1
         End If
     End Sub
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnTrace.Click
+    Private Sub BtnTrace_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnTrace.Click
         ' Start debugging
         If Not Me.m_Remote Is Nothing Then
             ' If the Service is being debugged
@@ -497,7 +492,7 @@ Public Class Form1
         End If
     End Sub
 
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnOption.Click
+    Private Sub BtnOption_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnOption.Click
         ' Show the options dialog
         Me.Timer1.Enabled = False
         If Not m_Remote Is Nothing Then
@@ -509,15 +504,15 @@ Public Class Form1
         Else
             If Not Me.m_DriverInfo Is Nothing Then
                 ' Get the Driver File name
-                Dim st1, st2() As String
+                Dim fileName, nameParts() As String
                 Dim Config As String
-                st1 = Me.m_DriverInfo.g_FileName.Text
+                fileName = Me.m_DriverInfo.g_FileName.Text
                 ' Only a name with exactly one dot is used, e.g. Svc.exe gives Svc.Config. A name
                 ' like my.svc.exe splits into three parts and no dialog opens.
-                st2 = st1.Split(CType(".", Char))
+                nameParts = fileName.Split("."c)
                 ' Only open the config file if the file name can be split
-                If st2.Length = 2 Then
-                    Config = st2(0) + ".Config"
+                If nameParts.Length = 2 Then
+                    Config = nameParts(0) + ".Config"
                     Dim dlg As EVRELIO.ClientIntf.Dlg_AlertOptions
                     dlg = New EVRELIO.ClientIntf.Dlg_AlertOptions(Config)
                     dlg.ShowDialog()
