@@ -49,7 +49,7 @@ Public Class DispatchThreadClass
             WriteToLog(ALERT_LEVEL.ErrorLevel, ex.ToString)
         End Try
         m_Start.WaitOne()
-        WriteToLog(CType(-1, ALERT_LEVEL), "Dispatch Started all Threads")
+        WriteToLog(ALERT_LEVEL.INFORMATION, "Dispatch Started all Threads")
     End Sub
     'Writes a message to the Log File
     Private Sub WriteToLog(ByVal errorlevel As ALERT_LEVEL, ByVal str As String)
@@ -159,7 +159,7 @@ Public Class DispatchThreadClass
 
             End If
 
-            WriteToLog(CType(-1, ALERT_LEVEL), RepostSteps)
+            WriteToLog(ALERT_LEVEL.INFORMATION, RepostSteps)
 
             'Release the reader Thread
             m_Start.Set()
@@ -189,7 +189,7 @@ Public Class DispatchThreadClass
                             End If
                         End If
                     Catch ex As Exception
-                        WriteToLog(CType(0, ALERT_LEVEL), "DBMsgQue Exception" & ex.ToString)
+                        WriteToLog(ALERT_LEVEL.ErrorLevel, "DBMsgQue Exception" & ex.ToString)
                     End Try
 
                     'Process Any incoming socket messages
@@ -215,7 +215,7 @@ Public Class DispatchThreadClass
                             End If
                         End If
                     Catch ex As Exception
-                        WriteToLog(CType(0, ALERT_LEVEL), "ListenException" & ex.ToString)
+                        WriteToLog(ALERT_LEVEL.ErrorLevel, "ListenException" & ex.ToString)
                     End Try
 
 
@@ -233,7 +233,7 @@ Public Class DispatchThreadClass
                             End If
                         End If
                     Catch ex As Exception
-                        WriteToLog(CType(0, ALERT_LEVEL), "EmailException" & ex.ToString)
+                        WriteToLog(ALERT_LEVEL.ErrorLevel, "EmailException" & ex.ToString)
                     End Try
 
                     'Process Any incoming Housing Cleaning Messages
@@ -250,7 +250,7 @@ Public Class DispatchThreadClass
                             End If
                         End If
                     Catch ex As Exception
-                        WriteToLog(CType(0, ALERT_LEVEL), "HouseCleaningThread" & ex.ToString)
+                        WriteToLog(ALERT_LEVEL.ErrorLevel, "HouseCleaningThread" & ex.ToString)
                     End Try
 
                     If b_Action = False Then
@@ -277,10 +277,10 @@ Public Class DispatchThreadClass
             RemoteDB.ReleaseDataBase(ErrIdx)
 
         Catch ex As Exception
-            WriteToLog(CType(0, ALERT_LEVEL), "Exception" & ex.ToString)
+            WriteToLog(ALERT_LEVEL.ErrorLevel, "Exception" & ex.ToString)
             m_Start.Set() ' a setup that failed still releases the constructor
         Finally
-            WriteToLog(CType(2, ALERT_LEVEL), "Killed")
+            WriteToLog(ALERT_LEVEL.GeneralLevel, "Killed")
 
         End Try
         m_Run = True
@@ -418,9 +418,9 @@ Public Class DispatchThreadClass
 
             Next
         Catch ex As Exception
-            WriteToLog(CType(0, ALERT_LEVEL), "Exception ProcessAckMessage" & msg.Sequence)
+            WriteToLog(ALERT_LEVEL.ErrorLevel, "Exception ProcessAckMessage" & msg.Sequence)
         End Try
-        WriteToLog(CType(2, ALERT_LEVEL), "Received Ack Seq#" & msg.Sequence)
+        WriteToLog(ALERT_LEVEL.GeneralLevel, "Received Ack Seq#" & msg.Sequence)
     End Sub
 
     Private Sub ProcessLogMessage(ByRef msg As ALERT_MSG)
@@ -435,7 +435,7 @@ Public Class DispatchThreadClass
         Dim msg As New ALERT_MSG
         Dim b_Found As Boolean = False 'Has the User Been Found online
 
-        Dim status As STATUS_DB = CType(0, STATUS_DB)
+        Dim status As STATUS_DB = STATUS_DB.MSG_NEW
 
         'First copy the Message
         ALERT_MSG.Copy(omsg, msg)
@@ -457,7 +457,7 @@ Public Class DispatchThreadClass
                             msg.Src_1 = g_Users(index).Index
                             msg.Sequence = CLng(rec.MSequence)
                             SendToSocket(msg)
-                            status = CType(1, STATUS_DB) 'Status 1= Dispatch 
+                            status = STATUS_DB.MSG_SENT 'Status 1= Dispatch 
                         End If
                     End If
                 End If
@@ -575,7 +575,7 @@ Public Class DispatchThreadClass
                     msg_o.Dest_1 = msg.Src_1
                     msg_o.Sequence = CType(omsg.MSequence, Long)
                     RouteMessage(msg_o)
-                    Me.RemoteDB.UpdateAlertMessage(msg_o, CType(1, STATUS_DB), msg.FromName)
+                    Me.RemoteDB.UpdateAlertMessage(msg_o, STATUS_DB.MSG_SENT, msg.FromName)
 
                 Next
             Else
@@ -755,7 +755,7 @@ Public Class DispatchThreadClass
                 'Save the changes to the Connection Properties
                 MyOptions.Settings.save(MyOptions.Settings.FName)
 
-                WriteToLog(CType(-1, ALERT_LEVEL), metho)
+                WriteToLog(ALERT_LEVEL.INFORMATION, metho)
             Case Else
         End Select
 
@@ -862,10 +862,10 @@ Public Class DispatchThreadClass
                     msg.Str1 = usr.LogonName
                     ProcessPopupMessage(msg)
                 Else
-                    WriteToLog(CType(-1, ALERT_LEVEL), "Skiped Sending Popup for User " & msg.ToName & " ,Time not enabled")
+                    WriteToLog(ALERT_LEVEL.INFORMATION, "Skiped Sending Popup for User " & msg.ToName & " ,Time not enabled")
                 End If
             Else
-                WriteToLog(CType(-1, ALERT_LEVEL), "Skiped Sending Popup for User " & msg.ToName & " ,ErrorCode not enabled")
+                WriteToLog(ALERT_LEVEL.INFORMATION, "Skiped Sending Popup for User " & msg.ToName & " ,ErrorCode not enabled")
             End If
         End If
 
@@ -890,10 +890,10 @@ Public Class DispatchThreadClass
                     msg.Str1 = usr.Email_Address
                     SendToEmail(msg)
                 Else
-                    WriteToLog(CType(-1, ALERT_LEVEL), "Skiped Sending Email for User " & msg.ToName & " ,Time not enabled")
+                    WriteToLog(ALERT_LEVEL.INFORMATION, "Skiped Sending Email for User " & msg.ToName & " ,Time not enabled")
                 End If
             Else
-                WriteToLog(CType(-1, ALERT_LEVEL), "Skiped Sending Email for User " & msg.ToName & " ,ErrorCode not enabled")
+                WriteToLog(ALERT_LEVEL.INFORMATION, "Skiped Sending Email for User " & msg.ToName & " ,ErrorCode not enabled")
             End If
 
 
@@ -917,10 +917,10 @@ Public Class DispatchThreadClass
                     msg.Str1 = usr.Text_Address
                     SendToEmail(msg)
                 Else
-                    WriteToLog(CType(-1, ALERT_LEVEL), "Skiped Sending TextMsg for User " & msg.ToName & " ,Time not enabled")
+                    WriteToLog(ALERT_LEVEL.INFORMATION, "Skiped Sending TextMsg for User " & msg.ToName & " ,Time not enabled")
                 End If
             Else
-                WriteToLog(CType(-1, ALERT_LEVEL), "Skiped Sending TextMsg for User " & msg.ToName & " ,ErrorCode not enabled")
+                WriteToLog(ALERT_LEVEL.INFORMATION, "Skiped Sending TextMsg for User " & msg.ToName & " ,ErrorCode not enabled")
             End If
         End If
     End Sub
@@ -943,7 +943,7 @@ Public Class DispatchThreadClass
 
             Case HDR_VAR.MESSAGE_UPDATE_STATUS_VAR
                 Select Case msg.Parm1
-                    Case 4 'File is delted
+                    Case STATUS_DB.MSG_DELETED
                         'ISSUE what happens if this message is updated wih a delete on the Dispath does the dispatch Keep
                         ' the conection array up today if a messsage arrives before this message when we go to delete this
                         ' message it will bot be there this is a no fail situation Dispath 100% wins
@@ -973,8 +973,8 @@ Public Class DispatchThreadClass
                     RouteMessage(reply)
 
                     Dim broad1 As New ALERT_MSG
-                    broad1.OMsg_Type = CType(0, HDR_TP)
-                    broad1.OMsg_Var = CType(0, HDR_VAR)
+                    broad1.OMsg_Type = HDR_TP.TP_NONE
+                    broad1.OMsg_Var = HDR_VAR.NONE
                     broad1.Msg_Type = HDR_TP.SESSION_TP
                     broad1.Msg_Var = HDR_VAR.USERLIST_VAR
                     broad1.Dest_ID = msg.Src_ID
@@ -986,8 +986,8 @@ Public Class DispatchThreadClass
                     RouteMessage(broad1)
 
                     Dim broad As New ALERT_MSG
-                    broad.OMsg_Type = CType(0, HDR_TP)
-                    broad.OMsg_Var = CType(0, HDR_VAR)
+                    broad.OMsg_Type = HDR_TP.TP_NONE
+                    broad.OMsg_Var = HDR_VAR.NONE
                     broad.Msg_Type = HDR_TP.SESSION_TP
                     broad.Msg_Var = HDR_VAR.ALLUSERLIST_VAR
                     broad.Dest_ID = msg.Src_ID
@@ -1021,8 +1021,8 @@ Public Class DispatchThreadClass
 
             Case HDR_VAR.ALLUSERLIST_VAR
                 Dim broad As New ALERT_MSG
-                broad.OMsg_Type = CType(0, HDR_TP)
-                broad.OMsg_Var = CType(0, HDR_VAR)
+                broad.OMsg_Type = HDR_TP.TP_NONE
+                broad.OMsg_Var = HDR_VAR.NONE
                 broad.Msg_Type = HDR_TP.SESSION_TP
                 broad.Msg_Var = HDR_VAR.ALLUSERLIST_VAR
                 broad.Dest_ID = msg.Src_ID
@@ -1071,20 +1071,20 @@ Public Class DispatchThreadClass
             ReDim g_Users(0)
             index = 0
             g_Users(index) = New UserSessionInfo
-            WriteToLog(CType(2, ALERT_LEVEL), "ConnectUser Alocate inx=" & index)
+            WriteToLog(ALERT_LEVEL.GeneralLevel, "ConnectUser Alocate inx=" & index)
         Else
             For index = 0 To g_Users.Length - 1
                 'Test ot see if a Blank User entery is availible ReUse the index if found
                 If g_Users(index) Is Nothing Then
                     g_Users(index) = New UserSessionInfo
-                    WriteToLog(CType(2, ALERT_LEVEL), "ConnectUser Reuse inx=" & index)
+                    WriteToLog(ALERT_LEVEL.GeneralLevel, "ConnectUser Reuse inx=" & index)
                     Exit For
                 End If
             Next
             If index = g_Users.Length Then
                 ReDim Preserve g_Users(index)
                 g_Users(index) = New UserSessionInfo
-                WriteToLog(CType(2, ALERT_LEVEL), "ConnectUser Expand inx=" & index)
+                WriteToLog(ALERT_LEVEL.GeneralLevel, "ConnectUser Expand inx=" & index)
             End If
         End If
 
@@ -1132,13 +1132,13 @@ Public Class DispatchThreadClass
         Dim index As Integer
         index = FindUserInfoIndex(msg)
         If index = -1 Then
-            WriteToLog(CType(1, ALERT_LEVEL), String.Format("Could not Disconnect {0} {1}", msg.Src_ID, msg.Src_1))
+            WriteToLog(ALERT_LEVEL.WarnLevel, String.Format("Could not Disconnect {0} {1}", msg.Src_ID, msg.Src_1))
         Else
             If Not g_Users(index) Is Nothing Then
                 g_Users(index).Status = USTATUS.Disconnected
                 BroadcastToUsers(g_Users(index), HDR_VAR.DISCONNECT_VAR)
                 g_Users(index) = Nothing
-                WriteToLog(CType(2, ALERT_LEVEL), String.Format("Disconnected {0} {1} on {2}", msg.Src_ID, msg.Src_1, index))
+                WriteToLog(ALERT_LEVEL.GeneralLevel, String.Format("Disconnected {0} {1} on {2}", msg.Src_ID, msg.Src_1, index))
             End If
         End If
 

@@ -121,7 +121,7 @@ Public Class EmailNotifyThreadClass
             e = e & "  SMTPPort ->" + CStr(MyOptions.Settings.SMTPPort) + vbCrLf
 
 
-            WriteToLog(-1, e)
+            WriteToLog(ALERT_LEVEL.INFORMATION, e)
 
             ' Set only after the startup log entry is queued. This releases the constructor.
             m_Start.Set()
@@ -418,7 +418,7 @@ ExitAndClose:
             send_buf = "From: " + MyOptions.Settings.MasterEmailAccount + vbCrLf
             send_buf = send_buf + "To: " + ToEmail + vbCrLf
             send_buf = send_buf + "Subject: " + subj + vbCrLf
-            WriteToLog(-1, send_buf)
+            WriteToLog(ALERT_LEVEL.INFORMATION, send_buf)
             SmtpMail.Send(Msg)
         Catch ex As SmtpException
             ErrorMsg = ex.Message.ToString

@@ -98,7 +98,7 @@ Public Class HouseCleaningClass
             If MyOptions.Settings.DatabaseCleanupDay > 0 Then
                 s = s & "  Database Cleanup is Set for " + CStr(MyOptions.Settings.DatabaseCleanupDay) + " Days" + vbCrLf
             End If
-            WriteToLog(-1, s)
+            WriteToLog(ALERT_LEVEL.INFORMATION, s)
             m_Start.Set()
             ' Seeded with the current hour so the first cleanup runs at the next hour change, not
             ' at startup.
@@ -129,7 +129,7 @@ Public Class HouseCleaningClass
                                 cleared = DBObj.DelAlertMessageFromDate(MyOptions.Settings.DatabaseCleanupDay)
                                 If cleared > 0 Then
                                     s = "Deleted " + CStr(cleared) + " Alert Messages from Database"
-                                    WriteToLog(-1, s)
+                                    WriteToLog(ALERT_LEVEL.INFORMATION, s)
                                 End If
                             End If
                             ' Recorded even when cleanup is disabled, so it runs at most once per

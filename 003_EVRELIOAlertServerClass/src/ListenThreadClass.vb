@@ -387,7 +387,7 @@ Public Class ListenThreadClass
                 End If
             End If
         Catch sc As SocketException
-            If sc.ErrorCode = 10054 Then
+            If sc.ErrorCode = SocketError.ConnectionReset Then
                 'Connection lost
                 DisconnectSession(sess)
                 Exit Sub
