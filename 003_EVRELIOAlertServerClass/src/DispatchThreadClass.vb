@@ -126,40 +126,40 @@ Public Class DispatchThreadClass
             OutMsgQue = Queue.Synchronized(New Queue) ' the constructor's thread logs to it too
             m_Run = False
 
-            Dim RepostSteps As String = "Started " & c_Version & vbCrLf
-            RepostSteps &= "Config Filename = " + MyOptions.Settings.FName & vbCrLf
+            Dim ReportSteps As String = "Started " & c_Version & vbCrLf
+            ReportSteps &= "Config Filename = " + MyOptions.Settings.FName & vbCrLf
 
 
             'Allocate and start all Remote Threads Waiting for in commming
-            RepostSteps &= "Allocate DB In que " & vbCrLf
+            ReportSteps &= "Allocate DB In que " & vbCrLf
             DBMsgQue = Queue.Synchronized(New Queue) ' the remoting clients' threads add to it
 
-            RepostSteps &= "Allocate DataBase Remotting" & vbCrLf
+            ReportSteps &= "Allocate DataBase Remotting" & vbCrLf
             RemoteDB = New AlertDBRemote(DBMsgQue, Me.m_ReadDataEvent)
             If Not RemoteDB Is Nothing Then
-                RepostSteps &= "Load DataBase" & vbCrLf
+                ReportSteps &= "Load DataBase" & vbCrLf
                 ErrIdx = CInt(RemoteDB.LoadDataBase("Dispatch", "Dispatch"))
                 If ErrIdx = -1 Then
-                    RepostSteps &= "Error Loading Database" & vbCrLf
+                    ReportSteps &= "Error Loading Database" & vbCrLf
                 End If
 
 
-                RepostSteps &= "Allocate Remotting Clients" & vbCrLf
+                ReportSteps &= "Allocate Remotting Clients" & vbCrLf
                 Me.RemoteMethodThread = New RemottingThreadClass(MyOptions.Settings.RemotePort)
 
 
-                RepostSteps &= "Allocate Popup Sockets Thread" & vbCrLf
+                ReportSteps &= "Allocate Popup Sockets Thread" & vbCrLf
                 Me.ListenMethodThread = New ListenThreadClass(MyOptions.Settings.ListenPort, m_ReadDataEvent)
 
-                RepostSteps &= "Allocate Email Thread" & vbCrLf
+                ReportSteps &= "Allocate Email Thread" & vbCrLf
                 Me.EmailMethodThread = New EmailNotifyThreadClass
 
-                RepostSteps &= "Allocate Housing Module" & vbCrLf
+                ReportSteps &= "Allocate Housing Module" & vbCrLf
                 Me.HouseCleaningThread = New HouseCleaningClass(RemoteDB)
 
             End If
 
-            WriteToLog(ALERT_LEVEL.INFORMATION, RepostSteps)
+            WriteToLog(ALERT_LEVEL.INFORMATION, ReportSteps)
 
             'Release the reader Thread
             m_Start.Set()
@@ -643,119 +643,119 @@ Public Class DispatchThreadClass
 #End Region
 #Region "Local Changes to IS_SYSTEM Information"
     Public Sub Process_IS_System(ByRef msg As ALERT_MSG)
-        Dim metho As String = String.Empty
+        Dim optionsLog As String = String.Empty
         Select Case msg.Msg_Var
             Case HDR_VAR.MOD_VAR
                 Dim options As SYSTEM_OPTIONS = CType(msg.DataObj, SYSTEM_OPTIONS)
                 'Update all the information that is applicable
 
-                metho &= "Received New Options" & vbCrLf
+                optionsLog &= "Received New Options" & vbCrLf
                 'Update all the Email Server Options
                 If MyOptions.Settings.MasterEmailAccount <> options.MasterEmailAccount Then
-                    metho &= "    EmailAccount = " & options.MasterEmailAccount & vbCrLf
+                    optionsLog &= "    EmailAccount = " & options.MasterEmailAccount & vbCrLf
                     MyOptions.Settings.MasterEmailAccount = options.MasterEmailAccount
                 End If
                 'UseEmailInterface As Boolean ' Should this Dispatch send email messages Rather forward it to Another Server
                 If MyOptions.Settings.UseEmailInterface <> options.UseEmailInterface Then
-                    metho &= "    UseEmailInterface = " & options.UseEmailInterface & vbCrLf
+                    optionsLog &= "    UseEmailInterface = " & options.UseEmailInterface & vbCrLf
                     MyOptions.Settings.UseEmailInterface = options.UseEmailInterface
                 End If
                 'Proc MailSupport
                 'POP3Secure As Boolean
                 If MyOptions.Settings.POP3Secure <> options.POP3Secure Then
-                    metho &= "    POP3Secure = " & options.POP3Secure & vbCrLf
+                    optionsLog &= "    POP3Secure = " & options.POP3Secure & vbCrLf
                     MyOptions.Settings.POP3Secure = options.POP3Secure
                 End If
                 'POP3Username As String
                 If MyOptions.Settings.POP3Username <> options.POP3Username Then
-                    metho &= "    POP3Username = " & options.POP3Username & vbCrLf
+                    optionsLog &= "    POP3Username = " & options.POP3Username & vbCrLf
                     MyOptions.Settings.POP3Username = options.POP3Username
                 End If
                 'POP3Password As String
                 If MyOptions.Settings.POP3Password <> options.POP3Password Then
-                    metho &= "    POP3Password = *********" & vbCrLf
+                    optionsLog &= "    POP3Password = *********" & vbCrLf
                     MyOptions.Settings.POP3Password = options.POP3Password
                 End If
                 'POP3Server As String
                 If MyOptions.Settings.POP3Server <> options.POP3Server Then
-                    metho &= "    POP3Host = " & options.POP3Server & vbCrLf
+                    optionsLog &= "    POP3Host = " & options.POP3Server & vbCrLf
                     MyOptions.Settings.POP3Server = options.POP3Server
                 End If
                 'POP3Port As Integer
                 If MyOptions.Settings.POP3Port <> options.POP3Port Then
-                    metho &= "    POP3Port = " & options.POP3Port & vbCrLf
+                    optionsLog &= "    POP3Port = " & options.POP3Port & vbCrLf
                     MyOptions.Settings.POP3Port = options.POP3Port
                 End If
                 'SMTPLocal As Boolean
                 If MyOptions.Settings.SMTPSecure <> options.SMTPSecure Then
-                    metho &= "    SMTPLocal = " & options.SMTPSecure & vbCrLf
+                    optionsLog &= "    SMTPLocal = " & options.SMTPSecure & vbCrLf
                     MyOptions.Settings.SMTPSecure = options.SMTPSecure
                 End If
                 'SMTPUsername As String
                 If MyOptions.Settings.SMTPUsername <> options.SMTPUsername Then
-                    metho &= "    SMTPUsername = " & options.SMTPUsername & vbCrLf
+                    optionsLog &= "    SMTPUsername = " & options.SMTPUsername & vbCrLf
                     MyOptions.Settings.SMTPUsername = options.SMTPUsername
                 End If
                 'SMTPPassword As String
                 If MyOptions.Settings.SMTPPassword <> options.SMTPPassword Then
-                    metho &= "    SMTPPassword = *********" & vbCrLf
+                    optionsLog &= "    SMTPPassword = *********" & vbCrLf
                     MyOptions.Settings.SMTPPassword = options.SMTPPassword
                 End If
                 'SMTPServer As String
                 If MyOptions.Settings.SMTPServer <> options.SMTPServer Then
-                    metho &= "    SMTPHost = " & options.SMTPServer & vbCrLf
+                    optionsLog &= "    SMTPHost = " & options.SMTPServer & vbCrLf
                     MyOptions.Settings.SMTPServer = options.SMTPServer
                 End If
                 'SMTPPort As Integer
                 If MyOptions.Settings.SMTPPort <> options.SMTPPort Then
-                    metho &= "    SMTPPort = " & options.SMTPPort & vbCrLf
+                    optionsLog &= "    SMTPPort = " & options.SMTPPort & vbCrLf
                     MyOptions.Settings.SMTPPort = options.SMTPPort
                 End If
 
                 If MyOptions.Settings.ListenPort <> options.ListenPort Then
-                    metho &= "    ListenPort = " & options.ListenPort & vbCrLf
+                    optionsLog &= "    ListenPort = " & options.ListenPort & vbCrLf
                     MyOptions.Settings.ListenPort = options.ListenPort
                 End If
 
                 If MyOptions.Settings.RemotePort <> options.RemotePort Then
-                    metho &= "    RemotingPort = " & options.RemotePort & vbCrLf
+                    optionsLog &= "    RemotingPort = " & options.RemotePort & vbCrLf
                     MyOptions.Settings.RemotePort = options.RemotePort
                 End If
 
                 If MyOptions.Settings.DatabaseName <> options.DatabaseName Then
-                    metho &= "    Database Name = " & options.DatabaseName & vbCrLf
+                    optionsLog &= "    Database Name = " & options.DatabaseName & vbCrLf
                     MyOptions.Settings.DatabaseName = options.DatabaseName
                 End If
 
                 If MyOptions.Settings.DatabaseAddress <> options.DatabaseAddress Then
-                    metho &= "    Database Address = " & options.DatabaseAddress & vbCrLf
+                    optionsLog &= "    Database Address = " & options.DatabaseAddress & vbCrLf
                     MyOptions.Settings.DatabaseAddress = options.DatabaseAddress
                 End If
 
                 If MyOptions.Settings.DatabaseUsername <> options.DatabaseUsername Then
-                    metho &= "    Database UserName = " & options.DatabaseUsername & vbCrLf
+                    optionsLog &= "    Database UserName = " & options.DatabaseUsername & vbCrLf
                     MyOptions.Settings.DatabaseUsername = options.DatabaseUsername
                 End If
 
                 If MyOptions.Settings.DatabasePassword <> options.DatabasePassword Then
-                    metho &= "    Database Password = *********" & vbCrLf
+                    optionsLog &= "    Database Password = *********" & vbCrLf
                     MyOptions.Settings.DatabasePassword = options.DatabasePassword
                 End If
 
                 If MyOptions.Settings.DatabaseLog <> options.DatabaseLog Then
-                    metho &= "    Database Log = " & options.DatabaseLog & vbCrLf
+                    optionsLog &= "    Database Log = " & options.DatabaseLog & vbCrLf
                     MyOptions.Settings.DatabaseLog = options.DatabaseLog
                 End If
 
                 If MyOptions.Settings.DatabaseCleanupDay <> options.DatabaseCleanupDay Then
-                    metho &= "    Database DatabaseCleanupDays = " & options.DatabaseCleanupDay & vbCrLf
+                    optionsLog &= "    Database DatabaseCleanupDays = " & options.DatabaseCleanupDay & vbCrLf
                     MyOptions.Settings.DatabaseCleanupDay = options.DatabaseCleanupDay
                 End If
 
                 'Save the changes to the Connection Properties
                 MyOptions.Settings.save(MyOptions.Settings.FName)
 
-                WriteToLog(ALERT_LEVEL.INFORMATION, metho)
+                WriteToLog(ALERT_LEVEL.INFORMATION, optionsLog)
             Case Else
         End Select
 
@@ -1040,22 +1040,22 @@ Public Class DispatchThreadClass
             Dim i As Integer
 
             If g_Users Is Nothing Then Exit Sub
-            Dim toMonitor As New ALERT_MSG
+            Dim toSession As New ALERT_MSG
             'ClassModule.Copy doese not copy The Dataobj So if we want the dataobje we must copy it manually
-            ALERT_MSG.Copy(data, toMonitor)
+            ALERT_MSG.Copy(data, toSession)
 
             For i = 0 To g_Users.Length - 1
                 If Not g_Users(i) Is Nothing Then
-                    toMonitor.Dest_ID = g_Users(i).From_ID
-                    toMonitor.Dest_1 = g_Users(i).From_Index
-                    toMonitor.Src_1 = g_Users(i).Index
-                    Select Case toMonitor.Dest_ID
+                    toSession.Dest_ID = g_Users(i).From_ID
+                    toSession.Dest_1 = g_Users(i).From_Index
+                    toSession.Src_1 = g_Users(i).Index
+                    Select Case toSession.Dest_ID
                         Case HDR_ID.IS_REMOTTING
-                            Me.RemoteDB.SendMessage(toMonitor)
+                            Me.RemoteDB.SendMessage(toSession)
                         Case HDR_ID.IS_EMAIL
-                            EmailMethodThread.MessageQue(toMonitor)
+                            EmailMethodThread.MessageQue(toSession)
                         Case HDR_ID.IS_SOCKET
-                            ListenMethodThread.MessageQue(toMonitor)
+                            ListenMethodThread.MessageQue(toSession)
                     End Select
                 End If
             Next

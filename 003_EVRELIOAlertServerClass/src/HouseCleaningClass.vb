@@ -77,7 +77,7 @@ Public Class HouseCleaningClass
     End Sub
 
     Private Sub HouseThr()
-        Dim clear_db As Integer = 0
+        Dim lastHour As Integer = 0
         Dim msg As ALERT_MSG
         Dim s As String
         Dim cleared As Integer
@@ -102,7 +102,7 @@ Public Class HouseCleaningClass
             m_Start.Set()
             ' Seeded with the current hour so the first cleanup runs at the next hour change, not
             ' at startup.
-            clear_db = Now.Hour
+            lastHour = Now.Hour
             Do While m_Run = False
                 If InMsgQue.Count > 0 Then
                     msg = InMsgQue.Dequeue
@@ -122,7 +122,7 @@ Public Class HouseCleaningClass
                     If (woke = 0) Then
                         GoTo ExitAndClose
                     Else
-                        If clear_db <> Now.Hour Then                  '' Do every Hour
+                        If lastHour <> Now.Hour Then                  '' Do every Hour
                             ' Zero or less disables cleanup. Deletions are logged only when the
                             ' count is above zero.
                             If MyOptions.Settings.DatabaseCleanupDay > 0 Then
@@ -134,7 +134,7 @@ Public Class HouseCleaningClass
                             End If
                             ' Recorded even when cleanup is disabled, so it runs at most once per
                             ' hour.
-                            clear_db = Now.Hour
+                            lastHour = Now.Hour
                         End If
                     End If
 
