@@ -34,7 +34,6 @@ Public Class DispatchThreadClass
     'Running System Value
     Private m_Tracing As HDR_VAR
 
-    '- End New ---------------------------------------------------------------
     Public Sub New(ByRef name As String)
 
         MyOptions.Load(name)
@@ -57,7 +56,7 @@ Public Class DispatchThreadClass
 
         If m_Run = False Then
             cmd.Src_ID = HDR_ID.IS_DISPATCH
-            cmd.Dest_ID = HDR_ID.IS_DISPATCH 'ID_SERVICEMONITOR - Continue to write to WriteToLog() in Service Monitor
+            cmd.Dest_ID = HDR_ID.IS_DISPATCH
             cmd.Msg_Type = HDR_TP.MESSAGE_TP
             cmd.Msg_Var = HDR_VAR.WRITETOLOG_VAR
             cmd.Parm1 = CInt(errorlevel)
@@ -78,7 +77,6 @@ Public Class DispatchThreadClass
 
             If g_Users Is Nothing Then Exit Sub
             Dim toMonitor As New ALERT_MSG
-            'ClassModule.Copy doese not copy The Dataobj So if we want the dataobje we must copy it manually
             ALERT_MSG.Copy(data, toMonitor)
 
             For i = 0 To g_Users.Length - 1
@@ -101,7 +99,6 @@ Public Class DispatchThreadClass
         Catch ex As Exception
         End Try
     End Sub
-    '- End WriteToLog() ------------------------------------------------------
     'Public interface to stop Thread ----------------------------------------
     Public Sub StopIt()
         If m_Run Then Exit Sub
@@ -1041,7 +1038,6 @@ Public Class DispatchThreadClass
 
             If g_Users Is Nothing Then Exit Sub
             Dim toSession As New ALERT_MSG
-            'ClassModule.Copy doese not copy The Dataobj So if we want the dataobje we must copy it manually
             ALERT_MSG.Copy(data, toSession)
 
             For i = 0 To g_Users.Length - 1

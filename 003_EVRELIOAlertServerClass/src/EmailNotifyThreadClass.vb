@@ -188,7 +188,7 @@ ExitAndClose:
             WriteToLog(ALERT_LEVEL.ErrorLevel, ErrorMsg)
         End If
         msg.Src_ID = HDR_ID.IS_EMAIL
-        ' Nak_Only replies only on failure and ACK_WANTED always replies. Other codes send nothing
+        ' ErrorOnly replies only on failure and Required always replies. Other codes send nothing
         ' back.
         Select Case msg.Ack_Req
             Case ACK_CODE.ErrorOnly   '' OK is not required

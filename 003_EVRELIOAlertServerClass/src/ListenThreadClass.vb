@@ -28,11 +28,11 @@ Public Class ListenThreadClass
     Public m_Start As New System.Threading.ManualResetEvent(False)
     'Thread
     Private m_Thread As System.Threading.Thread
-    'Input queue from the Remmoting Thread
+    'Input queue from the dispatcher
     Dim InMsgQue As Queue
-    'output of the clients for the remoting thread to process 
+    'output of the clients for the dispatcher to process
     Public m_ToDispatch As Queue
-    'Remoting Thread Enters this when starts so if it goes down Remoting Thread will start this back up
+    'Set to wake the dispatcher when a message is queued for it
     Public m_DispatchEvent As Threading.ManualResetEvent
     'Client Listen Socket
     Private ListenSocket As Socket
@@ -75,7 +75,7 @@ Public Class ListenThreadClass
             amLog.Parm1 = errorlevel
             'set message to send
             m_ToDispatch.Enqueue(amLog)
-            'send to remoting thread
+            'wake the dispatcher
             m_DispatchEvent.Set()
         End If
     End Sub
@@ -90,7 +90,7 @@ Public Class ListenThreadClass
         alertMsg.ToName = user
         alertMsg.DataObj = pass
         m_ToDispatch.Enqueue(alertMsg)
-        'send to remoting thread
+        'wake the dispatcher
         m_DispatchEvent.Set()
     End Sub
     Private Sub WriteDisconnectVar(ByRef index As Integer)
@@ -101,7 +101,7 @@ Public Class ListenThreadClass
         alertMsg.Msg_Var = HDR_VAR.DISCONNECT_VAR
         alertMsg.Src_1 = index
         m_ToDispatch.Enqueue(alertMsg)
-        'send to remoting thread
+        'wake the dispatcher
         m_DispatchEvent.Set()
     End Sub
     Public Sub StopIt()
@@ -199,7 +199,7 @@ Public Class ListenThreadClass
                                         'get srcuct
                                         sysoption = alert.DataObj
 
-                                        'change remote port
+                                        'change listen port
                                         If (sysoption.ListenPort <> m_PortNum) Then
                                             WriteToLog(ALERT_LEVEL.ErrorLevel, "Closing Old Port = " & m_PortNum)
                                             'clos socket
@@ -434,7 +434,7 @@ Public Class ListenThreadClass
         msg.Src_1 = sender.index
         'enqueue selctthread msg
         m_ToDispatch.Enqueue(msg)
-        'send to remoting thread
+        'wake the dispatcher
         m_DispatchEvent.Set()
     End Sub
     Private Function FindConnection(ByVal s As Socket) As SessionInfo
