@@ -59,7 +59,7 @@ Public Class DispatchThreadClass
             cmd.Dest_ID = HDR_ID.IS_DISPATCH
             cmd.Msg_Type = HDR_TP.MESSAGE_TP
             cmd.Msg_Var = HDR_VAR.WRITETOLOG_VAR
-            cmd.Parm1 = CInt(errorlevel)
+            cmd.Parm1 = errorlevel
             cmd.DataObj = str
 
             BroadcastToServiceMonitor(cmd)
@@ -766,7 +766,7 @@ Public Class DispatchThreadClass
     'that nees fluid access to communiate between objects in order to meet this end I will send all DB
     'communiations back to the agent modules
     Private Sub SendToList(ByRef list As String, ByRef msg As ALERT_MSG, ByRef ErrorCode As ERROR_CODE)
-        Dim sa() As String = list.Split(CChar(","))
+        Dim sa() As String = list.Split(","c)
         'The Problem with the following que's is that what if the item in the user group a Group and not a user
         Dim ga() As String ' List of Groups
         Dim gi As Integer = 0 'Group Index

@@ -364,8 +364,7 @@ ExitAndClose:
                 SmtpMail.UseDefaultCredentials = True
                 Exit Try
             End If
-            Dim cd As New NetworkCredential(SMTPUsername, UPassword, domain)
-            SmtpMail.Credentials = cd
+            SmtpMail.Credentials = New NetworkCredential(SMTPUsername, UPassword, domain)
         Catch ex As Exception
             ie = -1
             SmtpMail = Nothing

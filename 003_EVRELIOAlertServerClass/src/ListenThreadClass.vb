@@ -286,7 +286,6 @@ Public Class ListenThreadClass
 
             'get lenght of message
             Dim l As Integer = CInt(ms.Position)
-            Dim o As Object = l
             'get message len
             hdr = System.Text.Encoding.UTF8.GetBytes(l.ToString)
             ReDim Preserve hdr(3)
@@ -366,8 +365,7 @@ Public Class ListenThreadClass
 
                 If buflen = 4 Then
                     'make chars into 
-                    Dim temp As String = System.Text.Encoding.UTF8.GetString(hdr)
-                    sess.HdrLen = CInt(temp)
+                    sess.HdrLen = CInt(System.Text.Encoding.UTF8.GetString(hdr))
                     sess.GotHeader = True
                     ReDim sess.Buffer(sess.HdrLen + 10)
                 End If
@@ -378,7 +376,7 @@ Public Class ListenThreadClass
                 sess.BufLen += buflen
                 'see if we have all parts of msg
                 If sess.BufLen = sess.HdrLen Then
-                    ProcessReceivedMsg(sess, sess.Buffer, CInt(sess.HdrLen))
+                    ProcessReceivedMsg(sess, sess.Buffer, sess.HdrLen)
                     sess.GotHeader = False
                     sess.BufLen = 0
                 Else
