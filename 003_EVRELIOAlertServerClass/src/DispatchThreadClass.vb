@@ -969,31 +969,31 @@ Public Class DispatchThreadClass
                     reply.Src_1 = index2
                     RouteMessage(reply)
 
-                    Dim broad1 As New ALERT_MSG
-                    broad1.OMsg_Type = HDR_TP.TP_NONE
-                    broad1.OMsg_Var = HDR_VAR.NONE
-                    broad1.Msg_Type = HDR_TP.SESSION_TP
-                    broad1.Msg_Var = HDR_VAR.USERLIST_VAR
-                    broad1.Dest_ID = msg.Src_ID
-                    broad1.Dest_1 = msg.Src_1
-                    broad1.Src_ID = HDR_ID.IS_DISPATCH
-                    broad1.Src_1 = index2
+                    Dim userList As New ALERT_MSG
+                    userList.OMsg_Type = HDR_TP.TP_NONE
+                    userList.OMsg_Var = HDR_VAR.NONE
+                    userList.Msg_Type = HDR_TP.SESSION_TP
+                    userList.Msg_Var = HDR_VAR.USERLIST_VAR
+                    userList.Dest_ID = msg.Src_ID
+                    userList.Dest_1 = msg.Src_1
+                    userList.Src_ID = HDR_ID.IS_DISPATCH
+                    userList.Src_1 = index2
                     'Load it up with the User List
-                    broad1.DataObj = Me.RemoteDB.GetUserList
-                    RouteMessage(broad1)
+                    userList.DataObj = Me.RemoteDB.GetUserList
+                    RouteMessage(userList)
 
-                    Dim broad As New ALERT_MSG
-                    broad.OMsg_Type = HDR_TP.TP_NONE
-                    broad.OMsg_Var = HDR_VAR.NONE
-                    broad.Msg_Type = HDR_TP.SESSION_TP
-                    broad.Msg_Var = HDR_VAR.ALLUSERLIST_VAR
-                    broad.Dest_ID = msg.Src_ID
-                    broad.Dest_1 = msg.Src_1
-                    broad.Src_ID = HDR_ID.IS_DISPATCH
-                    broad.Src_1 = index2
+                    Dim sessionList As New ALERT_MSG
+                    sessionList.OMsg_Type = HDR_TP.TP_NONE
+                    sessionList.OMsg_Var = HDR_VAR.NONE
+                    sessionList.Msg_Type = HDR_TP.SESSION_TP
+                    sessionList.Msg_Var = HDR_VAR.ALLUSERLIST_VAR
+                    sessionList.Dest_ID = msg.Src_ID
+                    sessionList.Dest_1 = msg.Src_1
+                    sessionList.Src_ID = HDR_ID.IS_DISPATCH
+                    sessionList.Src_1 = index2
                     'Load it up with the Active Servers
-                    broad.DataObj = g_Users
-                    RouteMessage(broad)
+                    sessionList.DataObj = g_Users
+                    RouteMessage(sessionList)
                     BroadcastToUsers(g_Users(index2), HDR_VAR.CONNECT_VAR)
 
 
@@ -1017,18 +1017,18 @@ Public Class DispatchThreadClass
                 DisconnectUser(msg)
 
             Case HDR_VAR.ALLUSERLIST_VAR
-                Dim broad As New ALERT_MSG
-                broad.OMsg_Type = HDR_TP.TP_NONE
-                broad.OMsg_Var = HDR_VAR.NONE
-                broad.Msg_Type = HDR_TP.SESSION_TP
-                broad.Msg_Var = HDR_VAR.ALLUSERLIST_VAR
-                broad.Dest_ID = msg.Src_ID
-                broad.Dest_1 = msg.Src_1
-                broad.Src_ID = HDR_ID.IS_DISPATCH
-                broad.Src_1 = msg.Dest_1
+                Dim sessionList As New ALERT_MSG
+                sessionList.OMsg_Type = HDR_TP.TP_NONE
+                sessionList.OMsg_Var = HDR_VAR.NONE
+                sessionList.Msg_Type = HDR_TP.SESSION_TP
+                sessionList.Msg_Var = HDR_VAR.ALLUSERLIST_VAR
+                sessionList.Dest_ID = msg.Src_ID
+                sessionList.Dest_1 = msg.Src_1
+                sessionList.Src_ID = HDR_ID.IS_DISPATCH
+                sessionList.Src_1 = msg.Dest_1
                 'Load it up with the Active Servers
-                broad.DataObj = g_Users
-                RouteMessage(broad)
+                sessionList.DataObj = g_Users
+                RouteMessage(sessionList)
         End Select
     End Sub
 
