@@ -551,7 +551,7 @@ Public Class DispatchThreadClass
     '*    Uppone connecting to clinet Send begin Sending all Waiting Popups Record Status as Sent
     Private Sub ProcessDBPopupSync(ByRef msg As ALERT_MSG)
         Dim marray() As ALERT_MESSAGE_DB
-        Dim status As STATUS_DB = Nothing
+        Dim status As STATUS_DB = STATUS_DB.MSG_NEW
 
         With RemoteDB
             marray = .GetAlertMessages(status, msg.FromName)
