@@ -286,7 +286,6 @@ ExitAndClose:
         Dim sc() As ServiceController = ServiceController.GetServices
         Dim ssc As ServiceController = Nothing
         Dim found As Boolean = False
-        Dim Err As Boolean
         If MyOptions.Settings.SMTPServer = "127.0.0.1" Or MyOptions.Settings.SMTPServer = "LocalHost" Then
         Else
             Return (False)
@@ -315,8 +314,7 @@ ExitAndClose:
                 ErrorMsg = "SMTP Service Started"
             Catch ex As Exception
                 ErrorMsg = "There was an error when attempting to start SMTP Service"
-                Err = True
-                Return (Err)
+                Return (True)
             End Try
         Else
             ErrorMsg = "SMTP Service Running"
