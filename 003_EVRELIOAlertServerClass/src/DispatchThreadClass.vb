@@ -34,7 +34,6 @@ Public Class DispatchThreadClass
     'Running System Value
     Private m_Tracing As HDR_VAR
 
-    '- End New ---------------------------------------------------------------
     Public Sub New(ByRef name As String)
 
         MyOptions.Load(name)
@@ -49,7 +48,7 @@ Public Class DispatchThreadClass
             WriteToLog(ALERT_LEVEL.ErrorLevel, ex.ToString)
         End Try
         m_Start.WaitOne()
-        WriteToLog(CType(-1, ALERT_LEVEL), "Dispatch Started all Threads")
+        WriteToLog(ALERT_LEVEL.INFORMATION, "Dispatch Started all Threads")
     End Sub
     'Writes a message to the Log File
     Private Sub WriteToLog(ByVal errorlevel As ALERT_LEVEL, ByVal str As String)
@@ -57,10 +56,10 @@ Public Class DispatchThreadClass
 
         If m_Run = False Then
             cmd.Src_ID = HDR_ID.IS_DISPATCH
-            cmd.Dest_ID = HDR_ID.IS_DISPATCH 'ID_SERVICEMONITOR - Continue to write to WriteToLog() in Service Monitor
+            cmd.Dest_ID = HDR_ID.IS_DISPATCH
             cmd.Msg_Type = HDR_TP.MESSAGE_TP
             cmd.Msg_Var = HDR_VAR.WRITETOLOG_VAR
-            cmd.Parm1 = CInt(errorlevel)
+            cmd.Parm1 = errorlevel
             cmd.DataObj = str
 
             BroadcastToServiceMonitor(cmd)
@@ -78,7 +77,6 @@ Public Class DispatchThreadClass
 
             If g_Users Is Nothing Then Exit Sub
             Dim toMonitor As New ALERT_MSG
-            'ClassModule.Copy doese not copy The Dataobj So if we want the dataobje we must copy it manually
             ALERT_MSG.Copy(data, toMonitor)
 
             For i = 0 To g_Users.Length - 1
@@ -101,7 +99,6 @@ Public Class DispatchThreadClass
         Catch ex As Exception
         End Try
     End Sub
-    '- End WriteToLog() ------------------------------------------------------
     'Public interface to stop Thread ----------------------------------------
     Public Sub StopIt()
         If m_Run Then Exit Sub
@@ -126,40 +123,40 @@ Public Class DispatchThreadClass
             OutMsgQue = Queue.Synchronized(New Queue) ' the constructor's thread logs to it too
             m_Run = False
 
-            Dim RepostSteps As String = "Started " & c_Version & vbCrLf
-            RepostSteps &= "Config Filename = " + MyOptions.Settings.FName & vbCrLf
+            Dim ReportSteps As String = "Started " & c_Version & vbCrLf
+            ReportSteps &= "Config Filename = " + MyOptions.Settings.FName & vbCrLf
 
 
             'Allocate and start all Remote Threads Waiting for in commming
-            RepostSteps &= "Allocate DB In que " & vbCrLf
+            ReportSteps &= "Allocate DB In que " & vbCrLf
             DBMsgQue = Queue.Synchronized(New Queue) ' the remoting clients' threads add to it
 
-            RepostSteps &= "Allocate DataBase Remotting" & vbCrLf
+            ReportSteps &= "Allocate DataBase Remotting" & vbCrLf
             RemoteDB = New AlertDBRemote(DBMsgQue, Me.m_ReadDataEvent)
             If Not RemoteDB Is Nothing Then
-                RepostSteps &= "Load DataBase" & vbCrLf
+                ReportSteps &= "Load DataBase" & vbCrLf
                 ErrIdx = CInt(RemoteDB.LoadDataBase("Dispatch", "Dispatch"))
                 If ErrIdx = -1 Then
-                    RepostSteps &= "Error Loading Database" & vbCrLf
+                    ReportSteps &= "Error Loading Database" & vbCrLf
                 End If
 
 
-                RepostSteps &= "Allocate Remotting Clients" & vbCrLf
+                ReportSteps &= "Allocate Remotting Clients" & vbCrLf
                 Me.RemoteMethodThread = New RemottingThreadClass(MyOptions.Settings.RemotePort)
 
 
-                RepostSteps &= "Allocate Popup Sockets Thread" & vbCrLf
+                ReportSteps &= "Allocate Popup Sockets Thread" & vbCrLf
                 Me.ListenMethodThread = New ListenThreadClass(MyOptions.Settings.ListenPort, m_ReadDataEvent)
 
-                RepostSteps &= "Allocate Email Thread" & vbCrLf
+                ReportSteps &= "Allocate Email Thread" & vbCrLf
                 Me.EmailMethodThread = New EmailNotifyThreadClass
 
-                RepostSteps &= "Allocate Housing Module" & vbCrLf
+                ReportSteps &= "Allocate Housing Module" & vbCrLf
                 Me.HouseCleaningThread = New HouseCleaningClass(RemoteDB)
 
             End If
 
-            WriteToLog(CType(-1, ALERT_LEVEL), RepostSteps)
+            WriteToLog(ALERT_LEVEL.INFORMATION, ReportSteps)
 
             'Release the reader Thread
             m_Start.Set()
@@ -189,7 +186,7 @@ Public Class DispatchThreadClass
                             End If
                         End If
                     Catch ex As Exception
-                        WriteToLog(CType(0, ALERT_LEVEL), "DBMsgQue Exception" & ex.ToString)
+                        WriteToLog(ALERT_LEVEL.ErrorLevel, "DBMsgQue Exception" & ex.ToString)
                     End Try
 
                     'Process Any incoming socket messages
@@ -215,7 +212,7 @@ Public Class DispatchThreadClass
                             End If
                         End If
                     Catch ex As Exception
-                        WriteToLog(CType(0, ALERT_LEVEL), "ListenException" & ex.ToString)
+                        WriteToLog(ALERT_LEVEL.ErrorLevel, "ListenException" & ex.ToString)
                     End Try
 
 
@@ -233,7 +230,7 @@ Public Class DispatchThreadClass
                             End If
                         End If
                     Catch ex As Exception
-                        WriteToLog(CType(0, ALERT_LEVEL), "EmailException" & ex.ToString)
+                        WriteToLog(ALERT_LEVEL.ErrorLevel, "EmailException" & ex.ToString)
                     End Try
 
                     'Process Any incoming Housing Cleaning Messages
@@ -250,7 +247,7 @@ Public Class DispatchThreadClass
                             End If
                         End If
                     Catch ex As Exception
-                        WriteToLog(CType(0, ALERT_LEVEL), "HouseCleaningThread" & ex.ToString)
+                        WriteToLog(ALERT_LEVEL.ErrorLevel, "HouseCleaningThread" & ex.ToString)
                     End Try
 
                     If b_Action = False Then
@@ -277,10 +274,10 @@ Public Class DispatchThreadClass
             RemoteDB.ReleaseDataBase(ErrIdx)
 
         Catch ex As Exception
-            WriteToLog(CType(0, ALERT_LEVEL), "Exception" & ex.ToString)
+            WriteToLog(ALERT_LEVEL.ErrorLevel, "Exception" & ex.ToString)
             m_Start.Set() ' a setup that failed still releases the constructor
         Finally
-            WriteToLog(CType(2, ALERT_LEVEL), "Killed")
+            WriteToLog(ALERT_LEVEL.GeneralLevel, "Killed")
 
         End Try
         m_Run = True
@@ -418,9 +415,9 @@ Public Class DispatchThreadClass
 
             Next
         Catch ex As Exception
-            WriteToLog(CType(0, ALERT_LEVEL), "Exception ProcessAckMessage" & msg.Sequence)
+            WriteToLog(ALERT_LEVEL.ErrorLevel, "Exception ProcessAckMessage" & msg.Sequence)
         End Try
-        WriteToLog(CType(2, ALERT_LEVEL), "Received Ack Seq#" & msg.Sequence)
+        WriteToLog(ALERT_LEVEL.GeneralLevel, "Received Ack Seq#" & msg.Sequence)
     End Sub
 
     Private Sub ProcessLogMessage(ByRef msg As ALERT_MSG)
@@ -435,7 +432,7 @@ Public Class DispatchThreadClass
         Dim msg As New ALERT_MSG
         Dim b_Found As Boolean = False 'Has the User Been Found online
 
-        Dim status As STATUS_DB = CType(0, STATUS_DB)
+        Dim status As STATUS_DB = STATUS_DB.MSG_NEW
 
         'First copy the Message
         ALERT_MSG.Copy(omsg, msg)
@@ -457,7 +454,7 @@ Public Class DispatchThreadClass
                             msg.Src_1 = g_Users(index).Index
                             msg.Sequence = CLng(rec.MSequence)
                             SendToSocket(msg)
-                            status = CType(1, STATUS_DB) 'Status 1= Dispatch 
+                            status = STATUS_DB.MSG_SENT 'Status 1= Dispatch 
                         End If
                     End If
                 End If
@@ -554,7 +551,7 @@ Public Class DispatchThreadClass
     '*    Uppone connecting to clinet Send begin Sending all Waiting Popups Record Status as Sent
     Private Sub ProcessDBPopupSync(ByRef msg As ALERT_MSG)
         Dim marray() As ALERT_MESSAGE_DB
-        Dim status As STATUS_DB = Nothing
+        Dim status As STATUS_DB = STATUS_DB.MSG_NEW
 
         With RemoteDB
             marray = .GetAlertMessages(status, msg.FromName)
@@ -575,7 +572,7 @@ Public Class DispatchThreadClass
                     msg_o.Dest_1 = msg.Src_1
                     msg_o.Sequence = CType(omsg.MSequence, Long)
                     RouteMessage(msg_o)
-                    Me.RemoteDB.UpdateAlertMessage(msg_o, CType(1, STATUS_DB), msg.FromName)
+                    Me.RemoteDB.UpdateAlertMessage(msg_o, STATUS_DB.MSG_SENT, msg.FromName)
 
                 Next
             Else
@@ -643,119 +640,119 @@ Public Class DispatchThreadClass
 #End Region
 #Region "Local Changes to IS_SYSTEM Information"
     Public Sub Process_IS_System(ByRef msg As ALERT_MSG)
-        Dim metho As String = String.Empty
+        Dim optionsLog As String = String.Empty
         Select Case msg.Msg_Var
             Case HDR_VAR.MOD_VAR
                 Dim options As SYSTEM_OPTIONS = CType(msg.DataObj, SYSTEM_OPTIONS)
                 'Update all the information that is applicable
 
-                metho &= "Received New Options" & vbCrLf
+                optionsLog &= "Received New Options" & vbCrLf
                 'Update all the Email Server Options
                 If MyOptions.Settings.MasterEmailAccount <> options.MasterEmailAccount Then
-                    metho &= "    EmailAccount = " & options.MasterEmailAccount & vbCrLf
+                    optionsLog &= "    EmailAccount = " & options.MasterEmailAccount & vbCrLf
                     MyOptions.Settings.MasterEmailAccount = options.MasterEmailAccount
                 End If
                 'UseEmailInterface As Boolean ' Should this Dispatch send email messages Rather forward it to Another Server
                 If MyOptions.Settings.UseEmailInterface <> options.UseEmailInterface Then
-                    metho &= "    UseEmailInterface = " & options.UseEmailInterface & vbCrLf
+                    optionsLog &= "    UseEmailInterface = " & options.UseEmailInterface & vbCrLf
                     MyOptions.Settings.UseEmailInterface = options.UseEmailInterface
                 End If
                 'Proc MailSupport
                 'POP3Secure As Boolean
                 If MyOptions.Settings.POP3Secure <> options.POP3Secure Then
-                    metho &= "    POP3Secure = " & options.POP3Secure & vbCrLf
+                    optionsLog &= "    POP3Secure = " & options.POP3Secure & vbCrLf
                     MyOptions.Settings.POP3Secure = options.POP3Secure
                 End If
                 'POP3Username As String
                 If MyOptions.Settings.POP3Username <> options.POP3Username Then
-                    metho &= "    POP3Username = " & options.POP3Username & vbCrLf
+                    optionsLog &= "    POP3Username = " & options.POP3Username & vbCrLf
                     MyOptions.Settings.POP3Username = options.POP3Username
                 End If
                 'POP3Password As String
                 If MyOptions.Settings.POP3Password <> options.POP3Password Then
-                    metho &= "    POP3Password = *********" & vbCrLf
+                    optionsLog &= "    POP3Password = *********" & vbCrLf
                     MyOptions.Settings.POP3Password = options.POP3Password
                 End If
                 'POP3Server As String
                 If MyOptions.Settings.POP3Server <> options.POP3Server Then
-                    metho &= "    POP3Host = " & options.POP3Server & vbCrLf
+                    optionsLog &= "    POP3Host = " & options.POP3Server & vbCrLf
                     MyOptions.Settings.POP3Server = options.POP3Server
                 End If
                 'POP3Port As Integer
                 If MyOptions.Settings.POP3Port <> options.POP3Port Then
-                    metho &= "    POP3Port = " & options.POP3Port & vbCrLf
+                    optionsLog &= "    POP3Port = " & options.POP3Port & vbCrLf
                     MyOptions.Settings.POP3Port = options.POP3Port
                 End If
                 'SMTPLocal As Boolean
                 If MyOptions.Settings.SMTPSecure <> options.SMTPSecure Then
-                    metho &= "    SMTPLocal = " & options.SMTPSecure & vbCrLf
+                    optionsLog &= "    SMTPLocal = " & options.SMTPSecure & vbCrLf
                     MyOptions.Settings.SMTPSecure = options.SMTPSecure
                 End If
                 'SMTPUsername As String
                 If MyOptions.Settings.SMTPUsername <> options.SMTPUsername Then
-                    metho &= "    SMTPUsername = " & options.SMTPUsername & vbCrLf
+                    optionsLog &= "    SMTPUsername = " & options.SMTPUsername & vbCrLf
                     MyOptions.Settings.SMTPUsername = options.SMTPUsername
                 End If
                 'SMTPPassword As String
                 If MyOptions.Settings.SMTPPassword <> options.SMTPPassword Then
-                    metho &= "    SMTPPassword = *********" & vbCrLf
+                    optionsLog &= "    SMTPPassword = *********" & vbCrLf
                     MyOptions.Settings.SMTPPassword = options.SMTPPassword
                 End If
                 'SMTPServer As String
                 If MyOptions.Settings.SMTPServer <> options.SMTPServer Then
-                    metho &= "    SMTPHost = " & options.SMTPServer & vbCrLf
+                    optionsLog &= "    SMTPHost = " & options.SMTPServer & vbCrLf
                     MyOptions.Settings.SMTPServer = options.SMTPServer
                 End If
                 'SMTPPort As Integer
                 If MyOptions.Settings.SMTPPort <> options.SMTPPort Then
-                    metho &= "    SMTPPort = " & options.SMTPPort & vbCrLf
+                    optionsLog &= "    SMTPPort = " & options.SMTPPort & vbCrLf
                     MyOptions.Settings.SMTPPort = options.SMTPPort
                 End If
 
                 If MyOptions.Settings.ListenPort <> options.ListenPort Then
-                    metho &= "    ListenPort = " & options.ListenPort & vbCrLf
+                    optionsLog &= "    ListenPort = " & options.ListenPort & vbCrLf
                     MyOptions.Settings.ListenPort = options.ListenPort
                 End If
 
                 If MyOptions.Settings.RemotePort <> options.RemotePort Then
-                    metho &= "    RemotingPort = " & options.RemotePort & vbCrLf
+                    optionsLog &= "    RemotingPort = " & options.RemotePort & vbCrLf
                     MyOptions.Settings.RemotePort = options.RemotePort
                 End If
 
                 If MyOptions.Settings.DatabaseName <> options.DatabaseName Then
-                    metho &= "    Database Name = " & options.DatabaseName & vbCrLf
+                    optionsLog &= "    Database Name = " & options.DatabaseName & vbCrLf
                     MyOptions.Settings.DatabaseName = options.DatabaseName
                 End If
 
                 If MyOptions.Settings.DatabaseAddress <> options.DatabaseAddress Then
-                    metho &= "    Database Address = " & options.DatabaseAddress & vbCrLf
+                    optionsLog &= "    Database Address = " & options.DatabaseAddress & vbCrLf
                     MyOptions.Settings.DatabaseAddress = options.DatabaseAddress
                 End If
 
                 If MyOptions.Settings.DatabaseUsername <> options.DatabaseUsername Then
-                    metho &= "    Database UserName = " & options.DatabaseUsername & vbCrLf
+                    optionsLog &= "    Database UserName = " & options.DatabaseUsername & vbCrLf
                     MyOptions.Settings.DatabaseUsername = options.DatabaseUsername
                 End If
 
                 If MyOptions.Settings.DatabasePassword <> options.DatabasePassword Then
-                    metho &= "    Database Password = *********" & vbCrLf
+                    optionsLog &= "    Database Password = *********" & vbCrLf
                     MyOptions.Settings.DatabasePassword = options.DatabasePassword
                 End If
 
                 If MyOptions.Settings.DatabaseLog <> options.DatabaseLog Then
-                    metho &= "    Database Log = " & options.DatabaseLog & vbCrLf
+                    optionsLog &= "    Database Log = " & options.DatabaseLog & vbCrLf
                     MyOptions.Settings.DatabaseLog = options.DatabaseLog
                 End If
 
                 If MyOptions.Settings.DatabaseCleanupDay <> options.DatabaseCleanupDay Then
-                    metho &= "    Database DatabaseCleanupDays = " & options.DatabaseCleanupDay & vbCrLf
+                    optionsLog &= "    Database DatabaseCleanupDays = " & options.DatabaseCleanupDay & vbCrLf
                     MyOptions.Settings.DatabaseCleanupDay = options.DatabaseCleanupDay
                 End If
 
                 'Save the changes to the Connection Properties
                 MyOptions.Settings.save(MyOptions.Settings.FName)
 
-                WriteToLog(CType(-1, ALERT_LEVEL), metho)
+                WriteToLog(ALERT_LEVEL.INFORMATION, optionsLog)
             Case Else
         End Select
 
@@ -769,7 +766,7 @@ Public Class DispatchThreadClass
     'that nees fluid access to communiate between objects in order to meet this end I will send all DB
     'communiations back to the agent modules
     Private Sub SendToList(ByRef list As String, ByRef msg As ALERT_MSG, ByRef ErrorCode As ERROR_CODE)
-        Dim sa() As String = list.Split(CChar(","))
+        Dim sa() As String = list.Split(","c)
         'The Problem with the following que's is that what if the item in the user group a Group and not a user
         Dim ga() As String ' List of Groups
         Dim gi As Integer = 0 'Group Index
@@ -862,10 +859,10 @@ Public Class DispatchThreadClass
                     msg.Str1 = usr.LogonName
                     ProcessPopupMessage(msg)
                 Else
-                    WriteToLog(CType(-1, ALERT_LEVEL), "Skiped Sending Popup for User " & msg.ToName & " ,Time not enabled")
+                    WriteToLog(ALERT_LEVEL.INFORMATION, "Skiped Sending Popup for User " & msg.ToName & " ,Time not enabled")
                 End If
             Else
-                WriteToLog(CType(-1, ALERT_LEVEL), "Skiped Sending Popup for User " & msg.ToName & " ,ErrorCode not enabled")
+                WriteToLog(ALERT_LEVEL.INFORMATION, "Skiped Sending Popup for User " & msg.ToName & " ,ErrorCode not enabled")
             End If
         End If
 
@@ -890,10 +887,10 @@ Public Class DispatchThreadClass
                     msg.Str1 = usr.Email_Address
                     SendToEmail(msg)
                 Else
-                    WriteToLog(CType(-1, ALERT_LEVEL), "Skiped Sending Email for User " & msg.ToName & " ,Time not enabled")
+                    WriteToLog(ALERT_LEVEL.INFORMATION, "Skiped Sending Email for User " & msg.ToName & " ,Time not enabled")
                 End If
             Else
-                WriteToLog(CType(-1, ALERT_LEVEL), "Skiped Sending Email for User " & msg.ToName & " ,ErrorCode not enabled")
+                WriteToLog(ALERT_LEVEL.INFORMATION, "Skiped Sending Email for User " & msg.ToName & " ,ErrorCode not enabled")
             End If
 
 
@@ -917,10 +914,10 @@ Public Class DispatchThreadClass
                     msg.Str1 = usr.Text_Address
                     SendToEmail(msg)
                 Else
-                    WriteToLog(CType(-1, ALERT_LEVEL), "Skiped Sending TextMsg for User " & msg.ToName & " ,Time not enabled")
+                    WriteToLog(ALERT_LEVEL.INFORMATION, "Skiped Sending TextMsg for User " & msg.ToName & " ,Time not enabled")
                 End If
             Else
-                WriteToLog(CType(-1, ALERT_LEVEL), "Skiped Sending TextMsg for User " & msg.ToName & " ,ErrorCode not enabled")
+                WriteToLog(ALERT_LEVEL.INFORMATION, "Skiped Sending TextMsg for User " & msg.ToName & " ,ErrorCode not enabled")
             End If
         End If
     End Sub
@@ -943,7 +940,7 @@ Public Class DispatchThreadClass
 
             Case HDR_VAR.MESSAGE_UPDATE_STATUS_VAR
                 Select Case msg.Parm1
-                    Case 4 'File is delted
+                    Case STATUS_DB.MSG_DELETED
                         'ISSUE what happens if this message is updated wih a delete on the Dispath does the dispatch Keep
                         ' the conection array up today if a messsage arrives before this message when we go to delete this
                         ' message it will bot be there this is a no fail situation Dispath 100% wins
@@ -972,31 +969,31 @@ Public Class DispatchThreadClass
                     reply.Src_1 = index2
                     RouteMessage(reply)
 
-                    Dim broad1 As New ALERT_MSG
-                    broad1.OMsg_Type = CType(0, HDR_TP)
-                    broad1.OMsg_Var = CType(0, HDR_VAR)
-                    broad1.Msg_Type = HDR_TP.SESSION_TP
-                    broad1.Msg_Var = HDR_VAR.USERLIST_VAR
-                    broad1.Dest_ID = msg.Src_ID
-                    broad1.Dest_1 = msg.Src_1
-                    broad1.Src_ID = HDR_ID.IS_DISPATCH
-                    broad1.Src_1 = index2
+                    Dim userList As New ALERT_MSG
+                    userList.OMsg_Type = HDR_TP.TP_NONE
+                    userList.OMsg_Var = HDR_VAR.NONE
+                    userList.Msg_Type = HDR_TP.SESSION_TP
+                    userList.Msg_Var = HDR_VAR.USERLIST_VAR
+                    userList.Dest_ID = msg.Src_ID
+                    userList.Dest_1 = msg.Src_1
+                    userList.Src_ID = HDR_ID.IS_DISPATCH
+                    userList.Src_1 = index2
                     'Load it up with the User List
-                    broad1.DataObj = Me.RemoteDB.GetUserList
-                    RouteMessage(broad1)
+                    userList.DataObj = Me.RemoteDB.GetUserList
+                    RouteMessage(userList)
 
-                    Dim broad As New ALERT_MSG
-                    broad.OMsg_Type = CType(0, HDR_TP)
-                    broad.OMsg_Var = CType(0, HDR_VAR)
-                    broad.Msg_Type = HDR_TP.SESSION_TP
-                    broad.Msg_Var = HDR_VAR.ALLUSERLIST_VAR
-                    broad.Dest_ID = msg.Src_ID
-                    broad.Dest_1 = msg.Src_1
-                    broad.Src_ID = HDR_ID.IS_DISPATCH
-                    broad.Src_1 = index2
+                    Dim sessionList As New ALERT_MSG
+                    sessionList.OMsg_Type = HDR_TP.TP_NONE
+                    sessionList.OMsg_Var = HDR_VAR.NONE
+                    sessionList.Msg_Type = HDR_TP.SESSION_TP
+                    sessionList.Msg_Var = HDR_VAR.ALLUSERLIST_VAR
+                    sessionList.Dest_ID = msg.Src_ID
+                    sessionList.Dest_1 = msg.Src_1
+                    sessionList.Src_ID = HDR_ID.IS_DISPATCH
+                    sessionList.Src_1 = index2
                     'Load it up with the Active Servers
-                    broad.DataObj = g_Users
-                    RouteMessage(broad)
+                    sessionList.DataObj = g_Users
+                    RouteMessage(sessionList)
                     BroadcastToUsers(g_Users(index2), HDR_VAR.CONNECT_VAR)
 
 
@@ -1020,18 +1017,18 @@ Public Class DispatchThreadClass
                 DisconnectUser(msg)
 
             Case HDR_VAR.ALLUSERLIST_VAR
-                Dim broad As New ALERT_MSG
-                broad.OMsg_Type = CType(0, HDR_TP)
-                broad.OMsg_Var = CType(0, HDR_VAR)
-                broad.Msg_Type = HDR_TP.SESSION_TP
-                broad.Msg_Var = HDR_VAR.ALLUSERLIST_VAR
-                broad.Dest_ID = msg.Src_ID
-                broad.Dest_1 = msg.Src_1
-                broad.Src_ID = HDR_ID.IS_DISPATCH
-                broad.Src_1 = msg.Dest_1
+                Dim sessionList As New ALERT_MSG
+                sessionList.OMsg_Type = HDR_TP.TP_NONE
+                sessionList.OMsg_Var = HDR_VAR.NONE
+                sessionList.Msg_Type = HDR_TP.SESSION_TP
+                sessionList.Msg_Var = HDR_VAR.ALLUSERLIST_VAR
+                sessionList.Dest_ID = msg.Src_ID
+                sessionList.Dest_1 = msg.Src_1
+                sessionList.Src_ID = HDR_ID.IS_DISPATCH
+                sessionList.Src_1 = msg.Dest_1
                 'Load it up with the Active Servers
-                broad.DataObj = g_Users
-                RouteMessage(broad)
+                sessionList.DataObj = g_Users
+                RouteMessage(sessionList)
         End Select
     End Sub
 
@@ -1040,22 +1037,21 @@ Public Class DispatchThreadClass
             Dim i As Integer
 
             If g_Users Is Nothing Then Exit Sub
-            Dim toMonitor As New ALERT_MSG
-            'ClassModule.Copy doese not copy The Dataobj So if we want the dataobje we must copy it manually
-            ALERT_MSG.Copy(data, toMonitor)
+            Dim toSession As New ALERT_MSG
+            ALERT_MSG.Copy(data, toSession)
 
             For i = 0 To g_Users.Length - 1
                 If Not g_Users(i) Is Nothing Then
-                    toMonitor.Dest_ID = g_Users(i).From_ID
-                    toMonitor.Dest_1 = g_Users(i).From_Index
-                    toMonitor.Src_1 = g_Users(i).Index
-                    Select Case toMonitor.Dest_ID
+                    toSession.Dest_ID = g_Users(i).From_ID
+                    toSession.Dest_1 = g_Users(i).From_Index
+                    toSession.Src_1 = g_Users(i).Index
+                    Select Case toSession.Dest_ID
                         Case HDR_ID.IS_REMOTTING
-                            Me.RemoteDB.SendMessage(toMonitor)
+                            Me.RemoteDB.SendMessage(toSession)
                         Case HDR_ID.IS_EMAIL
-                            EmailMethodThread.MessageQue(toMonitor)
+                            EmailMethodThread.MessageQue(toSession)
                         Case HDR_ID.IS_SOCKET
-                            ListenMethodThread.MessageQue(toMonitor)
+                            ListenMethodThread.MessageQue(toSession)
                     End Select
                 End If
             Next
@@ -1071,20 +1067,20 @@ Public Class DispatchThreadClass
             ReDim g_Users(0)
             index = 0
             g_Users(index) = New UserSessionInfo
-            WriteToLog(CType(2, ALERT_LEVEL), "ConnectUser Alocate inx=" & index)
+            WriteToLog(ALERT_LEVEL.GeneralLevel, "ConnectUser Alocate inx=" & index)
         Else
             For index = 0 To g_Users.Length - 1
                 'Test ot see if a Blank User entery is availible ReUse the index if found
                 If g_Users(index) Is Nothing Then
                     g_Users(index) = New UserSessionInfo
-                    WriteToLog(CType(2, ALERT_LEVEL), "ConnectUser Reuse inx=" & index)
+                    WriteToLog(ALERT_LEVEL.GeneralLevel, "ConnectUser Reuse inx=" & index)
                     Exit For
                 End If
             Next
             If index = g_Users.Length Then
                 ReDim Preserve g_Users(index)
                 g_Users(index) = New UserSessionInfo
-                WriteToLog(CType(2, ALERT_LEVEL), "ConnectUser Expand inx=" & index)
+                WriteToLog(ALERT_LEVEL.GeneralLevel, "ConnectUser Expand inx=" & index)
             End If
         End If
 
@@ -1132,13 +1128,13 @@ Public Class DispatchThreadClass
         Dim index As Integer
         index = FindUserInfoIndex(msg)
         If index = -1 Then
-            WriteToLog(CType(1, ALERT_LEVEL), String.Format("Could not Disconnect {0} {1}", msg.Src_ID, msg.Src_1))
+            WriteToLog(ALERT_LEVEL.WarnLevel, String.Format("Could not Disconnect {0} {1}", msg.Src_ID, msg.Src_1))
         Else
             If Not g_Users(index) Is Nothing Then
                 g_Users(index).Status = USTATUS.Disconnected
                 BroadcastToUsers(g_Users(index), HDR_VAR.DISCONNECT_VAR)
                 g_Users(index) = Nothing
-                WriteToLog(CType(2, ALERT_LEVEL), String.Format("Disconnected {0} {1} on {2}", msg.Src_ID, msg.Src_1, index))
+                WriteToLog(ALERT_LEVEL.GeneralLevel, String.Format("Disconnected {0} {1} on {2}", msg.Src_ID, msg.Src_1, index))
             End If
         End If
 

@@ -121,7 +121,7 @@ Public Class EmailNotifyThreadClass
             e = e & "  SMTPPort ->" + CStr(MyOptions.Settings.SMTPPort) + vbCrLf
 
 
-            WriteToLog(-1, e)
+            WriteToLog(ALERT_LEVEL.INFORMATION, e)
 
             ' Set only after the startup log entry is queued. This releases the constructor.
             m_Start.Set()
@@ -188,7 +188,7 @@ ExitAndClose:
             WriteToLog(ALERT_LEVEL.ErrorLevel, ErrorMsg)
         End If
         msg.Src_ID = HDR_ID.IS_EMAIL
-        ' Nak_Only replies only on failure and ACK_WANTED always replies. Other codes send nothing
+        ' ErrorOnly replies only on failure and Required always replies. Other codes send nothing
         ' back.
         Select Case msg.Ack_Req
             Case ACK_CODE.ErrorOnly   '' OK is not required
@@ -286,7 +286,6 @@ ExitAndClose:
         Dim sc() As ServiceController = ServiceController.GetServices
         Dim ssc As ServiceController = Nothing
         Dim found As Boolean = False
-        Dim Err As Boolean
         If MyOptions.Settings.SMTPServer = "127.0.0.1" Or MyOptions.Settings.SMTPServer = "LocalHost" Then
         Else
             Return (False)
@@ -315,8 +314,7 @@ ExitAndClose:
                 ErrorMsg = "SMTP Service Started"
             Catch ex As Exception
                 ErrorMsg = "There was an error when attempting to start SMTP Service"
-                Err = True
-                Return (Err)
+                Return (True)
             End Try
         Else
             ErrorMsg = "SMTP Service Running"
@@ -364,8 +362,7 @@ ExitAndClose:
                 SmtpMail.UseDefaultCredentials = True
                 Exit Try
             End If
-            Dim cd As New NetworkCredential(SMTPUsername, UPassword, domain)
-            SmtpMail.Credentials = cd
+            SmtpMail.Credentials = New NetworkCredential(SMTPUsername, UPassword, domain)
         Catch ex As Exception
             ie = -1
             SmtpMail = Nothing
@@ -418,7 +415,7 @@ ExitAndClose:
             send_buf = "From: " + MyOptions.Settings.MasterEmailAccount + vbCrLf
             send_buf = send_buf + "To: " + ToEmail + vbCrLf
             send_buf = send_buf + "Subject: " + subj + vbCrLf
-            WriteToLog(-1, send_buf)
+            WriteToLog(ALERT_LEVEL.INFORMATION, send_buf)
             SmtpMail.Send(Msg)
         Catch ex As SmtpException
             ErrorMsg = ex.Message.ToString

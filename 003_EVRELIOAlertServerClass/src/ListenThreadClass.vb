@@ -28,11 +28,11 @@ Public Class ListenThreadClass
     Public m_Start As New System.Threading.ManualResetEvent(False)
     'Thread
     Private m_Thread As System.Threading.Thread
-    'Input queue from the Remmoting Thread
+    'Input queue from the dispatcher
     Dim InMsgQue As Queue
-    'output of the clients for the remoting thread to process 
+    'output of the clients for the dispatcher to process
     Public m_ToDispatch As Queue
-    'Remoting Thread Enters this when starts so if it goes down Remoting Thread will start this back up
+    'Set to wake the dispatcher when a message is queued for it
     Public m_DispatchEvent As Threading.ManualResetEvent
     'Client Listen Socket
     Private ListenSocket As Socket
@@ -75,7 +75,7 @@ Public Class ListenThreadClass
             amLog.Parm1 = errorlevel
             'set message to send
             m_ToDispatch.Enqueue(amLog)
-            'send to remoting thread
+            'wake the dispatcher
             m_DispatchEvent.Set()
         End If
     End Sub
@@ -90,7 +90,7 @@ Public Class ListenThreadClass
         alertMsg.ToName = user
         alertMsg.DataObj = pass
         m_ToDispatch.Enqueue(alertMsg)
-        'send to remoting thread
+        'wake the dispatcher
         m_DispatchEvent.Set()
     End Sub
     Private Sub WriteDisconnectVar(ByRef index As Integer)
@@ -101,7 +101,7 @@ Public Class ListenThreadClass
         alertMsg.Msg_Var = HDR_VAR.DISCONNECT_VAR
         alertMsg.Src_1 = index
         m_ToDispatch.Enqueue(alertMsg)
-        'send to remoting thread
+        'wake the dispatcher
         m_DispatchEvent.Set()
     End Sub
     Public Sub StopIt()
@@ -199,7 +199,7 @@ Public Class ListenThreadClass
                                         'get srcuct
                                         sysoption = alert.DataObj
 
-                                        'change remote port
+                                        'change listen port
                                         If (sysoption.ListenPort <> m_PortNum) Then
                                             WriteToLog(ALERT_LEVEL.ErrorLevel, "Closing Old Port = " & m_PortNum)
                                             'clos socket
@@ -286,7 +286,6 @@ Public Class ListenThreadClass
 
             'get lenght of message
             Dim l As Integer = CInt(ms.Position)
-            Dim o As Object = l
             'get message len
             hdr = System.Text.Encoding.UTF8.GetBytes(l.ToString)
             ReDim Preserve hdr(3)
@@ -366,8 +365,7 @@ Public Class ListenThreadClass
 
                 If buflen = 4 Then
                     'make chars into 
-                    Dim temp As String = System.Text.Encoding.UTF8.GetString(hdr)
-                    sess.HdrLen = CInt(temp)
+                    sess.HdrLen = CInt(System.Text.Encoding.UTF8.GetString(hdr))
                     sess.GotHeader = True
                     ReDim sess.Buffer(sess.HdrLen + 10)
                 End If
@@ -378,7 +376,7 @@ Public Class ListenThreadClass
                 sess.BufLen += buflen
                 'see if we have all parts of msg
                 If sess.BufLen = sess.HdrLen Then
-                    ProcessReceivedMsg(sess, sess.Buffer, CInt(sess.HdrLen))
+                    ProcessReceivedMsg(sess, sess.Buffer, sess.HdrLen)
                     sess.GotHeader = False
                     sess.BufLen = 0
                 Else
@@ -387,7 +385,7 @@ Public Class ListenThreadClass
                 End If
             End If
         Catch sc As SocketException
-            If sc.ErrorCode = 10054 Then
+            If sc.ErrorCode = SocketError.ConnectionReset Then
                 'Connection lost
                 DisconnectSession(sess)
                 Exit Sub
@@ -434,7 +432,7 @@ Public Class ListenThreadClass
         msg.Src_1 = sender.index
         'enqueue selctthread msg
         m_ToDispatch.Enqueue(msg)
-        'send to remoting thread
+        'wake the dispatcher
         m_DispatchEvent.Set()
     End Sub
     Private Function FindConnection(ByVal s As Socket) As SessionInfo
