@@ -38,38 +38,38 @@ Imports EVRELIO.Strucks
 
     Function GetAllUsers() As Strucks.USER_INFO()
 
-        Dim mDBObjAlertDBRemoteDB As Strucks.USER_INFO() = Nothing
+        Dim mRet As Strucks.USER_INFO() = Nothing
         If DbConn Is Nothing Then CheckDataBase()
 
         If DbConn.GetType Is GetType(DBRemoteSQL) Then
             Dim sa As DBRemoteSQL = CType(DbConn, DBRemoteSQL)
-            mDBObjAlertDBRemoteDB = sa.GetAllUsers()
+            mRet = sa.GetAllUsers()
         End If
 
         If DbConn.GetType Is GetType(DBRemoteAccess) Then
             Dim sa As DBRemoteAccess = CType(DbConn, DBRemoteAccess)
-            mDBObjAlertDBRemoteDB = sa.GetAllUsers()
+            mRet = sa.GetAllUsers()
         End If
-        Return mDBObjAlertDBRemoteDB
+        Return mRet
     End Function
 
     Function GetUser(ByRef name As String) As Strucks.USER_INFO
 
 
-        Dim mDBObjAlertDBRemoteDB As Strucks.USER_INFO = Nothing
+        Dim mRet As Strucks.USER_INFO = Nothing
 
         If DbConn Is Nothing Then CheckDataBase()
 
         If DbConn.GetType Is GetType(DBRemoteSQL) Then
             Dim sa As DBRemoteSQL = CType(DbConn, DBRemoteSQL)
-            mDBObjAlertDBRemoteDB = sa.GetUser(name)
+            mRet = sa.GetUser(name)
         End If
 
         If DbConn.GetType Is GetType(DBRemoteAccess) Then
             Dim sa As DBRemoteAccess = CType(DbConn, DBRemoteAccess)
-            mDBObjAlertDBRemoteDB = sa.GetUser(name)
+            mRet = sa.GetUser(name)
         End If
-        Return mDBObjAlertDBRemoteDB
+        Return mRet
     End Function
 
     Function AddUser(ByVal user As Strucks.USER_INFO) As Integer
@@ -142,34 +142,34 @@ Imports EVRELIO.Strucks
     End Function
     Function GetAllGroups() As Strucks.GROUP_INFO()
         If DbConn Is Nothing Then CheckDataBase()
-        Dim mDBObjAlertDBRemoteDB As Strucks.GROUP_INFO()
+        Dim mRet As Strucks.GROUP_INFO()
         If DbConn.GetType Is GetType(DBRemoteSQL) Then
             Dim sa As DBRemoteSQL = CType(DbConn, DBRemoteSQL)
-            mDBObjAlertDBRemoteDB = sa.GetAllGroups()
+            mRet = sa.GetAllGroups()
         End If
         If DbConn.GetType Is GetType(DBRemoteAccess) Then
             Dim sa As DBRemoteAccess = CType(DbConn, DBRemoteAccess)
-            mDBObjAlertDBRemoteDB = sa.GetAllGroups()
+            mRet = sa.GetAllGroups()
         End If
-        Return mDBObjAlertDBRemoteDB
+        Return mRet
     End Function
     Function GetGroup(ByRef name As String) As Strucks.GROUP_INFO
 
 
-        Dim mDBObjAlertDBRemoteDB As Strucks.GROUP_INFO = Nothing
+        Dim mRet As Strucks.GROUP_INFO = Nothing
 
         If DbConn Is Nothing Then CheckDataBase()
 
         If DbConn.GetType Is GetType(DBRemoteSQL) Then
             Dim sa As DBRemoteSQL = CType(DbConn, DBRemoteSQL)
-            mDBObjAlertDBRemoteDB = sa.GetGroup(name)
+            mRet = sa.GetGroup(name)
         End If
 
         If DbConn.GetType Is GetType(DBRemoteAccess) Then
             Dim sa As DBRemoteAccess = CType(DbConn, DBRemoteAccess)
-            mDBObjAlertDBRemoteDB = sa.GetGroup(name)
+            mRet = sa.GetGroup(name)
         End If
-        Return mDBObjAlertDBRemoteDB
+        Return mRet
     End Function
 
     Function AddGroup(ByVal group As Strucks.GROUP_INFO) As Integer
@@ -258,47 +258,47 @@ Imports EVRELIO.Strucks
     End Function
 
     Function RemoveGroupFromUsers(ByRef Mask() As Byte) As Integer
-        Dim mList As New Integer
+        Dim mRet As Integer
         If DbConn Is Nothing Then CheckDataBase()
         If DbConn.GetType Is GetType(DBRemoteSQL) Then
             Dim sa As DBRemoteSQL = CType(DbConn, DBRemoteSQL)
-            mList = sa.RemoveGroupFromUsers(Mask)
+            mRet = sa.RemoveGroupFromUsers(Mask)
         End If
         If DbConn.GetType Is GetType(DBRemoteAccess) Then
             Dim sa As DBRemoteAccess = CType(DbConn, DBRemoteAccess)
-            mList = sa.RemoveGroupFromUsers(Mask)
+            mRet = sa.RemoveGroupFromUsers(Mask)
         End If
-        Return mList
+        Return mRet
     End Function
 
     Function GetAllErrorsMaps() As Strucks.ERRORMAP_INFO()
-        Dim mDBObjConfigDB As Strucks.ERRORMAP_INFO() = Nothing
+        Dim mRet As Strucks.ERRORMAP_INFO() = Nothing
         If DbConn Is Nothing Then CheckDataBase()
         If DbConn.GetType Is GetType(DBRemoteSQL) Then
             Dim sa As DBRemoteSQL = CType(DbConn, DBRemoteSQL)
-            mDBObjConfigDB = sa.GetAllErrorsMaps()
+            mRet = sa.GetAllErrorsMaps()
         End If
         If DbConn.GetType Is GetType(DBRemoteAccess) Then
             Dim sa As DBRemoteAccess = CType(DbConn, DBRemoteAccess)
-            mDBObjConfigDB = sa.GetAllErrorsMaps()
+            mRet = sa.GetAllErrorsMaps()
         End If
-        Return mDBObjConfigDB
+        Return mRet
     End Function
 
     Function GetErrorsMap(ByRef name As String) As Strucks.ERRORMAP_INFO
-        Dim mDBObjConfigDB As ERRORMAP_INFO = Nothing
+        Dim mRet As ERRORMAP_INFO = Nothing
 
         If DbConn Is Nothing Then CheckDataBase()
 
         If DbConn.GetType Is GetType(DBRemoteSQL) Then
             Dim sa As DBRemoteSQL = CType(DbConn, DBRemoteSQL)
-            mDBObjConfigDB = sa.GetErrorsMap(name)
+            mRet = sa.GetErrorsMap(name)
         End If
         If DbConn.GetType Is GetType(DBRemoteAccess) Then
             Dim sa As DBRemoteAccess = CType(DbConn, DBRemoteAccess)
-            mDBObjConfigDB = sa.GetErrorsMap(name)
+            mRet = sa.GetErrorsMap(name)
         End If
-        Return mDBObjConfigDB
+        Return mRet
     End Function
     Function AddErrorsMap(ByVal group As Strucks.ERRORMAP_INFO) As Integer
         If DbConn Is Nothing Then CheckDataBase()
@@ -344,64 +344,64 @@ Imports EVRELIO.Strucks
 
     Function LookupErrorMap(ByVal category As Integer, ByVal errorCode As Integer) As ERRORMAP_INFO()
         If DbConn Is Nothing Then CheckDataBase()
-        Dim mDBObjConfigDB As ERRORMAP_INFO()
+        Dim mRet As ERRORMAP_INFO()
         If DbConn.GetType Is GetType(DBRemoteSQL) Then
             Dim sa As DBRemoteSQL = CType(DbConn, DBRemoteSQL)
-            mDBObjConfigDB = sa.LookupErrorMap(category, errorCode)
+            mRet = sa.LookupErrorMap(category, errorCode)
         End If
         If DbConn.GetType Is GetType(DBRemoteAccess) Then
             Dim sa As DBRemoteAccess = CType(DbConn, DBRemoteAccess)
-            mDBObjConfigDB = sa.LookupErrorMap(category, errorCode)
+            mRet = sa.LookupErrorMap(category, errorCode)
         End If
-        Return mDBObjConfigDB
+        Return mRet
     End Function
 
     Function GetAllOptions(ByVal name As String) As Strucks.OPTION_INFO()
         If DbConn Is Nothing Then CheckDataBase()
-        Dim mDBObjConfigDB As Strucks.OPTION_INFO()
+        Dim mRet As Strucks.OPTION_INFO()
         If DbConn.GetType Is GetType(DBRemoteSQL) Then
             Dim sa As DBRemoteSQL = CType(DbConn, DBRemoteSQL)
-            mDBObjConfigDB = sa.GetAllOptions(name)
+            mRet = sa.GetAllOptions(name)
         End If
         If DbConn.GetType Is GetType(DBRemoteAccess) Then
             Dim sa As DBRemoteAccess = CType(DbConn, DBRemoteAccess)
-            mDBObjConfigDB = sa.GetAllOptions(name)
+            mRet = sa.GetAllOptions(name)
         End If
-        Return mDBObjConfigDB
+        Return mRet
     End Function
 
     Function GetOption(ByRef Category As String, ByRef index As Integer) As OPTION_INFO
-        Dim mDBObjConfigDB As OPTION_INFO = Nothing
+        Dim mRet As OPTION_INFO = Nothing
 
         If DbConn Is Nothing Then CheckDataBase()
 
         If DbConn.GetType Is GetType(DBRemoteSQL) Then
             Dim sa As DBRemoteSQL = CType(DbConn, DBRemoteSQL)
-            mDBObjConfigDB = sa.GetOption(Category, index)
+            mRet = sa.GetOption(Category, index)
         End If
         If DbConn.GetType Is GetType(DBRemoteAccess) Then
             Dim sa As DBRemoteAccess = CType(DbConn, DBRemoteAccess)
-            mDBObjConfigDB = sa.GetOption(Category, index)
+            mRet = sa.GetOption(Category, index)
         End If
-        Return mDBObjConfigDB
+        Return mRet
     End Function
     Function GetOption(ByRef Category As String, ByRef name As String) As Strucks.OPTION_INFO
 
 
-        Dim mDBObjConfigDB As Strucks.OPTION_INFO
+        Dim mRet As Strucks.OPTION_INFO
 
         If DbConn Is Nothing Then CheckDataBase()
 
         If DbConn.GetType Is GetType(DBRemoteSQL) Then
             Dim sa As DBRemoteSQL = CType(DbConn, DBRemoteSQL)
-            mDBObjConfigDB = sa.GetOption(Category, name)
+            mRet = sa.GetOption(Category, name)
         End If
 
         If DbConn.GetType Is GetType(DBRemoteAccess) Then
             Dim sa As DBRemoteAccess = CType(DbConn, DBRemoteAccess)
-            mDBObjConfigDB = sa.GetOption(Category, name)
+            mRet = sa.GetOption(Category, name)
         End If
-        Return mDBObjConfigDB
+        Return mRet
     End Function
     Function AddOption(ByVal op As Strucks.OPTION_INFO) As Integer
         If DbConn Is Nothing Then CheckDataBase()
@@ -904,19 +904,19 @@ Imports EVRELIO.Strucks
 
     Function GetAlertMessages(ByRef Status As Strucks.STATUS_DB, ByRef name As String) As Strucks.ALERT_MESSAGE_DB()
 
-        Dim mDBObjAlertDBRemoteDB As Strucks.ALERT_MESSAGE_DB() = Nothing
+        Dim mRet As Strucks.ALERT_MESSAGE_DB() = Nothing
         If DbConn Is Nothing Then CheckDataBase()
 
         If DbConn.GetType Is GetType(DBRemoteSQL) Then
             Dim sa As DBRemoteSQL = CType(DbConn, DBRemoteSQL)
-            mDBObjAlertDBRemoteDB = sa.GetAlertMessages(Status, name)
+            mRet = sa.GetAlertMessages(Status, name)
         End If
 
         If DbConn.GetType Is GetType(DBRemoteAccess) Then
             Dim sa As DBRemoteAccess = CType(DbConn, DBRemoteAccess)
-            mDBObjAlertDBRemoteDB = sa.GetAlertMessages(Status, name)
+            mRet = sa.GetAlertMessages(Status, name)
         End If
-        Return mDBObjAlertDBRemoteDB
+        Return mRet
     End Function
 
     Function AddAlertMessage(ByVal op As Strucks.ALERT_MESSAGE_DB) As Integer
