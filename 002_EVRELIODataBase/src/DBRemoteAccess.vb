@@ -663,7 +663,7 @@ Public Class DBRemoteAccess
 		Dim ret As New ArrayList
 		Dim table As DataTable = Nothing
 		Dim idx As Integer
-		Dim newMask As Byte = 0
+		Dim found As Byte = 0
 		Dim dr As DataRow
 		Dim sqlDataAdapter As OleDbDataAdapter
 		Dim ds As DataSet
@@ -682,7 +682,7 @@ Public Class DBRemoteAccess
 		SyncLock MutxLockIt
 			exceptionwarning = AllStr
 			Try
-				newMask = 0
+				found = 0
 				ds = New DataSet
 				cmd = New OleDbCommand(AllStr, DbConn)
 				cmd.CommandTimeout = 30
@@ -699,15 +699,15 @@ Public Class DBRemoteAccess
 						name = CType(dr("Name"), String)
 						If dr("Groups") Is DBNull.Value Then Continue For
 						groups = CType(dr("Groups"), Byte())
-						newMask = 0
+						found = 0
 						For idx = 0 To 49
 							If (Mask(idx) And groups(idx)) Then
-								newMask = 1
+								found = 1
 								Exit For
 
 							End If
 						Next
-						If newMask = 1 Then
+						If found = 1 Then
 							If ret.Contains(name) = False Then
 								ret.Add(name)
 							End If
@@ -1657,14 +1657,14 @@ Public Class DBRemoteAccess
 
 	Function DelAlertMessageFromDate(ByRef DayCnt As Integer) As Integer
 
-		Dim NowNow As Date
-		Dim NowHrMin As Date
-		Dim NowDate As Date
+		Dim rightNow As Date
+		Dim nowToSecond As Date
+		Dim cutoffDate As Date
 
 
-		NowNow = Now()
-		NowHrMin = NowNow.AddMilliseconds(-NowNow.Millisecond)
-		NowDate = NowHrMin.AddDays(-DayCnt)
+		rightNow = Now()
+		nowToSecond = rightNow.AddMilliseconds(-rightNow.Millisecond)
+		cutoffDate = nowToSecond.AddDays(-DayCnt)
 
 		Dim cmd As OleDbCommand
 		Dim AllStr As String = "DELETE from AlertMessagesTbl WHERE MsgDate < ? "
@@ -1683,7 +1683,7 @@ Public Class DBRemoteAccess
 				DbConn.Open()
 				cmd = New OleDbCommand(AllStr, DbConn)
 
-				cmd.Parameters.Add("@P1", OleDbType.Date).Value = NowDate
+				cmd.Parameters.Add("@P1", OleDbType.Date).Value = cutoffDate
 
 
 				cmd.Connection = DbConn
