@@ -812,10 +812,10 @@ Imports EVRELIO.Strucks
             Dim str As String
             Dim str2 As String
             Dim arr() As String
-            arr = MyOptions.Settings.DatabaseName.Split(CStr(":"))
+            arr = MyOptions.Settings.DatabaseName.Split(":")
             If arr.Length <= 1 Then file = MyOptions.MyCurrentDirectory & "\" & MyOptions.Settings.DatabaseName
 
-            arr = file.Split(CStr("."))
+            arr = file.Split(".")
             If arr.Length > 1 Then
                 If arr(arr.Length - 1).ToUpper = "MDF" Then
                     dt = DBFILETYPE.SQLDATAFILE
@@ -827,11 +827,11 @@ Imports EVRELIO.Strucks
 
             If dt <> MyOptions.Settings.DatabaseType Then
                 WriteToLog(ALERT_LEVEL.ErrorLevel, "  LoadDataBase Exception: Wrong Database Type defined")
-                str = String.Format("Database Type is {0} and {1} defined", dt.ToString, CType(MyOptions.Settings.DatabaseType, DBFILETYPE).ToString)
+                str = String.Format("Database Type is {0} and {1} defined", dt.ToString, MyOptions.Settings.DatabaseType.ToString)
                 WriteToLog(ALERT_LEVEL.ErrorLevel, str)
                 Return RETURN_CODE.Failed
             Else
-                Select Case CType(MyOptions.Settings.DatabaseType, DBFILETYPE)
+                Select Case MyOptions.Settings.DatabaseType
                     Case DBFILETYPE.SQLTYPE
                         str2 = String.Format(";persist security info=False;initial catalog={0}", MyOptions.Settings.DatabaseName)
                         DbConn = New DBRemoteSQL
@@ -840,7 +840,7 @@ Imports EVRELIO.Strucks
                         Dim f = New FileInfo(file)
                         If Not f.Exists Then
                             g_exceptionmessage = "DB File " & file & "Does not Exist"
-                            WriteToLog(ALERT_LEVEL.ErrorLevel, (g_exceptionmessage))
+                            WriteToLog(ALERT_LEVEL.ErrorLevel, g_exceptionmessage)
                             Return RETURN_CODE.Failed
                         End If
                         str2 = String.Format(";User Instance=True;AttachDbFilename={0}", file)
