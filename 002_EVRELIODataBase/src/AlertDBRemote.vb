@@ -526,11 +526,7 @@ Imports EVRELIO.Strucks
                 g_Remotes(news.Dest_1).Que.Enqueue(news)
                 g_Remotes(news.Dest_1).SentCnt += 1
 
-            Else
-                Dim errinx As Integer = 1
             End If
-        Else
-            Dim errinx As Integer = 1
         End If
     End Sub
 

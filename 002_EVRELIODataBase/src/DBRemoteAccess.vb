@@ -1510,10 +1510,7 @@ Public Class DBRemoteAccess
 							Dim bin As New Runtime.Serialization.Formatters.Binary.BinaryFormatter
 							bin.Binder = New Strucks.AlertMsgBinder
 							bin.AssemblyFormat = Runtime.Serialization.Formatters.FormatterAssemblyStyle.Simple
-							Dim mt As Strucks.ALERT_MSG
-							mt = CType(bin.Deserialize(stmMemStream), Strucks.ALERT_MSG)
-
-							.Message = mt
+							.Message = CType(bin.Deserialize(stmMemStream), Strucks.ALERT_MSG)
 						End With
 					Next
 				End If
