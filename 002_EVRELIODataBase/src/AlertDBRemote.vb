@@ -589,11 +589,11 @@ Imports EVRELIO.Strucks
 
 
     Public Sub SendPopupMsg(ByVal inx As Integer, ByVal user As String, ByVal subject As String, ByVal msg As String, ByVal Parm1 As Integer)
-        SendPopupMsg(inx, user, subject, msg, 0, Parm1)
+        SendPopupMsg(inx, user, subject, msg, ACK_CODE.NotRequired, Parm1)
     End Sub
 
     Public Sub SendPopupMsg(ByVal inx As Integer, ByVal user As String, ByVal msg As String, ByVal Parm1 As Integer)
-        SendPopupMsg(inx, user, "POPUP-M", msg, 0, Parm1)
+        SendPopupMsg(inx, user, "POPUP-M", msg, ACK_CODE.NotRequired, Parm1)
     End Sub
 
     Public Sub SendPopupMsg(ByVal inx As Integer, ByVal user As String, ByVal subject As String, ByVal msg As String, ByVal AckReq As Integer, ByVal Parm1 As Integer)
@@ -628,7 +628,7 @@ Imports EVRELIO.Strucks
     ' IDisposable
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         If Not Me.disposedValue Then
-            WriteToLog(-1, "DB IDispose inx=" & m_Index)
+            WriteToLog(ALERT_LEVEL.INFORMATION, "DB IDispose inx=" & m_Index)
 
             If Not (DbConn Is Nothing) Then
                 DbConn.Close()
@@ -686,10 +686,10 @@ Imports EVRELIO.Strucks
     End Function
 
     Public Function GetQueCount(ByVal inx As Integer) As Integer
-        If (inx = -1) Then Return 0
-        If (inx = -2) Then Return 0
-        If (inx = -3) Then Return 0
-        If (inx = -4) Then Return 0
+        If (inx = RETURN_CODE.Failed) Then Return 0
+        If (inx = RETURN_CODE.InvalidUser) Then Return 0
+        If (inx = RETURN_CODE.InvalidPassword) Then Return 0
+        If (inx = RETURN_CODE.MustChangePassword) Then Return 0
         If g_Remotes(inx) Is Nothing Then Return 0
         Return g_Remotes(inx).Que.Count
     End Function
@@ -861,7 +861,7 @@ Imports EVRELIO.Strucks
 
                 Dim logConn As String = DbConn.ConnectionString
                 If MyOptions.Settings.DatabasePassword <> "" Then logConn = logConn.Replace(MyOptions.Settings.DatabasePassword, "****")
-                WriteToLog(-1, "  Data Base Connection = " & logConn)
+                WriteToLog(ALERT_LEVEL.INFORMATION, "  Data Base Connection = " & logConn)
                 DbConn.Open()
                 DbConn.Close()
                 Return RETURN_CODE.OK

@@ -633,7 +633,7 @@ Public Class DBRemoteAccess
 
 
 	Function GetAllUsersInGroup(ByRef names() As String) As ArrayList
-		Dim mask(50) As Byte
+		Dim mask(Strucks.MAX_GROUP) As Byte
 		Dim idx As Integer
 		Dim group As Strucks.GROUP_INFO
 		Dim user As Strucks.USER_INFO
@@ -691,7 +691,7 @@ Public Class DBRemoteAccess
 				sqlDataAdapter.SelectCommand = cmd
 				sqlDataAdapter.Fill(ds, "UsersTbl")
 				table = ds.Tables(0)
-				ReDim groups(50)
+				ReDim groups(Strucks.MAX_GROUP)
 				idx = 0
 
 				If (table.Rows.Count > 0) Then
@@ -755,7 +755,7 @@ Public Class DBRemoteAccess
 				sqlDataAdapter.SelectCommand = cmd
 				sqlDataAdapter.Fill(ds, "UsersTbl")
 				table = ds.Tables(0)
-				ReDim groups(50)
+				ReDim groups(Strucks.MAX_GROUP)
 				idx = 0
 
 				If (table.Rows.Count > 0) Then

@@ -766,7 +766,7 @@ Public Class DBRemoteSQL
 
 
     Public Function GetAllUsersInGroup(ByRef names() As String) As ArrayList
-        Dim Mask(50) As Byte
+        Dim Mask(MAX_GROUP) As Byte
         Dim i As Int32
 
         For i = 0 To 49
@@ -826,7 +826,7 @@ Public Class DBRemoteSQL
                 addDataAdapter.Fill(ds, "UsersTbl")
                 dt = ds.Tables(0)
 
-                ReDim dbMask(50)
+                ReDim dbMask(MAX_GROUP)
                 i = 0
                 If dt.Rows.Count > 0 Then
                     For Each row In dt.Rows
@@ -897,7 +897,7 @@ Public Class DBRemoteSQL
                 addDataAdapter.Fill(ds, "UsersTbl")
                 dt = ds.Tables(0)
 
-                ReDim dbMask(50)
+                ReDim dbMask(MAX_GROUP)
                 i = 0
                 If dt.Rows.Count > 0 Then
                     DbConn.Open()
