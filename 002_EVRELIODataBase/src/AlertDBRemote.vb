@@ -621,7 +621,6 @@ Imports EVRELIO.Strucks
 
 
 
-#Region "before us"
 
     Private disposedValue As Boolean = False        ' To detect redundant calls
 
@@ -650,7 +649,6 @@ Imports EVRELIO.Strucks
     End Sub
 #End Region
 
-#End Region
 
     Public Function RegisterRemoteUser(ByRef user As String, ByRef pass As String) As Integer
         Dim mindex As Integer = -1

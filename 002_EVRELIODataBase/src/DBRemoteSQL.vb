@@ -46,9 +46,6 @@ Public Class DBRemoteSQL
         MyBase.New()
         exceptionwarning = ""
 
-        ' //
-        ' // lock DB for sharing (between Name Server and OPC Server
-        ' //
         Try
             ' Passing False creates or opens the named mutex without taking ownership. If
             ' creation throws, MutxLockIt stays Nothing and every later SyncLock on it throws
@@ -1534,7 +1531,7 @@ Public Class DBRemoteSQL
 
 
 
-#Region "DHRemoteSQL       Properites Methods"
+#Region "DBRemoteSQL       Properites Methods"
     ''' <summary>
     ''' Get returns Nothing while no connection exists. Set creates the SqlConnection on first
     ''' use and reuses it afterwards. SqlConnection rejects a new connection string while it is
