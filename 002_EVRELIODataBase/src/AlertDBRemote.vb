@@ -38,38 +38,38 @@ Imports EVRELIO.Strucks
 
     Function GetAllUsers() As Strucks.USER_INFO()
 
-        Dim mDBObjAlertDBRemoteDB As Strucks.USER_INFO() = Nothing
+        Dim mRet As Strucks.USER_INFO() = Nothing
         If DbConn Is Nothing Then CheckDataBase()
 
         If DbConn.GetType Is GetType(DBRemoteSQL) Then
             Dim sa As DBRemoteSQL = CType(DbConn, DBRemoteSQL)
-            mDBObjAlertDBRemoteDB = sa.GetAllUsers()
+            mRet = sa.GetAllUsers()
         End If
 
         If DbConn.GetType Is GetType(DBRemoteAccess) Then
             Dim sa As DBRemoteAccess = CType(DbConn, DBRemoteAccess)
-            mDBObjAlertDBRemoteDB = sa.GetAllUsers()
+            mRet = sa.GetAllUsers()
         End If
-        Return mDBObjAlertDBRemoteDB
+        Return mRet
     End Function
 
     Function GetUser(ByRef name As String) As Strucks.USER_INFO
 
 
-        Dim mDBObjAlertDBRemoteDB As Strucks.USER_INFO = Nothing
+        Dim mRet As Strucks.USER_INFO = Nothing
 
         If DbConn Is Nothing Then CheckDataBase()
 
         If DbConn.GetType Is GetType(DBRemoteSQL) Then
             Dim sa As DBRemoteSQL = CType(DbConn, DBRemoteSQL)
-            mDBObjAlertDBRemoteDB = sa.GetUser(name)
+            mRet = sa.GetUser(name)
         End If
 
         If DbConn.GetType Is GetType(DBRemoteAccess) Then
             Dim sa As DBRemoteAccess = CType(DbConn, DBRemoteAccess)
-            mDBObjAlertDBRemoteDB = sa.GetUser(name)
+            mRet = sa.GetUser(name)
         End If
-        Return mDBObjAlertDBRemoteDB
+        Return mRet
     End Function
 
     Function AddUser(ByVal user As Strucks.USER_INFO) As Integer
@@ -142,34 +142,34 @@ Imports EVRELIO.Strucks
     End Function
     Function GetAllGroups() As Strucks.GROUP_INFO()
         If DbConn Is Nothing Then CheckDataBase()
-        Dim mDBObjAlertDBRemoteDB As Strucks.GROUP_INFO()
+        Dim mRet As Strucks.GROUP_INFO()
         If DbConn.GetType Is GetType(DBRemoteSQL) Then
             Dim sa As DBRemoteSQL = CType(DbConn, DBRemoteSQL)
-            mDBObjAlertDBRemoteDB = sa.GetAllGroups()
+            mRet = sa.GetAllGroups()
         End If
         If DbConn.GetType Is GetType(DBRemoteAccess) Then
             Dim sa As DBRemoteAccess = CType(DbConn, DBRemoteAccess)
-            mDBObjAlertDBRemoteDB = sa.GetAllGroups()
+            mRet = sa.GetAllGroups()
         End If
-        Return mDBObjAlertDBRemoteDB
+        Return mRet
     End Function
     Function GetGroup(ByRef name As String) As Strucks.GROUP_INFO
 
 
-        Dim mDBObjAlertDBRemoteDB As Strucks.GROUP_INFO = Nothing
+        Dim mRet As Strucks.GROUP_INFO = Nothing
 
         If DbConn Is Nothing Then CheckDataBase()
 
         If DbConn.GetType Is GetType(DBRemoteSQL) Then
             Dim sa As DBRemoteSQL = CType(DbConn, DBRemoteSQL)
-            mDBObjAlertDBRemoteDB = sa.GetGroup(name)
+            mRet = sa.GetGroup(name)
         End If
 
         If DbConn.GetType Is GetType(DBRemoteAccess) Then
             Dim sa As DBRemoteAccess = CType(DbConn, DBRemoteAccess)
-            mDBObjAlertDBRemoteDB = sa.GetGroup(name)
+            mRet = sa.GetGroup(name)
         End If
-        Return mDBObjAlertDBRemoteDB
+        Return mRet
     End Function
 
     Function AddGroup(ByVal group As Strucks.GROUP_INFO) As Integer
@@ -258,47 +258,47 @@ Imports EVRELIO.Strucks
     End Function
 
     Function RemoveGroupFromUsers(ByRef Mask() As Byte) As Integer
-        Dim mList As New Integer
+        Dim mRet As Integer
         If DbConn Is Nothing Then CheckDataBase()
         If DbConn.GetType Is GetType(DBRemoteSQL) Then
             Dim sa As DBRemoteSQL = CType(DbConn, DBRemoteSQL)
-            mList = sa.RemoveGroupFromUsers(Mask)
+            mRet = sa.RemoveGroupFromUsers(Mask)
         End If
         If DbConn.GetType Is GetType(DBRemoteAccess) Then
             Dim sa As DBRemoteAccess = CType(DbConn, DBRemoteAccess)
-            mList = sa.RemoveGroupFromUsers(Mask)
+            mRet = sa.RemoveGroupFromUsers(Mask)
         End If
-        Return mList
+        Return mRet
     End Function
 
     Function GetAllErrorsMaps() As Strucks.ERRORMAP_INFO()
-        Dim mDBObjConfigDB As Strucks.ERRORMAP_INFO() = Nothing
+        Dim mRet As Strucks.ERRORMAP_INFO() = Nothing
         If DbConn Is Nothing Then CheckDataBase()
         If DbConn.GetType Is GetType(DBRemoteSQL) Then
             Dim sa As DBRemoteSQL = CType(DbConn, DBRemoteSQL)
-            mDBObjConfigDB = sa.GetAllErrorsMaps()
+            mRet = sa.GetAllErrorsMaps()
         End If
         If DbConn.GetType Is GetType(DBRemoteAccess) Then
             Dim sa As DBRemoteAccess = CType(DbConn, DBRemoteAccess)
-            mDBObjConfigDB = sa.GetAllErrorsMaps()
+            mRet = sa.GetAllErrorsMaps()
         End If
-        Return mDBObjConfigDB
+        Return mRet
     End Function
 
     Function GetErrorsMap(ByRef name As String) As Strucks.ERRORMAP_INFO
-        Dim mDBObjConfigDB As ERRORMAP_INFO = Nothing
+        Dim mRet As ERRORMAP_INFO = Nothing
 
         If DbConn Is Nothing Then CheckDataBase()
 
         If DbConn.GetType Is GetType(DBRemoteSQL) Then
             Dim sa As DBRemoteSQL = CType(DbConn, DBRemoteSQL)
-            mDBObjConfigDB = sa.GetErrorsMap(name)
+            mRet = sa.GetErrorsMap(name)
         End If
         If DbConn.GetType Is GetType(DBRemoteAccess) Then
             Dim sa As DBRemoteAccess = CType(DbConn, DBRemoteAccess)
-            mDBObjConfigDB = sa.GetErrorsMap(name)
+            mRet = sa.GetErrorsMap(name)
         End If
-        Return mDBObjConfigDB
+        Return mRet
     End Function
     Function AddErrorsMap(ByVal group As Strucks.ERRORMAP_INFO) As Integer
         If DbConn Is Nothing Then CheckDataBase()
@@ -344,64 +344,64 @@ Imports EVRELIO.Strucks
 
     Function LookupErrorMap(ByVal category As Integer, ByVal errorCode As Integer) As ERRORMAP_INFO()
         If DbConn Is Nothing Then CheckDataBase()
-        Dim mDBObjConfigDB As ERRORMAP_INFO()
+        Dim mRet As ERRORMAP_INFO()
         If DbConn.GetType Is GetType(DBRemoteSQL) Then
             Dim sa As DBRemoteSQL = CType(DbConn, DBRemoteSQL)
-            mDBObjConfigDB = sa.LookupErrorMap(category, errorCode)
+            mRet = sa.LookupErrorMap(category, errorCode)
         End If
         If DbConn.GetType Is GetType(DBRemoteAccess) Then
             Dim sa As DBRemoteAccess = CType(DbConn, DBRemoteAccess)
-            mDBObjConfigDB = sa.LookupErrorMap(category, errorCode)
+            mRet = sa.LookupErrorMap(category, errorCode)
         End If
-        Return mDBObjConfigDB
+        Return mRet
     End Function
 
     Function GetAllOptions(ByVal name As String) As Strucks.OPTION_INFO()
         If DbConn Is Nothing Then CheckDataBase()
-        Dim mDBObjConfigDB As Strucks.OPTION_INFO()
+        Dim mRet As Strucks.OPTION_INFO()
         If DbConn.GetType Is GetType(DBRemoteSQL) Then
             Dim sa As DBRemoteSQL = CType(DbConn, DBRemoteSQL)
-            mDBObjConfigDB = sa.GetAllOptions(name)
+            mRet = sa.GetAllOptions(name)
         End If
         If DbConn.GetType Is GetType(DBRemoteAccess) Then
             Dim sa As DBRemoteAccess = CType(DbConn, DBRemoteAccess)
-            mDBObjConfigDB = sa.GetAllOptions(name)
+            mRet = sa.GetAllOptions(name)
         End If
-        Return mDBObjConfigDB
+        Return mRet
     End Function
 
     Function GetOption(ByRef Category As String, ByRef index As Integer) As OPTION_INFO
-        Dim mDBObjConfigDB As OPTION_INFO = Nothing
+        Dim mRet As OPTION_INFO = Nothing
 
         If DbConn Is Nothing Then CheckDataBase()
 
         If DbConn.GetType Is GetType(DBRemoteSQL) Then
             Dim sa As DBRemoteSQL = CType(DbConn, DBRemoteSQL)
-            mDBObjConfigDB = sa.GetOption(Category, index)
+            mRet = sa.GetOption(Category, index)
         End If
         If DbConn.GetType Is GetType(DBRemoteAccess) Then
             Dim sa As DBRemoteAccess = CType(DbConn, DBRemoteAccess)
-            mDBObjConfigDB = sa.GetOption(Category, index)
+            mRet = sa.GetOption(Category, index)
         End If
-        Return mDBObjConfigDB
+        Return mRet
     End Function
     Function GetOption(ByRef Category As String, ByRef name As String) As Strucks.OPTION_INFO
 
 
-        Dim mDBObjConfigDB As Strucks.OPTION_INFO
+        Dim mRet As Strucks.OPTION_INFO
 
         If DbConn Is Nothing Then CheckDataBase()
 
         If DbConn.GetType Is GetType(DBRemoteSQL) Then
             Dim sa As DBRemoteSQL = CType(DbConn, DBRemoteSQL)
-            mDBObjConfigDB = sa.GetOption(Category, name)
+            mRet = sa.GetOption(Category, name)
         End If
 
         If DbConn.GetType Is GetType(DBRemoteAccess) Then
             Dim sa As DBRemoteAccess = CType(DbConn, DBRemoteAccess)
-            mDBObjConfigDB = sa.GetOption(Category, name)
+            mRet = sa.GetOption(Category, name)
         End If
-        Return mDBObjConfigDB
+        Return mRet
     End Function
     Function AddOption(ByVal op As Strucks.OPTION_INFO) As Integer
         If DbConn Is Nothing Then CheckDataBase()
@@ -526,11 +526,7 @@ Imports EVRELIO.Strucks
                 g_Remotes(news.Dest_1).Que.Enqueue(news)
                 g_Remotes(news.Dest_1).SentCnt += 1
 
-            Else
-                Dim errinx As Integer = 1
             End If
-        Else
-            Dim errinx As Integer = 1
         End If
     End Sub
 
@@ -593,11 +589,11 @@ Imports EVRELIO.Strucks
 
 
     Public Sub SendPopupMsg(ByVal inx As Integer, ByVal user As String, ByVal subject As String, ByVal msg As String, ByVal Parm1 As Integer)
-        SendPopupMsg(inx, user, subject, msg, 0, Parm1)
+        SendPopupMsg(inx, user, subject, msg, ACK_CODE.NotRequired, Parm1)
     End Sub
 
     Public Sub SendPopupMsg(ByVal inx As Integer, ByVal user As String, ByVal msg As String, ByVal Parm1 As Integer)
-        SendPopupMsg(inx, user, "POPUP-M", msg, 0, Parm1)
+        SendPopupMsg(inx, user, "POPUP-M", msg, ACK_CODE.NotRequired, Parm1)
     End Sub
 
     Public Sub SendPopupMsg(ByVal inx As Integer, ByVal user As String, ByVal subject As String, ByVal msg As String, ByVal AckReq As Integer, ByVal Parm1 As Integer)
@@ -625,14 +621,13 @@ Imports EVRELIO.Strucks
 
 
 
-#Region "before us"
 
     Private disposedValue As Boolean = False        ' To detect redundant calls
 
     ' IDisposable
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         If Not Me.disposedValue Then
-            WriteToLog(-1, "DB IDispose inx=" & m_Index)
+            WriteToLog(ALERT_LEVEL.INFORMATION, "DB IDispose inx=" & m_Index)
 
             If Not (DbConn Is Nothing) Then
                 DbConn.Close()
@@ -654,7 +649,6 @@ Imports EVRELIO.Strucks
     End Sub
 #End Region
 
-#End Region
 
     Public Function RegisterRemoteUser(ByRef user As String, ByRef pass As String) As Integer
         Dim mindex As Integer = -1
@@ -690,10 +684,10 @@ Imports EVRELIO.Strucks
     End Function
 
     Public Function GetQueCount(ByVal inx As Integer) As Integer
-        If (inx = -1) Then Return 0
-        If (inx = -2) Then Return 0
-        If (inx = -3) Then Return 0
-        If (inx = -4) Then Return 0
+        If (inx = RETURN_CODE.Failed) Then Return 0
+        If (inx = RETURN_CODE.InvalidUser) Then Return 0
+        If (inx = RETURN_CODE.InvalidPassword) Then Return 0
+        If (inx = RETURN_CODE.MustChangePassword) Then Return 0
         If g_Remotes(inx) Is Nothing Then Return 0
         Return g_Remotes(inx).Que.Count
     End Function
@@ -812,10 +806,10 @@ Imports EVRELIO.Strucks
             Dim str As String
             Dim str2 As String
             Dim arr() As String
-            arr = MyOptions.Settings.DatabaseName.Split(CStr(":"))
+            arr = MyOptions.Settings.DatabaseName.Split(":")
             If arr.Length <= 1 Then file = MyOptions.MyCurrentDirectory & "\" & MyOptions.Settings.DatabaseName
 
-            arr = file.Split(CStr("."))
+            arr = file.Split(".")
             If arr.Length > 1 Then
                 If arr(arr.Length - 1).ToUpper = "MDF" Then
                     dt = DBFILETYPE.SQLDATAFILE
@@ -827,11 +821,11 @@ Imports EVRELIO.Strucks
 
             If dt <> MyOptions.Settings.DatabaseType Then
                 WriteToLog(ALERT_LEVEL.ErrorLevel, "  LoadDataBase Exception: Wrong Database Type defined")
-                str = String.Format("Database Type is {0} and {1} defined", dt.ToString, CType(MyOptions.Settings.DatabaseType, DBFILETYPE).ToString)
+                str = String.Format("Database Type is {0} and {1} defined", dt.ToString, MyOptions.Settings.DatabaseType.ToString)
                 WriteToLog(ALERT_LEVEL.ErrorLevel, str)
                 Return RETURN_CODE.Failed
             Else
-                Select Case CType(MyOptions.Settings.DatabaseType, DBFILETYPE)
+                Select Case MyOptions.Settings.DatabaseType
                     Case DBFILETYPE.SQLTYPE
                         str2 = String.Format(";persist security info=False;initial catalog={0}", MyOptions.Settings.DatabaseName)
                         DbConn = New DBRemoteSQL
@@ -840,7 +834,7 @@ Imports EVRELIO.Strucks
                         Dim f = New FileInfo(file)
                         If Not f.Exists Then
                             g_exceptionmessage = "DB File " & file & "Does not Exist"
-                            WriteToLog(ALERT_LEVEL.ErrorLevel, (g_exceptionmessage))
+                            WriteToLog(ALERT_LEVEL.ErrorLevel, g_exceptionmessage)
                             Return RETURN_CODE.Failed
                         End If
                         str2 = String.Format(";User Instance=True;AttachDbFilename={0}", file)
@@ -865,7 +859,7 @@ Imports EVRELIO.Strucks
 
                 Dim logConn As String = DbConn.ConnectionString
                 If MyOptions.Settings.DatabasePassword <> "" Then logConn = logConn.Replace(MyOptions.Settings.DatabasePassword, "****")
-                WriteToLog(-1, "  Data Base Connection = " & logConn)
+                WriteToLog(ALERT_LEVEL.INFORMATION, "  Data Base Connection = " & logConn)
                 DbConn.Open()
                 DbConn.Close()
                 Return RETURN_CODE.OK
@@ -904,19 +898,19 @@ Imports EVRELIO.Strucks
 
     Function GetAlertMessages(ByRef Status As Strucks.STATUS_DB, ByRef name As String) As Strucks.ALERT_MESSAGE_DB()
 
-        Dim mDBObjAlertDBRemoteDB As Strucks.ALERT_MESSAGE_DB() = Nothing
+        Dim mRet As Strucks.ALERT_MESSAGE_DB() = Nothing
         If DbConn Is Nothing Then CheckDataBase()
 
         If DbConn.GetType Is GetType(DBRemoteSQL) Then
             Dim sa As DBRemoteSQL = CType(DbConn, DBRemoteSQL)
-            mDBObjAlertDBRemoteDB = sa.GetAlertMessages(Status, name)
+            mRet = sa.GetAlertMessages(Status, name)
         End If
 
         If DbConn.GetType Is GetType(DBRemoteAccess) Then
             Dim sa As DBRemoteAccess = CType(DbConn, DBRemoteAccess)
-            mDBObjAlertDBRemoteDB = sa.GetAlertMessages(Status, name)
+            mRet = sa.GetAlertMessages(Status, name)
         End If
-        Return mDBObjAlertDBRemoteDB
+        Return mRet
     End Function
 
     Function AddAlertMessage(ByVal op As Strucks.ALERT_MESSAGE_DB) As Integer

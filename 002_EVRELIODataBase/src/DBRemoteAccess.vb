@@ -633,7 +633,7 @@ Public Class DBRemoteAccess
 
 
 	Function GetAllUsersInGroup(ByRef names() As String) As ArrayList
-		Dim mask(50) As Byte
+		Dim mask(Strucks.MAX_GROUP) As Byte
 		Dim idx As Integer
 		Dim group As Strucks.GROUP_INFO
 		Dim user As Strucks.USER_INFO
@@ -663,7 +663,7 @@ Public Class DBRemoteAccess
 		Dim ret As New ArrayList
 		Dim table As DataTable = Nothing
 		Dim idx As Integer
-		Dim newMask As Byte = 0
+		Dim found As Byte = 0
 		Dim dr As DataRow
 		Dim sqlDataAdapter As OleDbDataAdapter
 		Dim ds As DataSet
@@ -682,7 +682,7 @@ Public Class DBRemoteAccess
 		SyncLock MutxLockIt
 			exceptionwarning = AllStr
 			Try
-				newMask = 0
+				found = 0
 				ds = New DataSet
 				cmd = New OleDbCommand(AllStr, DbConn)
 				cmd.CommandTimeout = 30
@@ -691,7 +691,7 @@ Public Class DBRemoteAccess
 				sqlDataAdapter.SelectCommand = cmd
 				sqlDataAdapter.Fill(ds, "UsersTbl")
 				table = ds.Tables(0)
-				ReDim groups(50)
+				ReDim groups(Strucks.MAX_GROUP)
 				idx = 0
 
 				If (table.Rows.Count > 0) Then
@@ -699,15 +699,15 @@ Public Class DBRemoteAccess
 						name = CType(dr("Name"), String)
 						If dr("Groups") Is DBNull.Value Then Continue For
 						groups = CType(dr("Groups"), Byte())
-						newMask = 0
+						found = 0
 						For idx = 0 To 49
 							If (Mask(idx) And groups(idx)) Then
-								newMask = 1
+								found = 1
 								Exit For
 
 							End If
 						Next
-						If newMask = 1 Then
+						If found = 1 Then
 							If ret.Contains(name) = False Then
 								ret.Add(name)
 							End If
@@ -755,7 +755,7 @@ Public Class DBRemoteAccess
 				sqlDataAdapter.SelectCommand = cmd
 				sqlDataAdapter.Fill(ds, "UsersTbl")
 				table = ds.Tables(0)
-				ReDim groups(50)
+				ReDim groups(Strucks.MAX_GROUP)
 				idx = 0
 
 				If (table.Rows.Count > 0) Then
@@ -1510,10 +1510,7 @@ Public Class DBRemoteAccess
 							Dim bin As New Runtime.Serialization.Formatters.Binary.BinaryFormatter
 							bin.Binder = New Strucks.AlertMsgBinder
 							bin.AssemblyFormat = Runtime.Serialization.Formatters.FormatterAssemblyStyle.Simple
-							Dim mt As Strucks.ALERT_MSG
-							mt = CType(bin.Deserialize(stmMemStream), Strucks.ALERT_MSG)
-
-							.Message = mt
+							.Message = CType(bin.Deserialize(stmMemStream), Strucks.ALERT_MSG)
 						End With
 					Next
 				End If
@@ -1657,14 +1654,14 @@ Public Class DBRemoteAccess
 
 	Function DelAlertMessageFromDate(ByRef DayCnt As Integer) As Integer
 
-		Dim NowNow As Date
-		Dim NowHrMin As Date
-		Dim NowDate As Date
+		Dim rightNow As Date
+		Dim nowToSecond As Date
+		Dim cutoffDate As Date
 
 
-		NowNow = Now()
-		NowHrMin = NowNow.AddMilliseconds(-NowNow.Millisecond)
-		NowDate = NowHrMin.AddDays(-DayCnt)
+		rightNow = Now()
+		nowToSecond = rightNow.AddMilliseconds(-rightNow.Millisecond)
+		cutoffDate = nowToSecond.AddDays(-DayCnt)
 
 		Dim cmd As OleDbCommand
 		Dim AllStr As String = "DELETE from AlertMessagesTbl WHERE MsgDate < ? "
@@ -1683,7 +1680,7 @@ Public Class DBRemoteAccess
 				DbConn.Open()
 				cmd = New OleDbCommand(AllStr, DbConn)
 
-				cmd.Parameters.Add("@P1", OleDbType.Date).Value = NowDate
+				cmd.Parameters.Add("@P1", OleDbType.Date).Value = cutoffDate
 
 
 				cmd.Connection = DbConn

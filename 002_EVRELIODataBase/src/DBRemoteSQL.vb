@@ -46,9 +46,6 @@ Public Class DBRemoteSQL
         MyBase.New()
         exceptionwarning = ""
 
-        ' //
-        ' // lock DB for sharing (between Name Server and OPC Server
-        ' //
         Try
             ' Passing False creates or opens the named mutex without taking ownership. If
             ' creation throws, MutxLockIt stays Nothing and every later SyncLock on it throws
@@ -766,7 +763,7 @@ Public Class DBRemoteSQL
 
 
     Public Function GetAllUsersInGroup(ByRef names() As String) As ArrayList
-        Dim Mask(50) As Byte
+        Dim Mask(MAX_GROUP) As Byte
         Dim i As Int32
 
         For i = 0 To 49
@@ -826,7 +823,7 @@ Public Class DBRemoteSQL
                 addDataAdapter.Fill(ds, "UsersTbl")
                 dt = ds.Tables(0)
 
-                ReDim dbMask(50)
+                ReDim dbMask(MAX_GROUP)
                 i = 0
                 If dt.Rows.Count > 0 Then
                     For Each row In dt.Rows
@@ -897,7 +894,7 @@ Public Class DBRemoteSQL
                 addDataAdapter.Fill(ds, "UsersTbl")
                 dt = ds.Tables(0)
 
-                ReDim dbMask(50)
+                ReDim dbMask(MAX_GROUP)
                 i = 0
                 If dt.Rows.Count > 0 Then
                     DbConn.Open()
@@ -1534,7 +1531,7 @@ Public Class DBRemoteSQL
 
 
 
-#Region "DHRemoteSQL       Properites Methods"
+#Region "DBRemoteSQL       Properites Methods"
     ''' <summary>
     ''' Get returns Nothing while no connection exists. Set creates the SqlConnection on first
     ''' use and reuses it afterwards. SqlConnection rejects a new connection string while it is
