@@ -37,10 +37,10 @@ Public Class DBAccess
 
     Public Function SetDataBaseName(ByVal name As String, ByVal dbstr As String) As Integer
         Dim ml As String
-        Dim ckey2 As Boolean = False
+        Dim createdNew As Boolean = False
         g_MyName = name
         Try
-            MutxLock = New Mutex(True, "POPLogMtx", ckey2)
+            MutxLock = New Mutex(True, "POPLogMtx", createdNew)
         Catch exp As Exception
         End Try
         exceptionmessage = ""
@@ -69,7 +69,7 @@ Public Class DBAccess
                                 "WHERE AlertIndex = ?"
         Dim cmd As OleDbCommand
         Dim exp As OleDbException
-        Dim irc As Integer
+        Dim rowCount As Integer
 
         msg.Status = value
         SyncLock (MutxLock)
@@ -80,14 +80,14 @@ Public Class DBAccess
                 cmd.Parameters.Add("@AlertStatus", OleDbType.VarChar, 128).Value = value
                 cmd.Parameters.Add("@AlertIndex", OleDbType.Integer).Value = msg.MIndex
                 cmd.Connection = DbConn
-                irc = cmd.ExecuteNonQuery()
+                rowCount = cmd.ExecuteNonQuery()
                 DbConn.Close()
             Catch exp
                 exceptionmessage = "RuleModById: " & exp.Message.ToString()
                 If DbConn.State <> ConnectionState.Closed Then
                     DbConn.Close()
                 End If
-                irc = -1
+                rowCount = -1
             End Try
         End SyncLock
 
@@ -95,19 +95,19 @@ Public Class DBAccess
 
     Public Function AddMsg(ByRef msg As ALERT_MSG_DB) As Integer
         Dim sqlstr As String = "INSERT into AlertMsgTbl (AlertStatus,AlertIndex,AlertFromName,AlertMsg,AlertDate,AlertFromID,AlertToName) VALUES (@P1,@P2,@P3,@P4,@P5,@P6,@P7) "
-        Dim irc As Integer
+        Dim rowCount As Integer
         Dim cmd As OleDbCommand
         Dim exp As Exception
         Dim ser As MemoryStream
         Dim formatter As BinaryFormatter
-        Dim bret As Integer
+        Dim length As Integer
         Dim buf() As Byte
 
         ser = New MemoryStream()
         Try
             formatter = New BinaryFormatter()
             formatter.Serialize(ser, msg.Obj)
-            bret = ser.Position() ' current position of the stream is the serialized length
+            length = ser.Position() ' current position of the stream is the serialized length
             buf = ser.ToArray()
         Catch exp
             ' a message that can't be serialized is not stored as a broken row
@@ -122,13 +122,13 @@ Public Class DBAccess
                 cmd.Parameters.Add("@P1", OleDbType.VarChar).Value = msg.Status
                 cmd.Parameters.Add("@P2", OleDbType.Integer).Value = msg.MIndex
                 cmd.Parameters.Add("@P3", OleDbType.VarChar, 50).Value = If(msg.FromName, "")
-                cmd.Parameters.Add("@P4", OleDbType.Binary, bret).Value = buf
+                cmd.Parameters.Add("@P4", OleDbType.Binary, length).Value = buf
                 cmd.Parameters.Add("@P5", OleDbType.Date).Value = msg.MDate
                 cmd.Parameters.Add("@P6", OleDbType.Integer).Value = msg.FromID
                 cmd.Parameters.Add("@P7", OleDbType.VarChar, 50).Value = g_MyName
                 cmd.Connection = DbConn
                 cmd.CommandTimeout = 30
-                irc = cmd.ExecuteNonQuery()
+                rowCount = cmd.ExecuteNonQuery()
                 DbConn.Close()
 
             Catch exp
@@ -136,11 +136,11 @@ Public Class DBAccess
                 If DbConn.State <> ConnectionState.Closed Then
                     DbConn.Close()
                 End If
-                irc = -1
+                rowCount = -1
                 MsgBox(exp.Message, MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "Trapped Exception")
             End Try
         End SyncLock
-        Return irc
+        Return rowCount
     End Function
 
     Public Function GetAllMessages() As ALERT_MSG_DB()
@@ -150,8 +150,8 @@ Public Class DBAccess
         Dim adapter As OleDbDataAdapter
         Dim dset As DataSet
         Dim cmd As OleDbCommand
-        Dim ser As EVRELIO.Strucks.Strucks.ALERT_MSG
-        Dim idx, irc As Integer
+        Dim alertMsg As EVRELIO.Strucks.Strucks.ALERT_MSG
+        Dim idx As Integer
         Dim exp As Exception
         Dim formatter As BinaryFormatter
         Dim buf() As Byte
@@ -193,8 +193,8 @@ Public Class DBAccess
                         formatter = New BinaryFormatter
                         formatter.Binder = New AlertMsgBinder
                         formatter.AssemblyFormat = Runtime.Serialization.Formatters.FormatterAssemblyStyle.Simple
-                        ser = formatter.Deserialize(packbuf)
-                        value(idx).Obj = ser
+                        alertMsg = formatter.Deserialize(packbuf)
+                        value(idx).Obj = alertMsg
                     Next row
                 End If
             Catch exp
@@ -211,8 +211,8 @@ Public Class DBAccess
         Dim adapter As OleDbDataAdapter
         Dim dset As DataSet
         Dim cmd As OleDbCommand
-        Dim ser As EVRELIO.Strucks.Strucks.ALERT_MSG
-        Dim idx, irc As Integer
+        Dim alertMsg As EVRELIO.Strucks.Strucks.ALERT_MSG
+        Dim idx As Integer
         Dim exp As Exception
         Dim formatter As BinaryFormatter
         Dim buf() As Byte
@@ -255,8 +255,8 @@ Public Class DBAccess
                         formatter = New BinaryFormatter
                         formatter.Binder = New AlertMsgBinder
                         formatter.AssemblyFormat = Runtime.Serialization.Formatters.FormatterAssemblyStyle.Simple
-                        ser = formatter.Deserialize(packbuf)
-                        value(idx).Obj = ser
+                        alertMsg = formatter.Deserialize(packbuf)
+                        value(idx).Obj = alertMsg
                     Next row
                 End If
             Catch exp
@@ -268,7 +268,7 @@ Public Class DBAccess
 
     Public Function DelMsg(ByRef msg As ALERT_MSG_DB) As Integer
         Dim sqlstr As String = "DELETE * from AlertMsgTbl WHERE AlertIndex = @P1 "
-        Dim irc As Integer
+        Dim rowCount As Integer
         Dim cmd As OleDbCommand
 
         SyncLock (MutxLock)
@@ -279,17 +279,17 @@ Public Class DBAccess
                 cmd.Parameters.Add("@P1", OleDbType.Integer).Value = msg.MIndex
                 cmd.Connection = DbConn
                 cmd.CommandTimeout = 30
-                irc = cmd.ExecuteNonQuery()
+                rowCount = cmd.ExecuteNonQuery()
                 DbConn.Close()
             Catch exp As Exception
                 exceptionmessage = "RuleDeleteById: " & exp.Message.ToString()
                 If DbConn.State <> ConnectionState.Closed Then
                     DbConn.Close()
                 End If
-                irc = -1
+                rowCount = -1
             End Try
         End SyncLock
-        Return irc
+        Return rowCount
     End Function
 
 End Class
