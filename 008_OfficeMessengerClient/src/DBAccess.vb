@@ -36,7 +36,6 @@ Public Class DBAccess
     End Function
 
     Public Function SetDataBaseName(ByVal name As String, ByVal dbstr As String) As Integer
-        Dim ml As String
         Dim createdNew As Boolean = False
         g_MyName = name
         Try
@@ -46,18 +45,12 @@ Public Class DBAccess
         exceptionmessage = ""
         exceptionwarning = ""
         SetDataBaseName = 0
-        ml = Space(128)
         Try
-            Dim ierr1 As Integer = 0
-            Dim dest As Integer = 0
-            Dim filename As String
             DbConn = New OleDbConnection
             DBpath = Trim(dbstr)
             DBconnectionstr = DBfrontstr & DBpath
             DbConn.ConnectionString = DBconnectionstr
             exceptionwarning = DBconnectionstr
-            ierr1 = 0
-            dbstr = Space(128)
         Catch exp2 As Exception
             exceptionmessage = "SetDataBaseName Exception: " & exp2.Message.ToString()
             SetDataBaseName = -1

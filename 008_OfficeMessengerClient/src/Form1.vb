@@ -230,7 +230,6 @@ Public Class Form1
                             Exit For
                         End If
                     Next
-                    UTYPE = USER_TYPE.IS_USER
                 ElseIf (utmp(0) = "G") Then
                     UTYPE = USER_TYPE.IS_GROUP
                     For X = 0 To g_GroupNode.Nodes.Count - 1
@@ -239,7 +238,6 @@ Public Class Form1
                             Exit For
                         End If
                     Next
-                    UTYPE = USER_TYPE.IS_GROUP
 
                 End If
 
@@ -349,7 +347,6 @@ Public Class Form1
     End Sub
 
     Public Sub DelTreeUser(ByRef uInfo As UserSessionInfo)
-        Dim FoundNodes() As TreeNode = Nothing
         Dim X As Integer
         If (uInfo.From_ID = HDR_ID.IS_SOCKET) Then
             For X = 0 To g_UserNode.Nodes.Count - 1
@@ -375,7 +372,6 @@ Public Class Form1
     End Sub
 
     Public Sub DisconnectTreeUser(ByRef uInfo As UserSessionInfo)
-        Dim FoundNodes() As TreeNode = Nothing
         Dim X As Integer
         If (uInfo.From_ID = HDR_ID.IS_SOCKET) Then
 
@@ -897,7 +893,6 @@ Public Class Form1
         End Select
     End Sub
     Public Sub DelTreeGroup(ByRef Name As String)
-        Dim FoundNodes() As TreeNode = Nothing
         Dim X As Integer
         For X = 0 To g_GroupNode.Nodes.Count - 1
             If (g_GroupNode.Nodes.Item(X).Text = Name) Then
@@ -957,7 +952,6 @@ Public Class Form1
     Public Sub UpdateTreeUser(ByRef uInfo As EVRELIO.Strucks.Strucks.UserSessionInfo)
         Dim FoundFlag As Boolean
 
-        Dim FoundNodes() As TreeNode = Nothing
         FoundFlag = False
         Dim X As Integer
         If (uInfo.From_ID = HDR_ID.IS_SOCKET) Then
@@ -993,7 +987,6 @@ Public Class Form1
     Public Sub UpdateTreeGroup(ByRef Name As String)
         Dim FoundFlag As Boolean
 
-        Dim FoundNodes() As TreeNode = Nothing
         FoundFlag = False
         Dim X As Integer
         For X = 0 To g_GroupNode.Nodes.Count - 1
@@ -1115,7 +1108,6 @@ Public Class Form1
     Private WithEvents MenuSend As MenuItem
 
     Private Sub TreeMenu_Popup(ByVal sender As Object, ByVal e As System.EventArgs) Handles TreeMenu.Popup
-        Dim X As Integer = 0
 
         ' Items are rebuilt on every popup, so each MenuItem gets its handler only once. When
         ' disconnected the menu is left empty.
@@ -1313,7 +1305,6 @@ Public Class Form1
         Try
             Dim msg As EVRELIO.Strucks.Strucks.ALERT_MSG = CType(DBmsg.Obj, EVRELIO.Strucks.Strucks.ALERT_MSG)
             If (msg.DataObj.GetType() Is GetType(String)) Then
-                Dim uInfo As String = CType(msg.DataObj, String)
                 subject = msg.Str2
             ElseIf (msg.DataObj.GetType() Is GetType(SYSTEM_ALERT_MSG)) Then
                 Dim uInfo As SYSTEM_ALERT_MSG
