@@ -215,25 +215,25 @@ Public Class Form1
             If Not UserString Is Nothing Then
                 Dim FoundFlag As Boolean = False
                 ' Entries are "U-name" or "G-name". The name is all after the first hyphen, so
-                ' "U-ann-lee" yields "ann-lee", and an entry with no hyphen makes utmp(1) throw.
-                Dim utmp() As String = UserString.Split(New Char() {"-"c}, 2)
+                ' "U-ann-lee" yields "ann-lee", and an entry with no hyphen makes parts(1) throw.
+                Dim parts() As String = UserString.Split(New Char() {"-"c}, 2)
 
-                If (utmp(0) = "U") Then
+                If (parts(0) = "U") Then
                     UTYPE = USER_TYPE.IS_USER
                     ' A known user is switched to the online image (3) rather than added
                     ' again; groups are only checked for presence.
                     For X = 0 To g_UserNode.Nodes.Count - 1
-                        If (g_UserNode.Nodes.Item(X).Text = utmp(1)) Then
+                        If (g_UserNode.Nodes.Item(X).Text = parts(1)) Then
                             g_UserNode.Nodes.Item(X).ImageIndex = 3
                             g_UserNode.Nodes.Item(X).SelectedImageIndex = 3
                             FoundFlag = True
                             Exit For
                         End If
                     Next
-                ElseIf (utmp(0) = "G") Then
+                ElseIf (parts(0) = "G") Then
                     UTYPE = USER_TYPE.IS_GROUP
                     For X = 0 To g_GroupNode.Nodes.Count - 1
-                        If (g_GroupNode.Nodes.Item(X).Text = utmp(1)) Then
+                        If (g_GroupNode.Nodes.Item(X).Text = parts(1)) Then
                             FoundFlag = True
                             Exit For
                         End If
@@ -242,9 +242,9 @@ Public Class Form1
                 End If
 
                 ' The current user's own name is never added to the tree from the group list.
-                If (FoundFlag = False) AndAlso (utmp(1) <> Cli.m_UserName) Then
+                If (FoundFlag = False) AndAlso (parts(1) <> Cli.m_UserName) Then
                     Dim uInfo As New UserInfo
-                    uInfo.Name = utmp(1)
+                    uInfo.Name = parts(1)
                     uInfo.Status = USTATUS.Disconnected
                     uInfo.Type = UTYPE
                     AddTreeUser(uInfo)
@@ -1011,7 +1011,7 @@ Public Class Form1
         Dim DB_Items As ALERT_MSG_DB = lv.Tag
         Dim Items As ALERT_MSG = DB_Items.Obj
 
-        Dim winTitle As New NotifyWindow
+        Dim popup As New NotifyWindow
         Dim Subject As String = ""
         Dim Msg As String = ""
 
@@ -1035,36 +1035,36 @@ Public Class Form1
 
         End If
 
-        winTitle.KeepOnScreen = MyOptions.g_KeepOnScreen
+        popup.KeepOnScreen = MyOptions.g_KeepOnScreen
         ' LvTag ties the pop-up to its list row, so a click on title or text marks that row
         ' read.
-        winTitle.LvTag = lv
-        winTitle.Title = "From: " & Items.FromName
-        winTitle.Subject = "Subject: " & Subject
-        winTitle.Text = Msg
-        winTitle.BackgroundStyle = NotifyWindow.BackgroundStyles.ForwardDiagonalGradient
-        winTitle.BackColor = Color.AliceBlue
-        winTitle.GradientColor = Color.White
-        winTitle.TextColor = Color.Blue
-        winTitle.TitleColor = Color.Black
-        winTitle.PressedColor = Color.Red
-        winTitle.Font = New Font("Tahoma", 8.25F)
-        winTitle.TitleFont = New Font("Tahoma", 8.25F, FontStyle.Bold)
+        popup.LvTag = lv
+        popup.Title = "From: " & Items.FromName
+        popup.Subject = "Subject: " & Subject
+        popup.Text = Msg
+        popup.BackgroundStyle = NotifyWindow.BackgroundStyles.ForwardDiagonalGradient
+        popup.BackColor = Color.AliceBlue
+        popup.GradientColor = Color.White
+        popup.TextColor = Color.Blue
+        popup.TitleColor = Color.Black
+        popup.PressedColor = Color.Red
+        popup.Font = New Font("Tahoma", 8.25F)
+        popup.TitleFont = New Font("Tahoma", 8.25F, FontStyle.Bold)
         ' The height fits ten text lines with 2 pixels spacing each. With a Font.Height of 13
         ' that is (13 + 2) * 10 = 150, on a width of 240.
-        winTitle.SetDimensions(240, (winTitle.Font.Height + 2) * 10)
-        winTitle.WaitOnMouseOver = True
-        winTitle.StringFormat = New StringFormat
-        winTitle.StringFormat.Alignment = StringAlignment.Near
-        winTitle.StringFormat.LineAlignment = StringAlignment.Near
-        winTitle.StringFormat.Trimming = StringTrimming.EllipsisWord
+        popup.SetDimensions(240, (popup.Font.Height + 2) * 10)
+        popup.WaitOnMouseOver = True
+        popup.StringFormat = New StringFormat
+        popup.StringFormat.Alignment = StringAlignment.Near
+        popup.StringFormat.LineAlignment = StringAlignment.Near
+        popup.StringFormat.Trimming = StringTrimming.EllipsisWord
         ' 15000 ms keeps the notice up for 15 seconds.
-        winTitle.WaitTime = 15000
-        AddHandler winTitle.TitleClicked, AddressOf NotifyEventTitle
-        AddHandler winTitle.TextClicked, AddressOf NotifyEventText
+        popup.WaitTime = 15000
+        AddHandler popup.TitleClicked, AddressOf NotifyEventTitle
+        AddHandler popup.TextClicked, AddressOf NotifyEventText
 
 
-        winTitle.Notify()
+        popup.Notify()
         If (MyOptions.g_Sound = True) Then
             Dim SoundClass As SoundClass
             SoundClass = New SoundClass
@@ -1074,12 +1074,12 @@ Public Class Form1
     End Sub
 
     Public Sub NotifyEventText(ByVal Sender As Object, ByVal e As EventArgs)
-        Dim winTitle As NotifyWindow = CType(Sender, NotifyWindow)
-        UpdateDBStatus(CType(winTitle.LvTag, ListViewItem))
+        Dim popup As NotifyWindow = CType(Sender, NotifyWindow)
+        UpdateDBStatus(CType(popup.LvTag, ListViewItem))
     End Sub
     Public Sub NotifyEventTitle(ByVal Sender As Object, ByVal e As EventArgs)
-        Dim winTitle As NotifyWindow = CType(Sender, NotifyWindow)
-        UpdateDBStatus(CType(winTitle.LvTag, ListViewItem))
+        Dim popup As NotifyWindow = CType(Sender, NotifyWindow)
+        UpdateDBStatus(CType(popup.LvTag, ListViewItem))
     End Sub
 
     Public Sub UpdateDBStatus(ByVal lv As ListViewItem)
@@ -1116,19 +1116,19 @@ Public Class Form1
             Beep()
             Exit Sub
         End If
-        Dim FatherNode As String
+        Dim ParentText As String
         ' The "Users" root offers broadcast and the "Groups" and "Applications" roots nothing.
         ' Other nodes are matched by their parent's text, so children of Applications get no
         ' entries.
         Select Case TreeView1.SelectedNode.Text
             Case "Users"
                 MenuAdd = TreeMenu.MenuItems.Add("Broadcast Message")
-                AddHandler MenuAdd.Click, AddressOf BroadcaseMsg_Click
+                AddHandler MenuAdd.Click, AddressOf BroadcastMsg_Click
             Case "Groups", "Applications"
 
             Case Else
-                FatherNode = TreeView1.SelectedNode.Parent.Text
-                Select Case FatherNode
+                ParentText = TreeView1.SelectedNode.Parent.Text
+                Select Case ParentText
                     Case "Users"
                         MenuSend = TreeMenu.MenuItems.Add("Send Message")
                         AddHandler MenuSend.Click, AddressOf SendMessageToUser_Click
@@ -1143,7 +1143,7 @@ Public Class Form1
 
     End Sub
 
-    Private Sub BroadcaseMsg_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub BroadcastMsg_Click(ByVal sender As Object, ByVal e As EventArgs)
         ' The "Users" root was added by text only, so its Tag and uInfo are Nothing here.
         Dim uInfo As UserInfo = CType(TreeView1.SelectedNode.Tag, UserInfo)
         Dim ChatDlg As ChatDlgPage
@@ -1207,22 +1207,22 @@ Public Class Form1
 
     Public Sub GetMessagesFromDB()
         Dim msg As ALERT_MSG_DB
-        Dim strarray() As ALERT_MSG_DB
+        Dim records() As ALERT_MSG_DB
 
         Try
             If m_DbObj Is Nothing Then
                 Return
             End If
             ' Go thru the data base and populate
-            strarray = m_DbObj.GetAllMessages()
+            records = m_DbObj.GetAllMessages()
 
             ' Nothing or an empty array leaves m_MasterIndex unchanged. Any exception while
             ' loading ends the load silently and keeps the rows already added.
-            If Not strarray Is Nothing Then
-                If strarray.Length > 0 Then
+            If Not records Is Nothing Then
+                If records.Length > 0 Then
 
 
-                    For Each msg In strarray
+                    For Each msg In records
                         WriteToWindow(msg)
                     Next
                     ' After the loop msg still holds the last record returned, so numbering
@@ -1476,8 +1476,8 @@ Public Class Form1
                 ChatDlg.m_Subject = "RE:" & Items.Str2
 
                 Dim RtfStr As System.Windows.Forms.RichTextBox
-                Dim bf As Font
-                Dim nf As Font
+                Dim plainFont As Font
+                Dim boldFont As Font
                 Dim X As Integer
                 RtfStr = ChatDlg.MsgBox
 
@@ -1501,27 +1501,27 @@ Public Class Form1
 
                 ' Text typed in a RichTextBox breaks its lines with LF alone.
                 strarray = Msgstr.Split(New String() {LineBreak, ControlChars.Lf}, StringSplitOptions.None)
-                bf = RtfStr.Font
-                nf = New Font(RtfStr.Font, FontStyle.Bold)
+                plainFont = RtfStr.Font
+                boldFont = New Font(RtfStr.Font, FontStyle.Bold)
 
                 ' SelectionFont is set just before each AppendText, so labels come out bold
                 ' and values in the box's normal font.
                 RtfStr.AppendText(ControlChars.CrLf & ControlChars.CrLf)
-                RtfStr.SelectionFont = nf
+                RtfStr.SelectionFont = boldFont
                 RtfStr.AppendText(">From: ")
-                RtfStr.SelectionFont = bf
+                RtfStr.SelectionFont = plainFont
                 RtfStr.AppendText(Items.FromName & ControlChars.CrLf)
-                RtfStr.SelectionFont = nf
+                RtfStr.SelectionFont = boldFont
                 RtfStr.AppendText(">Sent: ")
-                RtfStr.SelectionFont = bf
+                RtfStr.SelectionFont = plainFont
                 RtfStr.AppendText(Items.iTime & ControlChars.CrLf)
-                RtfStr.SelectionFont = nf
+                RtfStr.SelectionFont = boldFont
                 RtfStr.AppendText(">To: ")
-                RtfStr.SelectionFont = bf
+                RtfStr.SelectionFont = plainFont
                 RtfStr.AppendText(Items.ToName & ControlChars.CrLf)
-                RtfStr.SelectionFont = nf
+                RtfStr.SelectionFont = boldFont
                 RtfStr.AppendText(">Subject: ")
-                RtfStr.SelectionFont = bf
+                RtfStr.SelectionFont = plainFont
                 RtfStr.AppendText(SubjectStr & ControlChars.CrLf)
                 RtfStr.AppendText(ControlChars.CrLf)
 
@@ -1601,8 +1601,8 @@ Public Class Form1
                 End If
 
                 Dim RtfStr As System.Windows.Forms.RichTextBox
-                Dim bf As Font
-                Dim nf As Font
+                Dim plainFont As Font
+                Dim boldFont As Font
                 RtfStr = ChatDlg.MsgBox
                 If (Items.DataObj.GetType() Is GetType(String)) Then
                     Msgstr = CType(Items.DataObj, String)
@@ -1621,25 +1621,25 @@ Public Class Form1
                 End If
 
                 strarray = Msgstr.Split(New String() {LineBreak, ControlChars.Lf}, StringSplitOptions.None)
-                bf = RtfStr.Font
-                nf = New Font(RtfStr.Font, FontStyle.Bold)
+                plainFont = RtfStr.Font
+                boldFont = New Font(RtfStr.Font, FontStyle.Bold)
 
                 RtfStr.AppendText(ControlChars.CrLf & ControlChars.CrLf)
-                RtfStr.SelectionFont = nf
+                RtfStr.SelectionFont = boldFont
                 RtfStr.AppendText(">From: ")
-                RtfStr.SelectionFont = bf
+                RtfStr.SelectionFont = plainFont
                 RtfStr.AppendText(Items.FromName & ControlChars.CrLf)
-                RtfStr.SelectionFont = nf
+                RtfStr.SelectionFont = boldFont
                 RtfStr.AppendText(">Sent: ")
-                RtfStr.SelectionFont = bf
+                RtfStr.SelectionFont = plainFont
                 RtfStr.AppendText(Items.iTime & ControlChars.CrLf)
-                RtfStr.SelectionFont = nf
+                RtfStr.SelectionFont = boldFont
                 RtfStr.AppendText(">To: ")
-                RtfStr.SelectionFont = bf
+                RtfStr.SelectionFont = plainFont
                 RtfStr.AppendText(Items.ToName & ControlChars.CrLf)
-                RtfStr.SelectionFont = nf
+                RtfStr.SelectionFont = boldFont
                 RtfStr.AppendText(">Subject: ")
-                RtfStr.SelectionFont = bf
+                RtfStr.SelectionFont = plainFont
                 RtfStr.AppendText(SubjectStr & ControlChars.CrLf)
                 RtfStr.AppendText(ControlChars.CrLf)
 
