@@ -10,28 +10,28 @@ Module MyPrivate
     ''' always set to Name. The password comes back plain.
     ''' </summary>
     Public Function Load(ByVal Name As String) As MySettings
-        Dim ols As BinaryFormatter
-        Dim olfs As FileStream
+        Dim formatter As BinaryFormatter
+        Dim stream As FileStream
 
 
         ' Try to open file 
         Try
             ' open the reading file
-            olfs = New FileStream(Name, FileMode.Open)
-            ols = New BinaryFormatter
+            stream = New FileStream(Name, FileMode.Open)
+            formatter = New BinaryFormatter
             ' only the settings types may be read from the file
-            ols.Binder = New SettingsBinder
+            formatter.Binder = New SettingsBinder
             ' Binary Formatter object 
             Try
                 ' A root of any type other than MySettings fails the cast here and lands in the
                 ' catch below.
-                Load = ols.Deserialize(olfs)
+                Load = formatter.Deserialize(stream)
             Catch e As Exception
                 Load = Nothing
             End Try
             ' deserialize 
             ' close a file  
-            olfs.Close()
+            stream.Close()
         Catch
             Load = Nothing
         End Try

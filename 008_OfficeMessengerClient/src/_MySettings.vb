@@ -50,22 +50,22 @@ Public Class MySettings
     ''' </summary>
     <NonSerialized()> Public FName As String
     Public Sub save(ByVal name As String)
-        Dim olfs As FileStream
-        Dim ols As BinaryFormatter
+        Dim stream As FileStream
+        Dim formatter As BinaryFormatter
 
         ' FileMode.Create replaces any existing file.
-        olfs = New FileStream(name, FileMode.Create)
-        ols = New BinaryFormatter
+        stream = New FileStream(name, FileMode.Create)
+        formatter = New BinaryFormatter
         ' This clears the password in this object too, not only in the file.
         If Not g_SavePassword Then g_Password = ""
 
         ' The file holds the password protected for this user (Load reads it back); this object keeps it plain.
         Dim plain As String = g_Password
         If plain <> "" Then g_Password = Convert.ToBase64String(ProtectedData.Protect(Text.Encoding.UTF8.GetBytes(plain), Nothing, DataProtectionScope.CurrentUser))
-        ols.Serialize(olfs, Me)
+        formatter.Serialize(stream, Me)
         g_Password = plain
         ' serialize the object 
-        olfs.Close()
+        stream.Close()
         ' close a file 
     End Sub
 End Class
