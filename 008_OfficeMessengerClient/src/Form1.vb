@@ -795,15 +795,15 @@ Public Class Form1
                         ' Parm1 carries the logon result. A code outside 0 to 4 shows an empty
                         ' message.
                         Select Case msg.Parm1
-                            Case 0
+                            Case USTATUS.Connected
                                 errstr = "Connected"
-                            Case 1
+                            Case USTATUS.Disconnected
                                 errstr = "Disconnected"
-                            Case 3
+                            Case USTATUS.InvalidPassword
                                 errstr = "Invalid password / usercode"
-                            Case 2
+                            Case USTATUS.InvalidUser
                                 errstr = "Invalid usercode / password"
-                            Case 4
+                            Case USTATUS.RemoteNotEnabled
                                 errstr = "Users Popup setting not enabled"
                         End Select
                         MsgBox(errstr, MsgBoxStyle.Exclamation, "Login Error")
