@@ -693,8 +693,8 @@ Public Class Form1
             ToolButtonConnect.Enabled = False
 
             StatusBar1.Text = "Connect to " & MyOptions.g_Address & " as User " & MyOptions.g_Username
-            ' Connect returning True only starts the logon. The UI is finished when STATUS /
-            ' CONNECTED_TO_SERVER arrives in DisplayMsgOutput, or reset by LOGIN_RESPOND.
+            ' Connect returning True only starts the logon. The UI is finished when ACK_VAR /
+            ' CONNECT_VAR arrives in DisplayMsgOutput, or reset by NAK_VAR.
             If (Cli.Connect(MyOptions.g_Username, MyOptions.g_Password, MyOptions.g_Address, CInt(MyOptions.g_Port))) Then
                 Me.Cursor = Cursors.WaitCursor
                 ToolButtonConnect.Enabled = False
@@ -906,7 +906,7 @@ Public Class Form1
 
     Public Sub UpdateTReeInfo(ByRef msg As EVRELIO.Strucks.Strucks.ALERT_MSG)
         ' DataObj must be set, because its runtime type picks user, group or error-map
-        ' handling. ADD_USER_TO_GROUP and ERRORMAP_INFO change nothing.
+        ' handling. MOD_VAR and ERRORMAP_INFO change nothing.
         If (msg.DataObj.GetType() Is GetType(EVRELIO.Strucks.Strucks.USER_INFO)) Then
             Dim uInfo As EVRELIO.Strucks.Strucks.USER_INFO
             uInfo = CType(msg.DataObj, EVRELIO.Strucks.Strucks.USER_INFO)
