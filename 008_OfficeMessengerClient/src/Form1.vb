@@ -1487,16 +1487,16 @@ Public Class Form1
                     Msgstr = CType(Items.DataObj, String)
                     SubjectStr = Items.Str2
                 ElseIf (Items.DataObj.GetType() Is GetType(SYSTEM_ALERT_MSG)) Then
-                    Dim uInfo2 As SYSTEM_ALERT_MSG
-                    uInfo2 = CType(Items.DataObj, SYSTEM_ALERT_MSG)
-                    Msgstr = uInfo2.Msg
-                    SubjectStr = uInfo2.Subject
+                    Dim alert As SYSTEM_ALERT_MSG
+                    alert = CType(Items.DataObj, SYSTEM_ALERT_MSG)
+                    Msgstr = alert.Msg
+                    SubjectStr = alert.Subject
 
                 ElseIf (Items.DataObj.GetType() Is GetType(FILE_ALERT_MSG)) Then
-                    Dim uInfo2 As FILE_ALERT_MSG
-                    uInfo2 = CType(Items.DataObj, FILE_ALERT_MSG)
-                    Msgstr = uInfo2.Msg
-                    SubjectStr = uInfo2.Str1 & " / " & uInfo2.Str2
+                    Dim alert As FILE_ALERT_MSG
+                    alert = CType(Items.DataObj, FILE_ALERT_MSG)
+                    Msgstr = alert.Msg
+                    SubjectStr = alert.Str1 & " / " & alert.Str2
                 End If
 
                 ' Text typed in a RichTextBox breaks its lines with LF alone.
@@ -1608,16 +1608,16 @@ Public Class Form1
                     Msgstr = CType(Items.DataObj, String)
                     SubjectStr = Items.Str2
                 ElseIf (Items.DataObj.GetType() Is GetType(SYSTEM_ALERT_MSG)) Then
-                    Dim uInfo2 As SYSTEM_ALERT_MSG
-                    uInfo2 = CType(Items.DataObj, SYSTEM_ALERT_MSG)
-                    Msgstr = uInfo2.Msg
-                    SubjectStr = uInfo2.Subject
+                    Dim alert As SYSTEM_ALERT_MSG
+                    alert = CType(Items.DataObj, SYSTEM_ALERT_MSG)
+                    Msgstr = alert.Msg
+                    SubjectStr = alert.Subject
 
                 ElseIf (Items.DataObj.GetType() Is GetType(FILE_ALERT_MSG)) Then
-                    Dim uInfo2 As FILE_ALERT_MSG
-                    uInfo2 = CType(Items.DataObj, FILE_ALERT_MSG)
-                    Msgstr = uInfo2.Msg
-                    SubjectStr = uInfo2.Str1 & " / " & uInfo2.Str2
+                    Dim alert As FILE_ALERT_MSG
+                    alert = CType(Items.DataObj, FILE_ALERT_MSG)
+                    Msgstr = alert.Msg
+                    SubjectStr = alert.Str1 & " / " & alert.Str2
                 End If
 
                 strarray = Msgstr.Split(New String() {LineBreak, ControlChars.Lf}, StringSplitOptions.None)
