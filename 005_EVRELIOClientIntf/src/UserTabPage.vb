@@ -51,7 +51,7 @@ Public Class UserTabPage
     End Sub
 
     ''' <summary>
-    ''' The runtime type of DataObj picks the branch, so DataObj must not be Nothing. Change
+    ''' The runtime type of DataObj picks the branch, so DataObj must not be Nothing. MOD_VAR
     ''' messages and error map messages leave the tree as it is.
     ''' </summary>
     Public Sub UpdateTReeInfo(ByRef msg As ALERT_MSG)
@@ -60,8 +60,8 @@ Public Class UserTabPage
             Dim user As USER_INFO = msg.DataObj
             Dim userSInfo As New UserSessionInfo
             userSInfo.Name = user.LogonName
-            ' Server is required. UpdateTreeUser searches for an existing node only for Server,
-            ' and DelTreeUser removes only for Server.
+            ' IS_SOCKET is required. UpdateTreeUser searches for an existing node only for
+            ' IS_SOCKET, and DelTreeUser removes only for IS_SOCKET.
             userSInfo.From_ID = HDR_ID.IS_SOCKET
             ' Changed falls into the Case Else of UpdateTreeUser, so an existing node gets image
             ' 10.
@@ -98,8 +98,8 @@ Public Class UserTabPage
     End Sub
 
     ''' <summary>
-    ''' Logon, UpdateList and DBase messages are ignored. Info and Update carry one UserSessionInfo,
-    ''' while InfoList carries an array.
+    ''' ACK_VAR, USERLIST_VAR and DBase messages are ignored. CONNECT_VAR and DISCONNECT_VAR carry
+    ''' one UserSessionInfo, while ALLUSERLIST_VAR carries an array.
     ''' </summary>
     Public Sub UpdateSessionInfoObj(ByRef msg As ALERT_MSG)
 
@@ -155,9 +155,9 @@ Public Class UserTabPage
     End Sub
 
     ''' <summary>
-    ''' For an existing node, the image follows the status: Closed 9, Logged 8, anything else 10.
-    ''' Service messages are ignored. A Server message with an unknown name, and any message from
-    ''' another sender, appends a new node.
+    ''' For an existing node, the image follows the status: Disconnected 9, Connected 8, anything
+    ''' else 10. IS_REMOTTING messages are ignored. An IS_SOCKET message with an unknown name, and
+    ''' any message from another sender, appends a new node.
     ''' </summary>
     Public Sub UpdateTreeUser(ByRef uInfo As UserSessionInfo)
         Dim exist As Boolean = False
@@ -367,7 +367,7 @@ Public Class UserTabPage
                 If res = DialogResult.OK Then
                     Dim newUser As USER_INFO = dlg.GetUser
                     Dim u As New UserSessionInfo
-                    ' With From_ID Server, a name that is already in the tree only has its icon
+                    ' With From_ID IS_SOCKET, a name that is already in the tree only has its icon
                     ' updated, so no second node is added.
                     u.From_ID = HDR_ID.IS_SOCKET
                     u.Name = newUser.LogonName
