@@ -234,7 +234,7 @@ Public Class UserTabPage
     ''' Lets a repeated Load only re-expand and reselect instead of adding the root nodes again.
     ''' </summary>
     Dim g_Loaded As Boolean = False
-    Private Sub UserManagerDlg_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub UserTabPage_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If g_Loaded Then
             TreeView1.ExpandAll()
             TreeView1.SelectedNode = hTreeUser
@@ -688,7 +688,7 @@ Public Class UserTabPage
 
     End Sub
 
-    Private Sub TreeView1_AfterSelect1(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles TreeView1.AfterSelect
+    Private Sub TreeView1_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles TreeView1.AfterSelect
         RedrawItem()
     End Sub
     ''' <summary>
@@ -740,7 +740,7 @@ Public Class UserTabPage
     ''' to Group. Error map children get no Send. Handlers are attached to fresh items each time, so
     ''' they do not pile up.
     ''' </summary>
-    Private Sub ContextMenu1_Opening(ByVal sender As Object, ByVal e As System.EventArgs) Handles ContextMenu1.Popup
+    Private Sub ContextMenu1_Popup(ByVal sender As Object, ByVal e As System.EventArgs) Handles ContextMenu1.Popup
         Dim inx As Integer = 0
         ContextMenu1.MenuItems.Clear()
 
