@@ -42,13 +42,13 @@ Public Class NOptionsDlg
 	End Sub
 
 	Private Sub NOptionsDlg_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-		Dim op As OPTION_INFO()
+		Dim opts As OPTION_INFO()
 		Dim item As OPTION_INFO
 		Dim item1 As ListViewItem
-		op = db.GetAllOptions(CatType)
+		opts = db.GetAllOptions(CatType)
 		' When no options are returned the grid stays empty.
-		If (op Is Nothing) Then Exit Sub
-		For Each item In op
+		If (opts Is Nothing) Then Exit Sub
+		For Each item In opts
 			item1 = New ListViewItem
 			' Modify and delete read the record back from Tag, so every row must carry one.
 			item1.Tag = item		'save record
@@ -89,20 +89,20 @@ Public Class NOptionsDlg
 	End Sub
 
 	Private Sub AddIt()
-		Dim a As New OptionsDlg(db, CatType)
-		a.Text = "Custom " + CatType + " Types"
-		a.Label1.Text = "Name"
-		a.Label2.Text = "Number"
+		Dim dlg As New OptionsDlg(db, CatType)
+		dlg.Text = "Custom " + CatType + " Types"
+		dlg.Label1.Text = "Name"
+		dlg.Label2.Text = "Number"
 
-		If (a.ShowDialog() = Windows.Forms.DialogResult.OK) Then
+		If (dlg.ShowDialog() = Windows.Forms.DialogResult.OK) Then
 			Dim item1 As New ListViewItem
-			item1.Tag = a.m_Option		'save record
-			item1.Text = a.m_Option.Type
-			item1.SubItems.Add(a.m_Option.Parm1)
-			item1.SubItems.Add(a.m_Option.Description)
+			item1.Tag = dlg.m_Option		'save record
+			item1.Text = dlg.m_Option.Type
+			item1.SubItems.Add(dlg.m_Option.Parm1)
+			item1.SubItems.Add(dlg.m_Option.Description)
 			ListView1.Items.Add(item1)
 		End If
-		a.Dispose()
+		dlg.Dispose()
 
 	End Sub
 
@@ -111,19 +111,19 @@ Public Class NOptionsDlg
 		Dim item1 As ListViewItem = ListView1.SelectedItems(0)
 		' OptionsDlg edits a copy of this record, which replaces it on OK.
 		Dim opitem As OPTION_INFO = CType(item1.Tag, OPTION_INFO)
-		Dim a As New OptionsDlg(db, opitem)
-		a.Text = "Custom " + CatType + " Types"
-		a.Label1.Text = "Name"
-		a.Label2.Text = "Number"
+		Dim dlg As New OptionsDlg(db, opitem)
+		dlg.Text = "Custom " + CatType + " Types"
+		dlg.Label1.Text = "Name"
+		dlg.Label2.Text = "Number"
 
-		If (a.ShowDialog() = Windows.Forms.DialogResult.OK) Then
+		If (dlg.ShowDialog() = Windows.Forms.DialogResult.OK) Then
 
-			item1.SubItems(0).Text = a.m_Option.Type
-			item1.SubItems(1).Text = a.m_Option.Parm1
-			item1.SubItems(2).Text = a.m_Option.Description
-			item1.Tag = a.m_Option		'save record
+			item1.SubItems(0).Text = dlg.m_Option.Type
+			item1.SubItems(1).Text = dlg.m_Option.Parm1
+			item1.SubItems(2).Text = dlg.m_Option.Description
+			item1.Tag = dlg.m_Option		'save record
 		End If
-		a.Dispose()
+		dlg.Dispose()
 
 	End Sub
 

@@ -76,13 +76,13 @@ Public Class SystemTabPage
 
     Sub FillGroupList()
         'get list of groups and push to combobox
-        Dim User As GROUP_INFO
-        Dim users As GROUP_INFO() = DBObj.GetAllGroups
-        If users Is Nothing Then Exit Sub
+        Dim group As GROUP_INFO
+        Dim groups As GROUP_INFO() = DBObj.GetAllGroups
+        If groups Is Nothing Then Exit Sub
 
-        If users.Length > 0 Then
-            For Each User In users
-                ComboBox5.Items.Add("G-" & User.Name)
+        If groups.Length > 0 Then
+            For Each group In groups
+                ComboBox5.Items.Add("G-" & group.Name)
             Next
         End If
     End Sub

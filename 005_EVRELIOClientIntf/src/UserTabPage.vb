@@ -337,19 +337,19 @@ Public Class UserTabPage
 
     Private Sub FillErrorTree(ByVal tree As TreeNode)
         If DBObj Is Nothing Then Return
-        Dim gInfo() As ERRORMAP_INFO = DBObj.GetAllErrorsMaps
-        If gInfo Is Nothing Then Exit Sub
-        If gInfo.Length > 0 Then
+        Dim maps() As ERRORMAP_INFO = DBObj.GetAllErrorsMaps
+        If maps Is Nothing Then Exit Sub
+        If maps.Length > 0 Then
             Dim hT As TreeNode
-            For Each group As ERRORMAP_INFO In gInfo
+            For Each map As ERRORMAP_INFO In maps
                 hT = New TreeNode
-                hT.Text = group.Name
+                hT.Text = map.Name
                 hT.Tag = 0
                 hT.ImageIndex = 3
                 hT.SelectedImageIndex = 7
                 Dim st As String
                 Try
-                    st = group.Description
+                    st = map.Description
                 Catch e As Exception
                 End Try
                 tree.Nodes.Add(hT)
@@ -388,10 +388,10 @@ Public Class UserTabPage
                     RefreshListView()
                 End If
             Case "Error Map"
-                Dim g As New ErrorMapDlg(DBObj)
-                Dim res As DialogResult = g.ShowDialog
+                Dim dlg As New ErrorMapDlg(DBObj)
+                Dim res As DialogResult = dlg.ShowDialog
                 If res = DialogResult.OK Then
-                    Dim newerrorMap As ERRORMAP_INFO = g.GetErrorMap
+                    Dim newerrorMap As ERRORMAP_INFO = dlg.GetErrorMap
                     ' GetErrorMap may return Nothing. The list is refreshed either way.
                     If Not (newerrorMap Is Nothing) Then
                         Dim hT As New TreeNode(newerrorMap.Name)
@@ -439,10 +439,10 @@ Public Class UserTabPage
         ' matched.
         Select Case TreeView1.SelectedNode.Parent.Text
             Case "Users"
-                Dim gr As New UserPropertyDlg(DBObj, TreeView1.SelectedNode.Text)
-                Dim res As DialogResult = gr.ShowDialog
+                Dim dlg As New UserPropertyDlg(DBObj, TreeView1.SelectedNode.Text)
+                Dim res As DialogResult = dlg.ShowDialog
                 If res = DialogResult.OK Then
-                    Dim newUser As USER_INFO = gr.GetUser
+                    Dim newUser As USER_INFO = dlg.GetUser
                     If Not (newUser Is Nothing) Then
                         ' Renames the node to the saved name, then rebuilds the detail view for
                         ' it.
@@ -462,11 +462,11 @@ Public Class UserTabPage
                     RedrawItem()
                 End If
             Case "Error Map"
-                Dim gr As New ErrorMapDlg(DBObj, TreeView1.SelectedNode.Text)
-                Dim res As DialogResult = gr.ShowDialog
+                Dim dlg As New ErrorMapDlg(DBObj, TreeView1.SelectedNode.Text)
+                Dim res As DialogResult = dlg.ShowDialog
                 If res = DialogResult.OK Then
-                    Dim newGr As ERRORMAP_INFO = gr.GetErrorMap
-                    If Not (newGr Is Nothing) Then TreeView1.SelectedNode.Text = newGr.Name
+                    Dim newMap As ERRORMAP_INFO = dlg.GetErrorMap
+                    If Not (newMap Is Nothing) Then TreeView1.SelectedNode.Text = newMap.Name
                     RefreshListView()
                     RedrawItem()
                 End If
@@ -485,17 +485,17 @@ Public Class UserTabPage
     ''' parent other than "Users" is treated as a group.
     ''' </summary>
     Private Sub SendMessageToUser_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim user2 As String
+        Dim recipient As String
         If DBObj Is Nothing Then Return
 
 
         If TreeView1.SelectedNode.Parent.Text = "Users" Then
-            user2 = "U-" & TreeView1.SelectedNode.Text
+            recipient = "U-" & TreeView1.SelectedNode.Text
         Else
-            user2 = "G-" & TreeView1.SelectedNode.Text
+            recipient = "G-" & TreeView1.SelectedNode.Text
         End If
 
-        Dim sendMsgDlg As New SendMsgDlg(m_Dbinx, DBObj, user2)
+        Dim sendMsgDlg As New SendMsgDlg(m_Dbinx, DBObj, recipient)
         sendMsgDlg.ShowDialog()
 
     End Sub
@@ -540,7 +540,7 @@ Public Class UserTabPage
         m_ListView.Items.Clear()
         m_ListView.Columns.Clear()
 
-        Dim uInfo() As ERRORMAP_INFO = DBObj.GetAllErrorsMaps
+        Dim maps() As ERRORMAP_INFO = DBObj.GetAllErrorsMaps
         Dim c As New ColumnHeader
         Dim d As New ColumnHeader
         Dim e As New ColumnHeader
@@ -554,8 +554,8 @@ Public Class UserTabPage
         f.Text = "Description"
         m_ListView.Columns.Add(f)
 
-        If uInfo Is Nothing OrElse uInfo.Length <= 0 Then Exit Sub
-        For Each erinfo As ERRORMAP_INFO In uInfo
+        If maps Is Nothing OrElse maps.Length <= 0 Then Exit Sub
+        For Each erinfo As ERRORMAP_INFO In maps
             Dim Lvitem As New ListViewItem
             Lvitem.Tag = 0
             Lvitem.ImageIndex = 0
@@ -601,13 +601,13 @@ Public Class UserTabPage
         m_ListView.Columns.Add(d)
 
         If gInfo Is Nothing OrElse gInfo.Length <= 0 Then Exit Sub
-        For Each erinfo As GROUP_INFO In gInfo
+        For Each group As GROUP_INFO In gInfo
             Dim Lvitem As New ListViewItem
-            Lvitem.Text = erinfo.Name
+            Lvitem.Text = group.Name
             Lvitem.Tag = 0
             Lvitem.ImageIndex = 0
             ' A Nothing description adds no cell, so that row has only the Name column.
-            If Not (erinfo.Description Is Nothing) Then Lvitem.SubItems.Add(erinfo.Description)
+            If Not (group.Description Is Nothing) Then Lvitem.SubItems.Add(group.Description)
             m_ListView.Items.Add(Lvitem)
         Next
 
@@ -650,30 +650,30 @@ Public Class UserTabPage
             m_ListView.Columns.Add(v)
 
             If uInfo Is Nothing OrElse uInfo.Length <= 0 Then Exit Sub
-            For Each erinfo As USER_INFO In uInfo
+            For Each user As USER_INFO In uInfo
                 Dim Lvitem As New ListViewItem
                 Lvitem.UseItemStyleForSubItems = True
                 Lvitem.Tag = 0
                 Lvitem.ImageIndex = 0
-                Lvitem.Text = erinfo.LogonName
-                Lvitem.SubItems.Add(erinfo.FirstName)
-                Lvitem.SubItems.Add(erinfo.LastName)
-                Lvitem.SubItems.Add(erinfo.Description)
+                Lvitem.Text = user.LogonName
+                Lvitem.SubItems.Add(user.FirstName)
+                Lvitem.SubItems.Add(user.LastName)
+                Lvitem.SubItems.Add(user.Description)
 
                 Lvitem.Checked = True
                 ' A sub-item is always added, "X" or blank, so the Email, Text and Popup cells
                 ' stay under their headers.
-                If erinfo.Email_Send Then
+                If user.Email_Send Then
                     Lvitem.SubItems.Add("X")
                 Else
                     Lvitem.SubItems.Add("")
                 End If
-                If erinfo.Text_Send Then
+                If user.Text_Send Then
                     Lvitem.SubItems.Add("X")
                 Else
                     Lvitem.SubItems.Add("")
                 End If
-                If erinfo.Popup_Send Then
+                If user.Popup_Send Then
                     Lvitem.SubItems.Add("X")
                 Else
                     Lvitem.SubItems.Add("")
@@ -786,8 +786,8 @@ Public Class UserTabPage
     End Sub
     Private Sub AddUsersToGroup_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         If DBObj Is Nothing Then Return
-        Dim sendMsgDlg As New GroupAddUsers(DBObj, TreeView1.SelectedNode.Text)
-        sendMsgDlg.ShowDialog()
+        Dim dlg As New GroupAddUsers(DBObj, TreeView1.SelectedNode.Text)
+        dlg.ShowDialog()
     End Sub
 
     ''' <summary>
