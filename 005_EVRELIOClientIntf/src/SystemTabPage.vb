@@ -134,7 +134,7 @@ Public Class SystemTabPage
         DBObj.SendSystemAlertMsg(m_DBinx, msg)
         RaiseEvent LbText("Message Sent")
         ' After sending sequence 5, the box shows 6 for the next message.
-        TextBox5.Text = CInt(msg.Sequence + 1)
+        TextBox5.Text = msg.Sequence + 1
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
