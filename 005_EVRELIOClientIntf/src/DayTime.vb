@@ -95,7 +95,6 @@ Public Class DayTime
     Private Sub Ptr_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Ptr.MouseUp
         Dim lsender As System.Windows.Forms.Label
         lsender = CType(sender, Label)
-        Dim t As Integer
         timeout = 99
 
         If Mid(lsender.Name, 1, 3) = "Lts" Then
@@ -132,12 +131,10 @@ Public Class DayTime
         lsender = CType(sender, Label)
 
         If mup >= 0 And mdown >= 0 Then
-            Dim t As Integer          ' Temp Switch Variable
             Dim ristart As Integer    ' Starting Row Index
             Dim riend As Integer      ' Ending Row Index
             Dim cistart As Integer    ' Starting Column Index
             Dim ciend As Integer      ' Ending Column Index
-            Dim cn As Integer         ' Current Control Number in loop
             Dim ri As Integer         ' Row Index
             Dim ci As Integer         ' Column Index
             ri = Mid(lsender.Name, 4, 1)

@@ -60,7 +60,6 @@ Partial Public Class GroupAddUsers
     Private Sub AddBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddBtn.Click
         Dim selIt As ListView.SelectedListViewItemCollection = GroupsList.SelectedItems
         Dim it As ListViewItem
-        Dim TotalCount As Double = 0
         Dim LV As ListViewItem
         For Each it In selIt
             ' Only non-members (image -1) are copied, so a user never appears twice in UsersList.
@@ -100,7 +99,6 @@ Partial Public Class GroupAddUsers
         Dim li As ListViewItem
         Dim it As USER_INFO
         For Each li In GroupsList.Items
-            Dim col As Color = Color.Yellow
             ' The stored record is fetched so that only this group's flag is set here before it is
             ' written back.
             it = db.GetUser(li.Text)

@@ -154,7 +154,6 @@ Public Class UserGroupSelectionDlg
         Dim selitems As System.Windows.Forms.ListView.SelectedListViewItemCollection
         selitems = GroupsList.SelectedItems
         Dim selitem As ListViewItem
-        Dim length As Double = 0
 
         For Each selitem In selitems
             ' Both panes point at the same ItemInfo, so this flag is shared between them and stops

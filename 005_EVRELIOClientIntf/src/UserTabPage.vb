@@ -141,7 +141,6 @@ Public Class UserTabPage
     ''' the loop from indexing past the shrunken collection.
     ''' </summary>
     Public Sub DelTreeUser(ByRef uInfo As UserSessionInfo)
-        Dim hTree As TreeNode() = Nothing
         If uInfo.From_ID = HDR_ID.IS_REMOTTING Then Return
         If uInfo.From_ID = HDR_ID.IS_SOCKET Then
             For i As Integer = 0 To hTreeUser.Nodes.Count - 1
@@ -160,9 +159,7 @@ Public Class UserTabPage
     ''' any message from another sender, appends a new node.
     ''' </summary>
     Public Sub UpdateTreeUser(ByRef uInfo As UserSessionInfo)
-        Dim exist As Boolean = False
         Dim hTree As TreeNode
-        Dim hTree2 As TreeNode() = Nothing
         If uInfo.From_ID = HDR_ID.IS_REMOTTING Then Return
 
         If uInfo.From_ID = HDR_ID.IS_SOCKET Then
@@ -197,7 +194,6 @@ Public Class UserTabPage
     ''' Removes the first match only, then returns before the indexes shift.
     ''' </summary>
     Public Sub DelTreeGroup(ByRef Name As String)
-        Dim hTree As TreeNode()
 
         For i As Integer = 0 To hTreeGroup.Nodes.Count - 1
             If hTreeGroup.Nodes(i).Text = Name Then
@@ -212,9 +208,6 @@ Public Class UserTabPage
     ''' Adding an existing name does nothing. Images 2 and 6 match those used by FillGroupTree.
     ''' </summary>
     Public Sub UpdateTreeGroup(ByRef Name As String)
-        Dim exist As Boolean = False
-        Dim hTree As TreeNode
-        Dim hTree2 As TreeNode() = Nothing
 
         For i As Integer = 0 To hTreeGroup.Nodes.Count - 1
             If hTreeGroup.Nodes(i).Text = Name Then
@@ -324,11 +317,6 @@ Public Class UserTabPage
                 hT.Tag = 0
                 hT.ImageIndex = 2
                 hT.SelectedImageIndex = 6
-                Try
-
-                    Dim st As String = group.Description
-                Catch e As Exception
-                End Try
 
                 tree.Nodes.Add(hT)
             Next
@@ -347,11 +335,6 @@ Public Class UserTabPage
                 hT.Tag = 0
                 hT.ImageIndex = 3
                 hT.SelectedImageIndex = 7
-                Dim st As String
-                Try
-                    st = map.Description
-                Catch e As Exception
-                End Try
                 tree.Nodes.Add(hT)
             Next
         End If
@@ -741,7 +724,6 @@ Public Class UserTabPage
     ''' they do not pile up.
     ''' </summary>
     Private Sub ContextMenu1_Popup(ByVal sender As Object, ByVal e As System.EventArgs) Handles ContextMenu1.Popup
-        Dim inx As Integer = 0
         ContextMenu1.MenuItems.Clear()
 
         Select Case TreeView1.SelectedNode.Text
