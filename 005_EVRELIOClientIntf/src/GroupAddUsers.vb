@@ -77,18 +77,18 @@ Partial Public Class GroupAddUsers
     Private Sub DelBtn_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DelBtn.Click
         Dim selIt As ListView.SelectedListViewItemCollection = UsersList.SelectedItems
         Dim it As ListViewItem
-        Dim LI As Integer
+        Dim i As Integer
         For Each it In selIt
             UsersList.Items.Remove(it)
             ' The match is by logon name. Resetting the image to -1 lets AddBtn add the user
             ' again.
-            For LI = 0 To GroupsList.Items.Count - 1
-                If GroupsList.Items(LI).Text = it.Text Then
-                    GroupsList.Items(LI).BackColor = Color.White
-                    GroupsList.Items(LI).ImageIndex = -1
-                    GroupsList.Items(LI).Checked = False
+            For i = 0 To GroupsList.Items.Count - 1
+                If GroupsList.Items(i).Text = it.Text Then
+                    GroupsList.Items(i).BackColor = Color.White
+                    GroupsList.Items(i).ImageIndex = -1
+                    GroupsList.Items(i).Checked = False
                 End If
-            Next LI
+            Next i
         Next it
     End Sub
     ''' <summary>
