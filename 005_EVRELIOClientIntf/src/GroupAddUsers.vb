@@ -60,7 +60,6 @@ Partial Public Class GroupAddUsers
     Private Sub AddBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddBtn.Click
         Dim selIt As ListView.SelectedListViewItemCollection = GroupsList.SelectedItems
         Dim it As ListViewItem
-        Dim TotalCount As Double = 0
         Dim LV As ListViewItem
         For Each it In selIt
             ' Only non-members (image -1) are copied, so a user never appears twice in UsersList.
@@ -78,18 +77,18 @@ Partial Public Class GroupAddUsers
     Private Sub DelBtn_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DelBtn.Click
         Dim selIt As ListView.SelectedListViewItemCollection = UsersList.SelectedItems
         Dim it As ListViewItem
-        Dim LI As Integer
+        Dim i As Integer
         For Each it In selIt
             UsersList.Items.Remove(it)
             ' The match is by logon name. Resetting the image to -1 lets AddBtn add the user
             ' again.
-            For LI = 0 To GroupsList.Items.Count - 1
-                If GroupsList.Items(LI).Text = it.Text Then
-                    GroupsList.Items(LI).BackColor = Color.White
-                    GroupsList.Items(LI).ImageIndex = -1
-                    GroupsList.Items(LI).Checked = False
+            For i = 0 To GroupsList.Items.Count - 1
+                If GroupsList.Items(i).Text = it.Text Then
+                    GroupsList.Items(i).BackColor = Color.White
+                    GroupsList.Items(i).ImageIndex = -1
+                    GroupsList.Items(i).Checked = False
                 End If
-            Next LI
+            Next i
         Next it
     End Sub
     ''' <summary>
@@ -100,7 +99,6 @@ Partial Public Class GroupAddUsers
         Dim li As ListViewItem
         Dim it As USER_INFO
         For Each li In GroupsList.Items
-            Dim col As Color = Color.Yellow
             ' The stored record is fetched so that only this group's flag is set here before it is
             ' written back.
             it = db.GetUser(li.Text)

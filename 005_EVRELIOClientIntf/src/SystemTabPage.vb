@@ -76,13 +76,13 @@ Public Class SystemTabPage
 
     Sub FillGroupList()
         'get list of groups and push to combobox
-        Dim User As GROUP_INFO
-        Dim users As GROUP_INFO() = DBObj.GetAllGroups
-        If users Is Nothing Then Exit Sub
+        Dim group As GROUP_INFO
+        Dim groups As GROUP_INFO() = DBObj.GetAllGroups
+        If groups Is Nothing Then Exit Sub
 
-        If users.Length > 0 Then
-            For Each User In users
-                ComboBox5.Items.Add("G-" & User.Name)
+        If groups.Length > 0 Then
+            For Each group In groups
+                ComboBox5.Items.Add("G-" & group.Name)
             Next
         End If
     End Sub
@@ -134,7 +134,7 @@ Public Class SystemTabPage
         DBObj.SendSystemAlertMsg(m_DBinx, msg)
         RaiseEvent LbText("Message Sent")
         ' After sending sequence 5, the box shows 6 for the next message.
-        TextBox5.Text = CInt(msg.Sequence + 1)
+        TextBox5.Text = msg.Sequence + 1
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click

@@ -51,7 +51,7 @@ Public Class UserTabPage
     End Sub
 
     ''' <summary>
-    ''' The runtime type of DataObj picks the branch, so DataObj must not be Nothing. Change
+    ''' The runtime type of DataObj picks the branch, so DataObj must not be Nothing. MOD_VAR
     ''' messages and error map messages leave the tree as it is.
     ''' </summary>
     Public Sub UpdateTReeInfo(ByRef msg As ALERT_MSG)
@@ -60,8 +60,8 @@ Public Class UserTabPage
             Dim user As USER_INFO = msg.DataObj
             Dim userSInfo As New UserSessionInfo
             userSInfo.Name = user.LogonName
-            ' Server is required. UpdateTreeUser searches for an existing node only for Server,
-            ' and DelTreeUser removes only for Server.
+            ' IS_SOCKET is required. UpdateTreeUser searches for an existing node only for
+            ' IS_SOCKET, and DelTreeUser removes only for IS_SOCKET.
             userSInfo.From_ID = HDR_ID.IS_SOCKET
             ' Changed falls into the Case Else of UpdateTreeUser, so an existing node gets image
             ' 10.
@@ -98,8 +98,8 @@ Public Class UserTabPage
     End Sub
 
     ''' <summary>
-    ''' Logon, UpdateList and DBase messages are ignored. Info and Update carry one UserSessionInfo,
-    ''' while InfoList carries an array.
+    ''' ACK_VAR, USERLIST_VAR and DBase messages are ignored. CONNECT_VAR and DISCONNECT_VAR carry
+    ''' one UserSessionInfo, while ALLUSERLIST_VAR carries an array.
     ''' </summary>
     Public Sub UpdateSessionInfoObj(ByRef msg As ALERT_MSG)
 
@@ -141,7 +141,6 @@ Public Class UserTabPage
     ''' the loop from indexing past the shrunken collection.
     ''' </summary>
     Public Sub DelTreeUser(ByRef uInfo As UserSessionInfo)
-        Dim hTree As TreeNode() = Nothing
         If uInfo.From_ID = HDR_ID.IS_REMOTTING Then Return
         If uInfo.From_ID = HDR_ID.IS_SOCKET Then
             For i As Integer = 0 To hTreeUser.Nodes.Count - 1
@@ -155,14 +154,12 @@ Public Class UserTabPage
     End Sub
 
     ''' <summary>
-    ''' For an existing node, the image follows the status: Closed 9, Logged 8, anything else 10.
-    ''' Service messages are ignored. A Server message with an unknown name, and any message from
-    ''' another sender, appends a new node.
+    ''' For an existing node, the image follows the status: Disconnected 9, Connected 8, anything
+    ''' else 10. IS_REMOTTING messages are ignored. An IS_SOCKET message with an unknown name, and
+    ''' any message from another sender, appends a new node.
     ''' </summary>
     Public Sub UpdateTreeUser(ByRef uInfo As UserSessionInfo)
-        Dim exist As Boolean = False
         Dim hTree As TreeNode
-        Dim hTree2 As TreeNode() = Nothing
         If uInfo.From_ID = HDR_ID.IS_REMOTTING Then Return
 
         If uInfo.From_ID = HDR_ID.IS_SOCKET Then
@@ -197,7 +194,6 @@ Public Class UserTabPage
     ''' Removes the first match only, then returns before the indexes shift.
     ''' </summary>
     Public Sub DelTreeGroup(ByRef Name As String)
-        Dim hTree As TreeNode()
 
         For i As Integer = 0 To hTreeGroup.Nodes.Count - 1
             If hTreeGroup.Nodes(i).Text = Name Then
@@ -212,9 +208,6 @@ Public Class UserTabPage
     ''' Adding an existing name does nothing. Images 2 and 6 match those used by FillGroupTree.
     ''' </summary>
     Public Sub UpdateTreeGroup(ByRef Name As String)
-        Dim exist As Boolean = False
-        Dim hTree As TreeNode
-        Dim hTree2 As TreeNode() = Nothing
 
         For i As Integer = 0 To hTreeGroup.Nodes.Count - 1
             If hTreeGroup.Nodes(i).Text = Name Then
@@ -234,7 +227,7 @@ Public Class UserTabPage
     ''' Lets a repeated Load only re-expand and reselect instead of adding the root nodes again.
     ''' </summary>
     Dim g_Loaded As Boolean = False
-    Private Sub UserManagerDlg_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub UserTabPage_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If g_Loaded Then
             TreeView1.ExpandAll()
             TreeView1.SelectedNode = hTreeUser
@@ -324,11 +317,6 @@ Public Class UserTabPage
                 hT.Tag = 0
                 hT.ImageIndex = 2
                 hT.SelectedImageIndex = 6
-                Try
-
-                    Dim st As String = group.Description
-                Catch e As Exception
-                End Try
 
                 tree.Nodes.Add(hT)
             Next
@@ -337,21 +325,16 @@ Public Class UserTabPage
 
     Private Sub FillErrorTree(ByVal tree As TreeNode)
         If DBObj Is Nothing Then Return
-        Dim gInfo() As ERRORMAP_INFO = DBObj.GetAllErrorsMaps
-        If gInfo Is Nothing Then Exit Sub
-        If gInfo.Length > 0 Then
+        Dim maps() As ERRORMAP_INFO = DBObj.GetAllErrorsMaps
+        If maps Is Nothing Then Exit Sub
+        If maps.Length > 0 Then
             Dim hT As TreeNode
-            For Each group As ERRORMAP_INFO In gInfo
+            For Each map As ERRORMAP_INFO In maps
                 hT = New TreeNode
-                hT.Text = group.Name
+                hT.Text = map.Name
                 hT.Tag = 0
                 hT.ImageIndex = 3
                 hT.SelectedImageIndex = 7
-                Dim st As String
-                Try
-                    st = group.Description
-                Catch e As Exception
-                End Try
                 tree.Nodes.Add(hT)
             Next
         End If
@@ -367,7 +350,7 @@ Public Class UserTabPage
                 If res = DialogResult.OK Then
                     Dim newUser As USER_INFO = dlg.GetUser
                     Dim u As New UserSessionInfo
-                    ' With From_ID Server, a name that is already in the tree only has its icon
+                    ' With From_ID IS_SOCKET, a name that is already in the tree only has its icon
                     ' updated, so no second node is added.
                     u.From_ID = HDR_ID.IS_SOCKET
                     u.Name = newUser.LogonName
@@ -388,10 +371,10 @@ Public Class UserTabPage
                     RefreshListView()
                 End If
             Case "Error Map"
-                Dim g As New ErrorMapDlg(DBObj)
-                Dim res As DialogResult = g.ShowDialog
+                Dim dlg As New ErrorMapDlg(DBObj)
+                Dim res As DialogResult = dlg.ShowDialog
                 If res = DialogResult.OK Then
-                    Dim newerrorMap As ERRORMAP_INFO = g.GetErrorMap
+                    Dim newerrorMap As ERRORMAP_INFO = dlg.GetErrorMap
                     ' GetErrorMap may return Nothing. The list is refreshed either way.
                     If Not (newerrorMap Is Nothing) Then
                         Dim hT As New TreeNode(newerrorMap.Name)
@@ -439,10 +422,10 @@ Public Class UserTabPage
         ' matched.
         Select Case TreeView1.SelectedNode.Parent.Text
             Case "Users"
-                Dim gr As New UserPropertyDlg(DBObj, TreeView1.SelectedNode.Text)
-                Dim res As DialogResult = gr.ShowDialog
+                Dim dlg As New UserPropertyDlg(DBObj, TreeView1.SelectedNode.Text)
+                Dim res As DialogResult = dlg.ShowDialog
                 If res = DialogResult.OK Then
-                    Dim newUser As USER_INFO = gr.GetUser
+                    Dim newUser As USER_INFO = dlg.GetUser
                     If Not (newUser Is Nothing) Then
                         ' Renames the node to the saved name, then rebuilds the detail view for
                         ' it.
@@ -462,11 +445,11 @@ Public Class UserTabPage
                     RedrawItem()
                 End If
             Case "Error Map"
-                Dim gr As New ErrorMapDlg(DBObj, TreeView1.SelectedNode.Text)
-                Dim res As DialogResult = gr.ShowDialog
+                Dim dlg As New ErrorMapDlg(DBObj, TreeView1.SelectedNode.Text)
+                Dim res As DialogResult = dlg.ShowDialog
                 If res = DialogResult.OK Then
-                    Dim newGr As ERRORMAP_INFO = gr.GetErrorMap
-                    If Not (newGr Is Nothing) Then TreeView1.SelectedNode.Text = newGr.Name
+                    Dim newMap As ERRORMAP_INFO = dlg.GetErrorMap
+                    If Not (newMap Is Nothing) Then TreeView1.SelectedNode.Text = newMap.Name
                     RefreshListView()
                     RedrawItem()
                 End If
@@ -485,17 +468,17 @@ Public Class UserTabPage
     ''' parent other than "Users" is treated as a group.
     ''' </summary>
     Private Sub SendMessageToUser_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim user2 As String
+        Dim recipient As String
         If DBObj Is Nothing Then Return
 
 
         If TreeView1.SelectedNode.Parent.Text = "Users" Then
-            user2 = "U-" & TreeView1.SelectedNode.Text
+            recipient = "U-" & TreeView1.SelectedNode.Text
         Else
-            user2 = "G-" & TreeView1.SelectedNode.Text
+            recipient = "G-" & TreeView1.SelectedNode.Text
         End If
 
-        Dim sendMsgDlg As New SendMsgDlg(m_Dbinx, DBObj, user2)
+        Dim sendMsgDlg As New SendMsgDlg(m_Dbinx, DBObj, recipient)
         sendMsgDlg.ShowDialog()
 
     End Sub
@@ -540,7 +523,7 @@ Public Class UserTabPage
         m_ListView.Items.Clear()
         m_ListView.Columns.Clear()
 
-        Dim uInfo() As ERRORMAP_INFO = DBObj.GetAllErrorsMaps
+        Dim maps() As ERRORMAP_INFO = DBObj.GetAllErrorsMaps
         Dim c As New ColumnHeader
         Dim d As New ColumnHeader
         Dim e As New ColumnHeader
@@ -554,8 +537,8 @@ Public Class UserTabPage
         f.Text = "Description"
         m_ListView.Columns.Add(f)
 
-        If uInfo Is Nothing OrElse uInfo.Length <= 0 Then Exit Sub
-        For Each erinfo As ERRORMAP_INFO In uInfo
+        If maps Is Nothing OrElse maps.Length <= 0 Then Exit Sub
+        For Each erinfo As ERRORMAP_INFO In maps
             Dim Lvitem As New ListViewItem
             Lvitem.Tag = 0
             Lvitem.ImageIndex = 0
@@ -601,13 +584,13 @@ Public Class UserTabPage
         m_ListView.Columns.Add(d)
 
         If gInfo Is Nothing OrElse gInfo.Length <= 0 Then Exit Sub
-        For Each erinfo As GROUP_INFO In gInfo
+        For Each group As GROUP_INFO In gInfo
             Dim Lvitem As New ListViewItem
-            Lvitem.Text = erinfo.Name
+            Lvitem.Text = group.Name
             Lvitem.Tag = 0
             Lvitem.ImageIndex = 0
             ' A Nothing description adds no cell, so that row has only the Name column.
-            If Not (erinfo.Description Is Nothing) Then Lvitem.SubItems.Add(erinfo.Description)
+            If Not (group.Description Is Nothing) Then Lvitem.SubItems.Add(group.Description)
             m_ListView.Items.Add(Lvitem)
         Next
 
@@ -650,30 +633,30 @@ Public Class UserTabPage
             m_ListView.Columns.Add(v)
 
             If uInfo Is Nothing OrElse uInfo.Length <= 0 Then Exit Sub
-            For Each erinfo As USER_INFO In uInfo
+            For Each user As USER_INFO In uInfo
                 Dim Lvitem As New ListViewItem
                 Lvitem.UseItemStyleForSubItems = True
                 Lvitem.Tag = 0
                 Lvitem.ImageIndex = 0
-                Lvitem.Text = erinfo.LogonName
-                Lvitem.SubItems.Add(erinfo.FirstName)
-                Lvitem.SubItems.Add(erinfo.LastName)
-                Lvitem.SubItems.Add(erinfo.Description)
+                Lvitem.Text = user.LogonName
+                Lvitem.SubItems.Add(user.FirstName)
+                Lvitem.SubItems.Add(user.LastName)
+                Lvitem.SubItems.Add(user.Description)
 
                 Lvitem.Checked = True
                 ' A sub-item is always added, "X" or blank, so the Email, Text and Popup cells
                 ' stay under their headers.
-                If erinfo.Email_Send Then
+                If user.Email_Send Then
                     Lvitem.SubItems.Add("X")
                 Else
                     Lvitem.SubItems.Add("")
                 End If
-                If erinfo.Text_Send Then
+                If user.Text_Send Then
                     Lvitem.SubItems.Add("X")
                 Else
                     Lvitem.SubItems.Add("")
                 End If
-                If erinfo.Popup_Send Then
+                If user.Popup_Send Then
                     Lvitem.SubItems.Add("X")
                 Else
                     Lvitem.SubItems.Add("")
@@ -688,7 +671,7 @@ Public Class UserTabPage
 
     End Sub
 
-    Private Sub TreeView1_AfterSelect1(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles TreeView1.AfterSelect
+    Private Sub TreeView1_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles TreeView1.AfterSelect
         RedrawItem()
     End Sub
     ''' <summary>
@@ -740,8 +723,7 @@ Public Class UserTabPage
     ''' to Group. Error map children get no Send. Handlers are attached to fresh items each time, so
     ''' they do not pile up.
     ''' </summary>
-    Private Sub ContextMenu1_Opening(ByVal sender As Object, ByVal e As System.EventArgs) Handles ContextMenu1.Popup
-        Dim inx As Integer = 0
+    Private Sub ContextMenu1_Popup(ByVal sender As Object, ByVal e As System.EventArgs) Handles ContextMenu1.Popup
         ContextMenu1.MenuItems.Clear()
 
         Select Case TreeView1.SelectedNode.Text
@@ -786,8 +768,8 @@ Public Class UserTabPage
     End Sub
     Private Sub AddUsersToGroup_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         If DBObj Is Nothing Then Return
-        Dim sendMsgDlg As New GroupAddUsers(DBObj, TreeView1.SelectedNode.Text)
-        sendMsgDlg.ShowDialog()
+        Dim dlg As New GroupAddUsers(DBObj, TreeView1.SelectedNode.Text)
+        dlg.ShowDialog()
     End Sub
 
     ''' <summary>
