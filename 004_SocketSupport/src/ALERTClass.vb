@@ -71,8 +71,8 @@ Public Class ALERTClass
   ResponseMsg.FileNbr = 1
   ResponseMsg.FileName = ""
   ResponseMsg.StatusDate = Now()
-  ResponseMsg.Category = 0
-  ResponseMsg.ErrorCode = 0
+  ResponseMsg.Category = CAT_CODE.General
+  ResponseMsg.ErrorCode = ERROR_CODE.e_Info
   ResponseMsg.Str1 = ""
   ResponseMsg.Str2 = "THREAD STARTED"
   ResponseMsg.Msg = ""
@@ -114,7 +114,7 @@ Public Class ALERTClass
    Loop
    ResponseMsg.FileNbr = -1
    ResponseMsg.StatusDate = Now()
-   ResponseMsg.Category = 0
+   ResponseMsg.Category = CAT_CODE.General
    ResponseMsg.Str2 = "THREAD END"
    ResponceQueue.Enqueue(ResponseMsg)
 
@@ -124,7 +124,7 @@ Public Class ALERTClass
   Catch ex As Exception
    ResponseMsg.FileNbr = -1
    ResponseMsg.StatusDate = Now()
-   ResponseMsg.Category = 0
+   ResponseMsg.Category = CAT_CODE.General
    ResponseMsg.Str2 = ex.Message.ToString()
    ResponceQueue.Enqueue(ResponseMsg)
    Me.Display("Dispatch Trapped Error")
