@@ -125,7 +125,7 @@ Public Class ALERTClass
    ResponseMsg.FileNbr = -1
    ResponseMsg.StatusDate = Now()
    ResponseMsg.Category = CAT_CODE.General
-   ResponseMsg.Str2 = ex.Message.ToString()
+   ResponseMsg.Str2 = ex.Message
    ResponceQueue.Enqueue(ResponseMsg)
    Me.Display("Dispatch Trapped Error")
 

@@ -61,7 +61,7 @@ Public Class NetSocketClass
    SendConnect(m_UserName, m_Password)
 
   Catch ex As SocketException
-   ErrorMsg2 = ex.Message.ToString()
+   ErrorMsg2 = ex.Message
    RaiseEvent SockError(ErrorMsg2, m_SessionID)
    Return False
   End Try
