@@ -20,7 +20,7 @@ Public Class NetSocketClass
  Dim m_BufLen As Int32
  Dim m_GotHdr As Boolean
  Dim m_HdrLen As Int32
- Public ErrorMsg2 As String
+ Public ErrorMsg As String
  Public Event SockRcvMsg(ByRef var As Object, ByRef Index As Integer)
  Public Event SockError(ByVal var As String, ByVal Index As Integer)
 
@@ -61,8 +61,8 @@ Public Class NetSocketClass
    SendConnect(m_UserName, m_Password)
 
   Catch ex As SocketException
-   ErrorMsg2 = ex.Message
-   RaiseEvent SockError(ErrorMsg2, m_SessionID)
+   ErrorMsg = ex.Message
+   RaiseEvent SockError(ErrorMsg, m_SessionID)
    Return False
   End Try
 
@@ -345,9 +345,9 @@ Public Class NetSocketClass
       inMsg = DirectCast(formatter.Deserialize(stream), ALERT_MSG)
       ProcessAlertMsg(inMsg)
      Catch e As SerializationException
-      ErrorMsg2 = e.ToString()
+      ErrorMsg = e.ToString()
       DisConnect()
-      RaiseEvent SockError(ErrorMsg2, m_SessionID)
+      RaiseEvent SockError(ErrorMsg, m_SessionID)
      Finally
 
      End Try
@@ -368,9 +368,9 @@ Public Class NetSocketClass
 
 
   Catch Ex As Exception
-   ErrorMsg2 = Ex.ToString()
+   ErrorMsg = Ex.ToString()
    DisConnect()
-   RaiseEvent SockError(ErrorMsg2, m_SessionID)
+   RaiseEvent SockError(ErrorMsg, m_SessionID)
   End Try
  End Sub
 

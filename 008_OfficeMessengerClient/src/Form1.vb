@@ -724,7 +724,7 @@ Public Class Form1
 
                 Return True
             Else
-                StatusBar1.Text = Cli.ErrorMsg2
+                StatusBar1.Text = Cli.ErrorMsg
             End If
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "Exception Error")
