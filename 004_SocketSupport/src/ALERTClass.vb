@@ -36,13 +36,13 @@ Public Class ALERTClass
 
  Private Sub ReceiveMsg(ByRef obj As Object, ByRef index As Integer) Handles Cli.SockRcvMsg
   Dim Al As ALERT_MSG
-  Dim Hdr, tr As String
+  Dim Hdr, text As String
 
   Al = DirectCast(obj, ALERT_MSG)
   Hdr = "SID={7},Type={0},Var={1},OType={2},OVar={3},S1={4},D1={5},P1={6}"
-  tr = String.Format(Hdr, Al.Msg_Type, Al.Msg_Var, _
+  text = String.Format(Hdr, Al.Msg_Type, Al.Msg_Var, _
                      Al.OMsg_Type, Al.OMsg_Var, Al.Src_1, Al.Dest_1, Al.Parm1, Al.Src_ID)
-  RaiseEvent DisplayMessage(tr)
+  RaiseEvent DisplayMessage(text)
  End Sub
 
  Public Sub StopIt()

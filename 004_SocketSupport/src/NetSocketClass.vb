@@ -136,18 +136,18 @@ Public Class NetSocketClass
  End Sub
 
  Public Sub SendConnect(ByVal name As String, ByVal pass As String)
-  Dim vi, v2 As System.Diagnostics.FileVersionInfo
+  Dim appVersion, libVersion As System.Diagnostics.FileVersionInfo
   Try
    Dim ap As AppDomain = AppDomain.CurrentDomain
-   vi = System.Diagnostics.FileVersionInfo.GetVersionInfo(ap.BaseDirectory & ap.FriendlyName)
-   v2 = System.Diagnostics.FileVersionInfo.GetVersionInfo(ap.BaseDirectory & "SocketSupport.dll")
+   appVersion = System.Diagnostics.FileVersionInfo.GetVersionInfo(ap.BaseDirectory & ap.FriendlyName)
+   libVersion = System.Diagnostics.FileVersionInfo.GetVersionInfo(ap.BaseDirectory & "SocketSupport.dll")
   Catch ex As Exception
   End Try
   If Not MySock Is Nothing Then
    Dim msg As New ALERT_MSG
 
-   If Not vi Is Nothing Then msg.Str1 = vi.FileVersion
-   If Not v2 Is Nothing Then msg.Str2 = v2.FileVersion
+   If Not appVersion Is Nothing Then msg.Str1 = appVersion.FileVersion
+   If Not libVersion Is Nothing Then msg.Str2 = libVersion.FileVersion
    msg.Src_ID = HDR_ID.IS_SOCKET
    msg.Dest_ID = HDR_ID.IS_DISPATCH
    msg.Src_1 = m_SessionID
@@ -277,17 +277,17 @@ Public Class NetSocketClass
 
  Private Sub WriteAlertMsg(ByRef MySock As Socket, ByRef msg As ALERT_MSG)
   Dim bytes(9998) As Byte
-  Dim bytesI(4) As Byte
+  Dim hdrBytes(4) As Byte
   Dim stream = New MemoryStream(bytes)
   Dim formatter = New BinaryFormatter
   Try
 
    formatter.Serialize(stream, msg)
-   Dim L As Int32 = stream.Position()
-   bytesI = System.Text.Encoding.UTF8.GetBytes(L.ToString())
-   ReDim Preserve bytesI(3)
-   MySock.Send(bytesI, 4, SocketFlags.None)
-   MySock.Send(bytes, L, SocketFlags.None)
+   Dim msgLen As Int32 = stream.Position()
+   hdrBytes = System.Text.Encoding.UTF8.GetBytes(msgLen.ToString())
+   ReDim Preserve hdrBytes(3)
+   MySock.Send(hdrBytes, 4, SocketFlags.None)
+   MySock.Send(bytes, msgLen, SocketFlags.None)
 
   Catch e As SocketException
    Console.WriteLine("Failed to serialize. Reason: " & e.Message)
