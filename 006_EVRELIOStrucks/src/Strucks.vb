@@ -122,11 +122,11 @@ Public Class MySettings
             ' that CBool or CInt rejects stops loading at that point. Fields already read keep
             ' their file values and the rest keep the defaults set above.
             doc.Load(name + ".XML")
-            Dim xt As XmlElement
+            Dim root As XmlElement
             Dim nodelist As XmlNodeList
 
-            xt = doc.DocumentElement
-            nodelist = xt.SelectNodes("/Config/General")
+            root = doc.DocumentElement
+            nodelist = root.SelectNodes("/Config/General")
             ' If an element appears more than once, each match is applied in turn and the last
             ' one wins.
             For Each node In nodelist
@@ -135,7 +135,7 @@ Public Class MySettings
                     MasterEmailAccount = Att.InnerText
                 End If
             Next
-            nodelist = xt.SelectNodes("/Config/POP3")
+            nodelist = root.SelectNodes("/Config/POP3")
             For Each node In nodelist
                 Att = node.Attributes.GetNamedItem("POP3Secure")
                 If (Not Att Is Nothing) Then
@@ -158,7 +158,7 @@ Public Class MySettings
                     POP3Port = CInt(Att.InnerText)
                 End If
             Next
-            nodelist = xt.SelectNodes("/Config/SMTP")
+            nodelist = root.SelectNodes("/Config/SMTP")
             For Each node In nodelist
                 Att = node.Attributes.GetNamedItem("SMTPSecure")
                 If (Not Att Is Nothing) Then
@@ -181,14 +181,14 @@ Public Class MySettings
                     SMTPPort = CInt(Att.InnerText)
                 End If
             Next
-            nodelist = xt.SelectNodes("/Config/Socket")
+            nodelist = root.SelectNodes("/Config/Socket")
             For Each node In nodelist
                 Att = node.Attributes.GetNamedItem("Port")
                 If (Not Att Is Nothing) Then
                     ListenPort = CInt(Att.InnerText)
                 End If
             Next
-            nodelist = xt.SelectNodes("/Config/Remotting")
+            nodelist = root.SelectNodes("/Config/Remotting")
             For Each node In nodelist
                 Att = node.Attributes.GetNamedItem("Port")
                 If (Not Att Is Nothing) Then
@@ -199,7 +199,7 @@ Public Class MySettings
                     MonitorPassword = Att.InnerText
                 End If
             Next
-            nodelist = xt.SelectNodes("/Config/Database")
+            nodelist = root.SelectNodes("/Config/Database")
             For Each node In nodelist
                 Att = node.Attributes.GetNamedItem("DatabaseType")
                 If (Not Att Is Nothing) Then
