@@ -504,8 +504,8 @@ Public Module Strucks
         Public Password(10) As Byte
 
         ' User information
-        Public FirstName As String          ' part 1
-        Public LastName As String           ' part 2
+        Public FirstName As String
+        Public LastName As String
 
         Public Description As String
 
@@ -668,7 +668,7 @@ Public Module Strucks
     <Serializable()> _
     Public Class ALERT_MESSAGE_DB
         Public MSequence As String         ' msg sequence in DB
-        Public Status As STATUS_DB     ' status of the message  0=New / 1=Sent / 2=Read / 3=Response / 4=Paered
+        Public Status As STATUS_DB     ' status of the message  0=New / 1=Sent / 2=Read / 3=Response / 4=Deleted
         Public MsgDate As Date         ' date it was set / changed
         Public MsgRead As Date         ' the date the message was read
         Public MsgDeleted As Date        'Date the Message was deleted
