@@ -36,13 +36,13 @@ Public Class ALERTClass
 
  Private Sub ReceiveMsg(ByRef obj As Object, ByRef index As Integer) Handles Cli.SockRcvMsg
   Dim Al As ALERT_MSG
-  Dim Hdr, tr As String
+  Dim Hdr, text As String
 
   Al = DirectCast(obj, ALERT_MSG)
   Hdr = "SID={7},Type={0},Var={1},OType={2},OVar={3},S1={4},D1={5},P1={6}"
-  tr = String.Format(Hdr, Al.Msg_Type, Al.Msg_Var, _
+  text = String.Format(Hdr, Al.Msg_Type, Al.Msg_Var, _
                      Al.OMsg_Type, Al.OMsg_Var, Al.Src_1, Al.Dest_1, Al.Parm1, Al.Src_ID)
-  RaiseEvent DisplayMessage(tr)
+  RaiseEvent DisplayMessage(text)
  End Sub
 
  Public Sub StopIt()
@@ -71,8 +71,8 @@ Public Class ALERTClass
   ResponseMsg.FileNbr = 1
   ResponseMsg.FileName = ""
   ResponseMsg.StatusDate = Now()
-  ResponseMsg.Category = 0
-  ResponseMsg.ErrorCode = 0
+  ResponseMsg.Category = CAT_CODE.General
+  ResponseMsg.ErrorCode = ERROR_CODE.e_Info
   ResponseMsg.Str1 = ""
   ResponseMsg.Str2 = "THREAD STARTED"
   ResponseMsg.Msg = ""
@@ -114,7 +114,7 @@ Public Class ALERTClass
    Loop
    ResponseMsg.FileNbr = -1
    ResponseMsg.StatusDate = Now()
-   ResponseMsg.Category = 0
+   ResponseMsg.Category = CAT_CODE.General
    ResponseMsg.Str2 = "THREAD END"
    ResponceQueue.Enqueue(ResponseMsg)
 
@@ -124,8 +124,8 @@ Public Class ALERTClass
   Catch ex As Exception
    ResponseMsg.FileNbr = -1
    ResponseMsg.StatusDate = Now()
-   ResponseMsg.Category = 0
-   ResponseMsg.Str2 = ex.Message.ToString()
+   ResponseMsg.Category = CAT_CODE.General
+   ResponseMsg.Str2 = ex.Message
    ResponceQueue.Enqueue(ResponseMsg)
    Me.Display("Dispatch Trapped Error")
 

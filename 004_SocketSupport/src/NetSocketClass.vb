@@ -20,7 +20,7 @@ Public Class NetSocketClass
  Dim m_BufLen As Int32
  Dim m_GotHdr As Boolean
  Dim m_HdrLen As Int32
- Public ErrorMsg2 As String
+ Public ErrorMsg As String
  Public Event SockRcvMsg(ByRef var As Object, ByRef Index As Integer)
  Public Event SockError(ByVal var As String, ByVal Index As Integer)
 
@@ -61,8 +61,8 @@ Public Class NetSocketClass
    SendConnect(m_UserName, m_Password)
 
   Catch ex As SocketException
-   ErrorMsg2 = ex.Message.ToString()
-   RaiseEvent SockError(ErrorMsg2, m_SessionID)
+   ErrorMsg = ex.Message
+   RaiseEvent SockError(ErrorMsg, m_SessionID)
    Return False
   End Try
 
@@ -136,18 +136,18 @@ Public Class NetSocketClass
  End Sub
 
  Public Sub SendConnect(ByVal name As String, ByVal pass As String)
-  Dim vi, v2 As System.Diagnostics.FileVersionInfo
+  Dim appVersion, libVersion As System.Diagnostics.FileVersionInfo
   Try
    Dim ap As AppDomain = AppDomain.CurrentDomain
-   vi = System.Diagnostics.FileVersionInfo.GetVersionInfo(ap.BaseDirectory & ap.FriendlyName)
-   v2 = System.Diagnostics.FileVersionInfo.GetVersionInfo(ap.BaseDirectory & "SocketSupport.dll")
+   appVersion = System.Diagnostics.FileVersionInfo.GetVersionInfo(ap.BaseDirectory & ap.FriendlyName)
+   libVersion = System.Diagnostics.FileVersionInfo.GetVersionInfo(ap.BaseDirectory & "SocketSupport.dll")
   Catch ex As Exception
   End Try
   If Not MySock Is Nothing Then
    Dim msg As New ALERT_MSG
 
-   If Not vi Is Nothing Then msg.Str1 = vi.FileVersion
-   If Not v2 Is Nothing Then msg.Str2 = v2.FileVersion
+   If Not appVersion Is Nothing Then msg.Str1 = appVersion.FileVersion
+   If Not libVersion Is Nothing Then msg.Str2 = libVersion.FileVersion
    msg.Src_ID = HDR_ID.IS_SOCKET
    msg.Dest_ID = HDR_ID.IS_DISPATCH
    msg.Src_1 = m_SessionID
@@ -277,17 +277,17 @@ Public Class NetSocketClass
 
  Private Sub WriteAlertMsg(ByRef MySock As Socket, ByRef msg As ALERT_MSG)
   Dim bytes(9998) As Byte
-  Dim bytesI(4) As Byte
+  Dim hdrBytes(4) As Byte
   Dim stream = New MemoryStream(bytes)
   Dim formatter = New BinaryFormatter
   Try
 
    formatter.Serialize(stream, msg)
-   Dim L As Int32 = stream.Position()
-   bytesI = System.Text.Encoding.UTF8.GetBytes(L.ToString())
-   ReDim Preserve bytesI(3)
-   MySock.Send(bytesI, 4, SocketFlags.None)
-   MySock.Send(bytes, L, SocketFlags.None)
+   Dim msgLen As Int32 = stream.Position()
+   hdrBytes = System.Text.Encoding.UTF8.GetBytes(msgLen.ToString())
+   ReDim Preserve hdrBytes(3)
+   MySock.Send(hdrBytes, 4, SocketFlags.None)
+   MySock.Send(bytes, msgLen, SocketFlags.None)
 
   Catch e As SocketException
    Console.WriteLine("Failed to serialize. Reason: " & e.Message)
@@ -345,9 +345,9 @@ Public Class NetSocketClass
       inMsg = DirectCast(formatter.Deserialize(stream), ALERT_MSG)
       ProcessAlertMsg(inMsg)
      Catch e As SerializationException
-      ErrorMsg2 = e.ToString()
+      ErrorMsg = e.ToString()
       DisConnect()
-      RaiseEvent SockError(ErrorMsg2, m_SessionID)
+      RaiseEvent SockError(ErrorMsg, m_SessionID)
      Finally
 
      End Try
@@ -368,9 +368,9 @@ Public Class NetSocketClass
 
 
   Catch Ex As Exception
-   ErrorMsg2 = Ex.ToString()
+   ErrorMsg = Ex.ToString()
    DisConnect()
-   RaiseEvent SockError(ErrorMsg2, m_SessionID)
+   RaiseEvent SockError(ErrorMsg, m_SessionID)
   End Try
  End Sub
 

@@ -122,11 +122,11 @@ Public Class MySettings
             ' that CBool or CInt rejects stops loading at that point. Fields already read keep
             ' their file values and the rest keep the defaults set above.
             doc.Load(name + ".XML")
-            Dim xt As XmlElement
+            Dim root As XmlElement
             Dim nodelist As XmlNodeList
 
-            xt = doc.DocumentElement
-            nodelist = xt.SelectNodes("/Config/General")
+            root = doc.DocumentElement
+            nodelist = root.SelectNodes("/Config/General")
             ' If an element appears more than once, each match is applied in turn and the last
             ' one wins.
             For Each node In nodelist
@@ -135,7 +135,7 @@ Public Class MySettings
                     MasterEmailAccount = Att.InnerText
                 End If
             Next
-            nodelist = xt.SelectNodes("/Config/POP3")
+            nodelist = root.SelectNodes("/Config/POP3")
             For Each node In nodelist
                 Att = node.Attributes.GetNamedItem("POP3Secure")
                 If (Not Att Is Nothing) Then
@@ -158,7 +158,7 @@ Public Class MySettings
                     POP3Port = CInt(Att.InnerText)
                 End If
             Next
-            nodelist = xt.SelectNodes("/Config/SMTP")
+            nodelist = root.SelectNodes("/Config/SMTP")
             For Each node In nodelist
                 Att = node.Attributes.GetNamedItem("SMTPSecure")
                 If (Not Att Is Nothing) Then
@@ -181,14 +181,14 @@ Public Class MySettings
                     SMTPPort = CInt(Att.InnerText)
                 End If
             Next
-            nodelist = xt.SelectNodes("/Config/Socket")
+            nodelist = root.SelectNodes("/Config/Socket")
             For Each node In nodelist
                 Att = node.Attributes.GetNamedItem("Port")
                 If (Not Att Is Nothing) Then
                     ListenPort = CInt(Att.InnerText)
                 End If
             Next
-            nodelist = xt.SelectNodes("/Config/Remotting")
+            nodelist = root.SelectNodes("/Config/Remotting")
             For Each node In nodelist
                 Att = node.Attributes.GetNamedItem("Port")
                 If (Not Att Is Nothing) Then
@@ -199,7 +199,7 @@ Public Class MySettings
                     MonitorPassword = Att.InnerText
                 End If
             Next
-            nodelist = xt.SelectNodes("/Config/Database")
+            nodelist = root.SelectNodes("/Config/Database")
             For Each node In nodelist
                 Att = node.Attributes.GetNamedItem("DatabaseType")
                 If (Not Att Is Nothing) Then
@@ -504,8 +504,8 @@ Public Module Strucks
         Public Password(10) As Byte
 
         ' User information
-        Public FirstName As String          ' part 1
-        Public LastName As String           ' part 2
+        Public FirstName As String
+        Public LastName As String
 
         Public Description As String
 
@@ -668,7 +668,7 @@ Public Module Strucks
     <Serializable()> _
     Public Class ALERT_MESSAGE_DB
         Public MSequence As String         ' msg sequence in DB
-        Public Status As STATUS_DB     ' status of the message  0=New / 1=Sent / 2=Read / 3=Response / 4=Paered
+        Public Status As STATUS_DB     ' status of the message  0=New / 1=Sent / 2=Read / 3=Response / 4=Deleted
         Public MsgDate As Date         ' date it was set / changed
         Public MsgRead As Date         ' the date the message was read
         Public MsgDeleted As Date        'Date the Message was deleted
