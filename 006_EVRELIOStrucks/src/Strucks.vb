@@ -533,7 +533,7 @@ Public Module Strucks
         Public Text_Time(168) As Byte
 
         Public Popup_Send As Boolean
-        Public Popup_XXXXXFil_Address As String
+        Public Popup_Address As String
         Public Popup_Level As ALERT_LEVEL
         Public Popup_Time(168) As Byte
 
