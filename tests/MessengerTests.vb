@@ -75,7 +75,7 @@ Public Class MessengerTests
                 m_Answer(f)
             Else
                 m_Boxes.Add(f.Text & ": " & CStr(text.GetValue(f)))
-                f.DialogResult = If(f.Text = "Question", DialogResult.Yes, DialogResult.OK)
+                f.DialogResult = If(f.Text = "Question" OrElse f.Text = "Options have Changed", DialogResult.Yes, DialogResult.OK)
             End If
         Next
     End Sub
@@ -230,6 +230,23 @@ Public Class MessengerTests
         tree.SelectedNode = tree.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "Applications")
         CallPrivate(f, "TreeMenu_Popup", Member(Of ContextMenu)(f, "TreeMenu"), EventArgs.Empty)
         Assert.Empty(Member(Of ContextMenu)(f, "TreeMenu").MenuItems)
+
+        ' another user, and Yes to restarting the session: the old link ends quietly, the new one stays
+        m_Answer = Sub(dlg As Form)
+                       Dim texts As List(Of TextBox) = dlg.Controls.OfType(Of TextBox).ToList()
+                       texts(2).Text = "BOB"
+                       texts(3).Text = "bobpw"
+                       dlg.Controls.OfType(Of Button).Single(Function(b) b.Text = "OK").PerformClick()
+                   End Sub
+        m_Boxes.Clear()
+        tree.SelectedNode = tree.Nodes(0)
+        Member(Of MenuItem)(f, "MenuItem6").PerformClick()
+        Assert.True(Connected(f, "BOB"))
+        Dim ann As NetSocketClass = OtherUser("ANN", "annpw", New List(Of ALERT_MSG))
+        ann.SendPopupMsg(ann.m_SessionID, "BOB", "Still here", "Hello", 0)
+        Assert.True(PumpUntil(Function() Rows(f).Any(Function(r) r.SubItems(2).Text = "Still here")))
+        Assert.Equal(1, f.Text.Count(Function(c) c = "("c))
+        Assert.Equal({"Options have Changed: Options Have Changed, Restart the Session ?"}, m_Boxes)
     End Sub
 
     <Fact>

@@ -303,6 +303,8 @@ Public Class NetSocketClass
 
  Public Sub DoReadCallBack(ByVal ar As IAsyncResult)
   Dim MySocket As Socket = DirectCast(ar.AsyncState, Socket)
+  ' a link that DisConnect has closed, or a new Connect has replaced, ends without an error
+  If Not MySocket Is MySock Then Return
 
   Dim HDR_Str As String
   Dim lenToRead As Int32
@@ -355,8 +357,8 @@ Public Class NetSocketClass
      m_HdrLen = 0
      m_BufLen = 0
      Array.Clear(m_Buffer, 0, READ_BUFFER_SIZE)
-     ' a refused login has closed the socket: nothing more to read
-     If MySock Is Nothing Then Return
+     ' a refused login or DisConnect has closed the socket: nothing more to read
+     If Not MySocket Is MySock Then Return
      MySocket.BeginReceive(m_Buffer, 0, 4, SocketFlags.None, _
       New AsyncCallback(AddressOf DoReadCallBack), MySocket)
     Else

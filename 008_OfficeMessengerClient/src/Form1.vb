@@ -595,7 +595,7 @@ Public Class Form1
                         MsgBoxStyle.YesNo, _
                         "Options have Changed") _
                         = MsgBoxResult.Yes) Then
-                        Cli.DisConnect()
+                        DisconnectFun()
                         Connectproc(False)
                     End If
                 End If
