@@ -381,6 +381,25 @@ Public Class MessengerTests
     End Sub
 
     <Fact>
+    Public Sub RestartingTheSessionAtOnceKeepsTheNewLink()
+        Dim got As New List(Of ALERT_MSG)
+        Dim c As NetSocketClass = OtherUser("ANN", "annpw", got)
+        Dim errors As New List(Of String)
+        AddHandler c.SockError, Sub(text As String, index As Integer) errors.Add(text)
+        ' as the messenger restarts it: the read that Close completes must leave the new link alone
+        For i = 1 To 20
+            c.DisConnect()
+            Assert.True(c.Connect("ANN", "annpw", "localhost", m_Server.ListenPort))
+        Next
+        ' the last link is logged in: a message to ANN comes back on it, after what the listener sends of
+        ' 21 logins and 20 logouts, one message a pass
+        c.SendPopupMsg(c.m_SessionID, "ANN", "After restarts", "Hello", 0)
+        Assert.True(PumpUntil(Function() Find(got, Function(m) m.Str2 = "After restarts") IsNot Nothing, 60))
+        Assert.Empty(errors)
+        Assert.Equal(CInt(eSocketStatus.Connected), c.m_Status)
+    End Sub
+
+    <Fact>
     Public Sub MessageWhoseBodyComesInSeveralReadsArrivesWhole()
         Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
         listener.Start()

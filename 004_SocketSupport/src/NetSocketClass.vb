@@ -108,8 +108,10 @@ Public Class NetSocketClass
  Public Function DisConnect() As Boolean
 
   If Not MySock Is Nothing Then
-   MySock.Close()
+   ' the link is let go before it is closed: the read that Close completes finds it no longer current
+   Dim closing As Socket = MySock
    MySock = Nothing
+   closing.Close()
   End If
   m_Status = eSocketStatus.SocketClosed
   Return True
@@ -353,12 +355,12 @@ Public Class NetSocketClass
      Finally
 
      End Try
+     ' a refused login or DisConnect has closed the socket: nothing more to read, and the state is the new link's
+     If Not MySocket Is MySock Then Return
      m_GotHdr = False
      m_HdrLen = 0
      m_BufLen = 0
      Array.Clear(m_Buffer, 0, READ_BUFFER_SIZE)
-     ' a refused login or DisConnect has closed the socket: nothing more to read
-     If Not MySocket Is MySock Then Return
      MySocket.BeginReceive(m_Buffer, 0, 4, SocketFlags.None, _
       New AsyncCallback(AddressOf DoReadCallBack), MySocket)
     Else
@@ -370,6 +372,8 @@ Public Class NetSocketClass
 
 
   Catch Ex As Exception
+   ' a link that a restart has closed or replaced meanwhile is left alone, as above
+   If Not MySocket Is MySock Then Return
    ErrorMsg = Ex.ToString()
    DisConnect()
    RaiseEvent SockError(ErrorMsg, m_SessionID)
