@@ -392,9 +392,7 @@ Public Class NetSocketClass
    Case HDR_VAR.NAK_VAR
     Select Case msg.OMsg_Var
      Case HDR_VAR.CONNECT_VAR
-      MySock.Close()
-      MySock = Nothing
-      m_Status = eSocketStatus.SocketClosed
+      DisConnect()
     End Select
   End Select
   RaiseEvent SockRcvMsg(msg, m_SessionID)
